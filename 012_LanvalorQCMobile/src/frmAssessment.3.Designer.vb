@@ -1,0 +1,53 @@
+Partial Class frmAssessment
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents txtLabelCheckGuidance As System.Windows.Forms.TextBox
+    Friend WithEvents btnLabelCheckGuidance As System.Windows.Forms.Button
+    Friend WithEvents gridLabelCheck As Infragistics.Win.UltraWinGrid.UltraGrid
+    Friend WithEvents lblLabelCheckStatus As System.Windows.Forms.Label
+    Friend WithEvents lblLabelCheckStatusCaption As System.Windows.Forms.Label
+    Friend WithEvents tabShelfLife As System.Windows.Forms.TabPage
+    Friend WithEvents tlpShelfLife As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents txtShelfLifeGuidance As System.Windows.Forms.TextBox
+    Friend WithEvents btnShelfLifeGuidance As System.Windows.Forms.Button
+    Friend WithEvents radShelfLifeRed As System.Windows.Forms.RadioButton
+    Friend WithEvents radShelfLifeAmber As System.Windows.Forms.RadioButton
+    Friend WithEvents radShelfLifeGreen As System.Windows.Forms.RadioButton
+    Friend WithEvents txtShelfLifeComments As System.Windows.Forms.TextBox
+    Friend WithEvents lblShelfLifeComments As System.Windows.Forms.Label
+    Friend WithEvents gridShelfLife As Infragistics.Win.UltraWinGrid.UltraGrid
+    Friend WithEvents lblShelfLifeDay As System.Windows.Forms.Label
+    Friend WithEvents cboShelfLifeDay As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents lblQuantityAccepted As System.Windows.Forms.Label
+    Friend WithEvents lblQuantityRejected As System.Windows.Forms.Label
+    Friend WithEvents numQuantityAccepted As System.Windows.Forms.NumericUpDown
+    Friend WithEvents spellChecker As Infragistics.Win.UltraWinSpellChecker.UltraSpellChecker
+    Friend WithEvents tbtnSpellCheck As System.Windows.Forms.ToolStripButton
+    Friend WithEvents tabSpec As System.Windows.Forms.TabPage
+    Friend WithEvents webSpec As System.Windows.Forms.WebBrowser
+    Friend WithEvents tabComments As System.Windows.Forms.TabPage
+    Friend WithEvents tlpComments As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents numQtyRejected_Overall As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblQtyRejected_Overall As System.Windows.Forms.Label
+    Friend WithEvents lblQtyAccepted_Overall As System.Windows.Forms.Label
+    Friend WithEvents txtScore_Overall As System.Windows.Forms.TextBox
+    Friend WithEvents lblScore_Overall As System.Windows.Forms.Label
+    Friend WithEvents radRed_Overall As System.Windows.Forms.RadioButton
+    Friend WithEvents radAmber_Overall As System.Windows.Forms.RadioButton
+    Friend WithEvents radGreen_Overall As System.Windows.Forms.RadioButton
+    Friend WithEvents txtComments_Overall As System.Windows.Forms.TextBox
+    Friend WithEvents numQtyAccepted_Overall As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblQAFlag_Overall As System.Windows.Forms.Label
+    Friend WithEvents btnComplete_Overall As System.Windows.Forms.Button
+    Friend WithEvents lblQAFlag As System.Windows.Forms.Label
+    Friend WithEvents lblQAFlag_Status As System.Windows.Forms.Label
+    Friend WithEvents calcFormula As Infragistics.Win.UltraWinCalcManager.UltraCalcManager
+    Friend WithEvents lblQtyReplaced_Overall As System.Windows.Forms.Label
+    Friend WithEvents numQtyReplaced_Overall As System.Windows.Forms.NumericUpDown
+    Friend WithEvents cboAssessmentTop As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents btnStartAssessmentTop As System.Windows.Forms.Button
+    Friend WithEvents lblAssessment As System.Windows.Forms.Label
+    Friend WithEvents lblAction As System.Windows.Forms.Label
+    Friend WithEvents cboAction As Infragistics.Win.UltraWinEditors.UltraComboEditor
+    Friend WithEvents gridFooter As Infragistics.Win.UltraWinGrid.UltraGrid
+End Class

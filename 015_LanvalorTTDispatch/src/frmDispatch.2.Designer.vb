@@ -1,0 +1,51 @@
+Partial Class frmDispatch
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents grpLocation As System.Windows.Forms.GroupBox
+    Friend WithEvents cboLocation As RentaRio.FlatComboBox
+    Friend WithEvents grpOptions As System.Windows.Forms.GroupBox
+    Friend WithEvents btnClear As System.Windows.Forms.Button
+    Friend WithEvents chkBarcoded As System.Windows.Forms.CheckBox
+    Friend WithEvents grpDispatch As System.Windows.Forms.GroupBox
+    Friend WithEvents cboDispatch As RentaRio.FlatComboBox
+    Friend WithEvents tbcDispatch As System.Windows.Forms.TabControl
+    Friend WithEvents tabLorry As System.Windows.Forms.TabPage
+    Friend WithEvents tabItem As System.Windows.Forms.TabPage
+    Friend WithEvents tabCurrent As System.Windows.Forms.TabPage
+    Friend WithEvents tlpLorry As System.Windows.Forms.TableLayoutPanel
+    Friend WithEvents lblDispatchDate As System.Windows.Forms.Label
+    Friend WithEvents lblDepot As System.Windows.Forms.Label
+    Friend WithEvents dtpDispatch As System.Windows.Forms.DateTimePicker
+    Friend WithEvents cboDepot As RentaRio.FlatComboBox
+    Friend WithEvents txtLorryReg As System.Windows.Forms.TextBox
+    Friend WithEvents lblHaulier As System.Windows.Forms.Label
+    Friend WithEvents lblConsignment As System.Windows.Forms.Label
+    Friend WithEvents txtConsignment As System.Windows.Forms.TextBox
+    Friend WithEvents lblLorryReg As System.Windows.Forms.Label
+    Friend WithEvents cboHaulier As RentaRio.FlatComboBox
+    Friend WithEvents btnSaveLorry As System.Windows.Forms.Button
+    Friend WithEvents chkLorryComplete As System.Windows.Forms.CheckBox
+    Friend WithEvents grpStockItem As System.Windows.Forms.GroupBox
+    Friend WithEvents cboStockItem As RentaRio.FlatComboBox
+    Friend WithEvents grpBarcode As System.Windows.Forms.GroupBox
+    Friend WithEvents lblScanStatus As System.Windows.Forms.Label
+    Friend WithEvents txtBarcode As System.Windows.Forms.TextBox
+    Friend WithEvents grpSalesOrder As System.Windows.Forms.GroupBox
+    Friend WithEvents cboSalesOrder As RentaRio.FlatComboBox
+    Friend WithEvents grpPallet As System.Windows.Forms.GroupBox
+    Friend WithEvents lblQuantityStock As Label
+    Friend WithEvents lblQuantityReq As System.Windows.Forms.Label
+    Friend WithEvents lblOrderQuantity As System.Windows.Forms.Label
+    Friend WithEvents lblStockQuantity As System.Windows.Forms.Label
+    Friend WithEvents btnLogDispatch As System.Windows.Forms.Button
+    Friend WithEvents flexUnits As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents lblPosition As Label
+    Friend WithEvents cboPosition As RentaRio.FlatComboBox
+    Friend WithEvents flexLorry As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents btnPrintGDN As Button
+    Friend WithEvents grpUpdatePosition As GroupBox
+    Friend WithEvents cboUpdatePosition As RentaRio.FlatComboBox
+    Friend WithEvents btnUpdatePosition As Button
+    Friend WithEvents chkCloseStock As CheckBox
+    Friend WithEvents grpRemainingPallet As GroupBox
+End Class

@@ -1,0 +1,52 @@
+Partial Class frmSalesForecast
+    Inherits System.Windows.Forms.Form
+
+    Friend WithEvents flexForecast As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents grpDates As System.Windows.Forms.GroupBox
+    Friend WithEvents dtpTo As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpFrom As System.Windows.Forms.DateTimePicker
+    Friend WithEvents lblTo As System.Windows.Forms.Label
+    Friend WithEvents lblFrom As System.Windows.Forms.Label
+    Friend WithEvents grpButtons As System.Windows.Forms.GroupBox
+    Friend WithEvents btnClose As RentaRio.FlatButton
+    Friend WithEvents grpStockCodes As System.Windows.Forms.GroupBox
+    Friend WithEvents chkShowInspected As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowRaw As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowFinal As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowPrices As System.Windows.Forms.CheckBox
+    Friend WithEvents splForecast As System.Windows.Forms.SplitContainer
+    Friend WithEvents grpeInfo As Infragistics.Win.Misc.UltraExpandableGroupBox
+    Friend WithEvents UltraExpandableGroupBoxPanel1 As Infragistics.Win.Misc.UltraExpandableGroupBoxPanel
+    Friend WithEvents grpFunctions As System.Windows.Forms.GroupBox
+    Friend WithEvents dtpFunction As System.Windows.Forms.DateTimePicker
+    Friend WithEvents cboFunctions As RentaRio.FlatComboBox
+    Friend WithEvents btnFunction As RentaRio.FlatButton
+    Friend WithEvents grpTrends As System.Windows.Forms.GroupBox
+    Friend WithEvents lblTrendFrom As System.Windows.Forms.Label
+    Friend WithEvents dtpTrendTo As System.Windows.Forms.DateTimePicker
+    Friend WithEvents dtpTrendFrom As System.Windows.Forms.DateTimePicker
+    Friend WithEvents cboTrendOrders As RentaRio.FlatComboBox
+    Friend WithEvents flexTrends As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents lblTrendTo As System.Windows.Forms.Label
+    Friend WithEvents chart As C1.Win.C1Chart.C1Chart
+    Friend WithEvents cboTrendShow As RentaRio.FlatComboBox
+    Friend WithEvents splTrends As System.Windows.Forms.SplitContainer
+    Friend WithEvents chkShowUnits As System.Windows.Forms.CheckBox
+    Friend WithEvents chkCustomerSpecific As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowRef As System.Windows.Forms.CheckBox
+    Friend WithEvents chkShowConfirmed As System.Windows.Forms.CheckBox
+    Friend WithEvents grpSummary As System.Windows.Forms.GroupBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents txtAvg As System.Windows.Forms.TextBox
+    Friend WithEvents lblOrderRef As System.Windows.Forms.Label
+    Friend WithEvents txtCount As System.Windows.Forms.TextBox
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents txtSum As System.Windows.Forms.TextBox
+    Friend WithEvents cboStockCode As RentaRio.FlatComboBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents lstCustomers As System.Windows.Forms.CheckedListBox
+    Friend WithEvents btnFillGrid As RentaRio.FlatButton
+    Friend WithEvents cboStockSubGroup As RentaRio.FlatComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents chkShowDispatchWeights As System.Windows.Forms.CheckBox
+End Class

@@ -1,0 +1,52 @@
+Partial Class frmAdjustStock
+	Inherits System.Windows.Forms.Form
+
+    Friend WithEvents tbcStock As System.Windows.Forms.TabControl
+    Friend WithEvents tabAdjust As System.Windows.Forms.TabPage
+    Friend WithEvents tabFind As System.Windows.Forms.TabPage
+    Friend WithEvents grpDates As System.Windows.Forms.GroupBox
+    Friend WithEvents cboStockType As RentaRio.FlatComboBox
+    Friend WithEvents cboLocation As RentaRio.FlatComboBox
+    Friend WithEvents lblStockType As System.Windows.Forms.Label
+    Friend WithEvents lblLocation As System.Windows.Forms.Label
+    Friend WithEvents flexStock As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents grpBarcode As System.Windows.Forms.GroupBox
+    Friend WithEvents btnClose As RentaRio.FlatButton
+    Friend WithEvents txtBarcode As System.Windows.Forms.TextBox
+    Friend WithEvents btnGo As RentaRio.FlatButton
+    Friend WithEvents grpLabel As System.Windows.Forms.GroupBox
+    Friend WithEvents flexLabel As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents flexItems As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents lblNewLocation As System.Windows.Forms.Label
+    Friend WithEvents cboNewLocation As RentaRio.FlatComboBox
+    Friend WithEvents btnAdjust As RentaRio.FlatButton
+    Friend WithEvents tbcAdjustment As System.Windows.Forms.TabControl
+    Friend WithEvents tabQuantities As System.Windows.Forms.TabPage
+    Friend WithEvents tabTransfer As System.Windows.Forms.TabPage
+    Friend WithEvents tabCodes As System.Windows.Forms.TabPage
+    Friend WithEvents tabClose As System.Windows.Forms.TabPage
+    Friend WithEvents lblReason As System.Windows.Forms.Label
+    Friend WithEvents txtReason As System.Windows.Forms.TextBox
+    Friend WithEvents btnTransfer As RentaRio.FlatButton
+    Friend WithEvents flexCodes As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents btnAdjustCodes As RentaRio.FlatButton
+    Friend WithEvents txtCodeReason As System.Windows.Forms.TextBox
+    Friend WithEvents lblCodeReason As System.Windows.Forms.Label
+    Friend WithEvents btnCloseStock As RentaRio.FlatButton
+    Friend WithEvents txtCloseReason As System.Windows.Forms.TextBox
+    Friend WithEvents lblCloseReason As System.Windows.Forms.Label
+    Friend WithEvents txtTransferReason As System.Windows.Forms.TextBox
+    Friend WithEvents lblTransferReason As System.Windows.Forms.Label
+    Friend WithEvents chkClosed As System.Windows.Forms.CheckBox
+    Friend WithEvents tabSplit As System.Windows.Forms.TabPage
+    Friend WithEvents btnSplit As RentaRio.FlatButton
+    Friend WithEvents cboSplitPalletType As RentaRio.FlatComboBox
+    Friend WithEvents lblSplitPallet As System.Windows.Forms.Label
+    Friend WithEvents flexSplit As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents txtRef As System.Windows.Forms.TextBox
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents chkTransferWholePallet As System.Windows.Forms.CheckBox
+    Friend WithEvents flexTransfer As C1.Win.C1FlexGrid.C1FlexGrid
+    Friend WithEvents cboTfrSplitpalletType As RentaRio.FlatComboBox
+    Friend WithEvents lblSplitPalletType As System.Windows.Forms.Label
+End Class
