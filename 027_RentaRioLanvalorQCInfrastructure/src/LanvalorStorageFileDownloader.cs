@@ -30,8 +30,8 @@ namespace RentaRio.Lanvalor.QC.Infrastructure.Services.LanvalorStorage
             var file = fileDownloader.GetFileUrl(
                 lanvalorStorageId,
                 Application.QualityControl,
-                lanvalorStorageSettings.UserIpAddress,
                 downloadingApplicationName,
+                lanvalorStorageSettings.UserIpAddress,
                 lanvalorStorageSettings.ApiKey,
                 lanvalorStorageSettings.GlsSecret);
 
@@ -49,8 +49,8 @@ namespace RentaRio.Lanvalor.QC.Infrastructure.Services.LanvalorStorage
             var file = fileDownloader.DownloadFile(
                 lanvalorStorageId,
                 Application.QualityControl,
-                lanvalorStorageSettings.UserIpAddress,
                 downloadingApplicationName,
+                lanvalorStorageSettings.UserIpAddress,
                 lanvalorStorageSettings.ApiKey,
                 lanvalorStorageSettings.GlsSecret);
 
