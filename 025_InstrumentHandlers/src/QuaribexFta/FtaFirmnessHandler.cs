@@ -76,6 +76,9 @@ namespace InstrumentHandlers.QuaribexFta
             }
             else
             {
+                // As in StartFtaService: the channel goes with the process, so Dispose does not call
+                // Cancel on a server that is no longer there.
+                _ftaNewReadingService = null;
                 ShutDownWcfServiceProcess();
                 IsReady = false;
             }
@@ -119,8 +122,22 @@ namespace InstrumentHandlers.QuaribexFta
                 var duplexChannelFactory = new DuplexChannelFactory<IFtaInterface>(new InstanceContext(new FtaInterfaceCallBack(this)),
                     $"{typeof(IFtaInterface).Name}_Endpoint");
                 duplexChannelFactory.Open();
-                _ftaNewReadingService = duplexChannelFactory.CreateChannel();
-                _ftaNewReadingService.Register();
+                // The server has only just been started and refuses connections until its host is open,
+                // so connecting is tried again until the binding's open timeout.
+                var openBy = DateTime.Now + duplexChannelFactory.Endpoint.Binding.OpenTimeout;
+                while (true)
+                {
+                    try
+                    {
+                        _ftaNewReadingService = duplexChannelFactory.CreateChannel();
+                        _ftaNewReadingService.Register();
+                        break;
+                    }
+                    catch (Exception) when (DateTime.Now < openBy && !_ftaWcfServiceProcess.HasExited)
+                    {
+                        Thread.Sleep(200);
+                    }
+                }
                 // StatusCode must be set before the flag is read, since _ftaResponse reads this
                 // object's StatusCode.
                 StatusCode = _ftaNewReadingService.Status;
@@ -284,7 +301,10 @@ namespace InstrumentHandlers.QuaribexFta
                         _ftaNewReadingService = null;
                     }
 
-                    communicationObject.Close();
+                    // Abort, not Close: Mono's duplex client channel never completes Close (it waits for its
+                    // receive loop to signal, which it does not) and throws a TimeoutException; the server
+                    // process is killed next in any case.
+                    communicationObject.Abort();
                 }
             }
             ShutDownWcfServiceProcess();
