@@ -1,0 +1,23 @@
+// Stand-in for RentaRio's FlatButton (the maker's control library, not served by any registry):
+// a flat WinForms button whose border colour the designers set.
+using System.ComponentModel;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace RentaRio
+{
+    public class FlatButton : Button
+    {
+        public FlatButton()
+        {
+            FlatStyle = FlatStyle.Flat;
+        }
+
+        [Category("Appearance")]
+        public Color BorderColor
+        {
+            get { return FlatAppearance.BorderColor; }
+            set { FlatAppearance.BorderColor = value; }
+        }
+    }
+}
