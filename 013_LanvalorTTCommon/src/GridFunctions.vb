@@ -12,7 +12,7 @@ Public Module GridFunctions
     ''' </summary>
     Private CurrentGrid As C1.Win.C1FlexGrid.C1FlexGrid
 
-    Public Sub FormatGrid(ByVal flex As C1.Win.C1FlexGrid.C1FlexGrid, ByVal blnCanEdit As Boolean, _
+    Public Sub FormatGrid(ByVal flex As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal blnCanEdit As Boolean = False, _
                             Optional ByVal blnCanAdd As Boolean = False, Optional ByVal AlternateBackColor As Boolean = True)
         Try
             With (flex)

@@ -85,6 +85,46 @@ Public Class clsConfig
         MaxProductionDateDays = 82
         MultipleGoodsIntakes = 83
         DisableUserStockWeightsInAdjustStock = 84
+        ProductionOutputQuantityType = 85
+
+        ' Other names the modules use for the options above.
+        BarcodeEngine = BarcodeGeneration
+        Barcode_BarcodeEngine = BarcodeGeneration
+        DefaultBarcodeEngineByNo = BarcodeGeneration
+        ProductionOutputBarcodeEngine = BarcodeGeneration
+        ReportingServiceURL = ReportServiceURL
+        RSUrl = ReportsURL
+        RSFolder = ReportsDirectory
+        Notifications = HasDataSyncService
+        intProductUnitType = ProductUnitType
+        ProductType = ProductUnitType
+        opt_EHDSource = IncProposedEHD
+        intDefaultProductionJobStatus = DefaultProductionStatus
+        ProductionAutoCalcWeight = AutoCalcProductionWeight
+        NORVANIX = DisableDispatchGDN
+        Barcode_LengthStaticBarcode = DefaultBarcodeLength
+        txtBarcodeMinChars = DefaultBarcodeLength
+        zt_option_UpdateQAStoredProcedure = StockBatchQAStatusCommand
+        RPT_DispatchQA = DispatchQACommand
+        SP_Dispatch = DispatchQACommand
+        OutputFinalClosesLine = AllowCompleteEmptyJob
+        opt_UseAltFieldAllocation = HarvestAllocationCommand
+        opt_Link_To_PB = QAReportModule
+        SplitPallet = DispatchSplitPallet
+        GrowerTrace_TOSQLQuery = Trace_OrderFieldDetailsCommand
+        FieldHistory_SQLQuery = Trace_OrderFieldHistoryCommand
+        PrintDN = DispatchRPTCommand
+        intDispatchSingleOrder = DispatchSingleOrder
+        PrintDNp = DispatchRPTSubCommand
+        azcIDM_QUANTITY_DECIMALS = StockQuantityDecimals
+        intStockQuantityDecimals = StockQuantityDecimals
+        ProductQuantityDecimals = StockQuantityDecimals
+        opt_CWUpdateGracePeriod = CWData_LastUpdated_WarningDays
+        StockMovementAlternateReport = StockMovementReportCommand
+        intMaxProductionDaysFrom = MinProductionDateDays
+        intMaxProductionDaysTo = MaxProductionDateDays
+        ePackhouseMode = DisableUserStockWeightsInAdjustStock
+        intAllowSplitWeightEdit = DisableUserStockWeightsInAdjustStock
     End Enum
 
     Public Function GetSetting(ByVal pOptionID As eOptionID)

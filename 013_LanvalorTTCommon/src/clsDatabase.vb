@@ -4,8 +4,11 @@ Imports System.Data.SqlClient
 Partial Public Class clsDatabase
     Public WithEvents cnn As SqlConnection
     Public Event ConnectionStateChanged()
-    Public Server, Database As String
-    Public Username, Password As String
+    ' Properties, so that frmServer can call them as Server() and so on.
+    Public Property Server As String
+    Public Property Database As String
+    Public Property Username As String
+    Public Property Password As String
     Public Timeout As Integer
     Public AuthMode As eAuthenticationMode
     Public AppName, AppVersion As String

@@ -239,7 +239,7 @@ Public Class clsErrorLog
 
     Public Sub WriteToErrLog(ByVal err As Exception, _
                              ByVal sSource As String, _
-                             ByVal iSeverity As eErrorLevel, _
+                             Optional ByVal iSeverity As eErrorLevel = eErrorLevel.Medium, _
                              Optional ByVal sMessage As String = "", _
                              Optional ByVal blnSuppressMsg As Boolean = False)
         Dim strm As StreamWriter         'Set a reference to the StreamWriter object.

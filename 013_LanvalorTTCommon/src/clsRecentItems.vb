@@ -57,7 +57,7 @@ Public Class clsRecentItems
             SystemGlobals.AppPath = System.IO.Path.GetDirectoryName( _
            System.Reflection.Assembly.GetExecutingAssembly.Location)
             ' Adds the trailing separator so that appending the file name gives a valid path.
-            If Not SystemGlobals.AppPath.EndsWith("\") Then SystemGlobals.AppPath += "\"
+            If Not SystemGlobals.AppPath.EndsWith(System.IO.Path.DirectorySeparatorChar) Then SystemGlobals.AppPath += System.IO.Path.DirectorySeparatorChar
 
             sXmlFile = SystemGlobals.AppPath & "RecentItems.xml"
 

@@ -11,6 +11,22 @@ Imports System.IO
 ''' belong to that user.
 ''' </summary>
 Public Class clsSettings
+    ''' <summary>
+    ''' The ScalesType setting: which make of scales the serial port reads (SystemFunctions readers).
+    ''' </summary>
+    Public Enum eScalesType
+        eNone = 0
+        WIC_ACE40E = 1
+        Jadever = 2
+        WaterTech_ITAS11 = 3
+        Scale1 = 4
+        CASC12001A = 5
+        Endel = 6
+        AveryTronix = 7
+        DelmerZ2 = 8
+        EPELSA_BC060 = 9
+    End Enum
+
     Public Options As New DataSet
     Public XmlFile As String
     Public TerminalServerMode As Boolean = False
@@ -20,14 +36,14 @@ Public Class clsSettings
 
     Public Sub New()
         Try
-            AppGlobals.errorLog = New clsErrorLog
-
             SystemGlobals.AppPath = System.IO.Path.GetDirectoryName(System.Reflection.Assembly.GetExecutingAssembly.Location)
-            ' The trailing backslash lets the file name be appended directly, giving for
-            ' example "C:\App\AppSettings.xml".
-            If Not SystemGlobals.AppPath.EndsWith("\") Then
-                SystemGlobals.AppPath += "\"
+            ' The trailing separator lets the file name be appended directly, giving for
+            ' example "C:\App\AppSettings.xml" ("/app/AppSettings.xml" on Linux).
+            If Not SystemGlobals.AppPath.EndsWith(System.IO.Path.DirectorySeparatorChar) Then
+                SystemGlobals.AppPath += System.IO.Path.DirectorySeparatorChar
             End If
+            ' Made once AppPath is known, so that ErrorLog.log lands in the program's folder.
+            AppGlobals.errorLog = New clsErrorLog
 
             XmlFile = SystemGlobals.AppPath & "AppSettings.xml"
 
@@ -246,6 +262,18 @@ Public Class clsSettings
             Catch ex As Exception
                 AppGlobals.errorLog.WriteToErrLog(ex, "clsSettings.OptionValue Set", eErrorLevel.Medium)
             End Try
+        End Set
+    End Property
+
+    ''' <summary>
+    ''' The same option as OptionValue, under the name frmLogin uses.
+    ''' </summary>
+    Public Property Item(ByVal pOptionTitle As String) As String
+        Get
+            Return OptionValue(pOptionTitle)
+        End Get
+        Set(ByVal Value As String)
+            OptionValue(pOptionTitle) = Value
         End Set
     End Property
 

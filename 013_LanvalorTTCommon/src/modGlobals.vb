@@ -2,7 +2,11 @@ Imports System.Data.SqlClient
 Imports System.Windows.Forms
 
 
-Module AppGlobals
+''' <summary>
+''' Public, so that the modules without an AppGlobals of their own (014, 017, 020, 022) reach
+''' MyApp, myConfig and InitialiseModule here.
+''' </summary>
+Public Module AppGlobals
 
     Public errorLog As clsErrorLog                      'Error Logging Object
     Public blnNewSettings As Boolean = False
@@ -10,6 +14,17 @@ Module AppGlobals
     ''' This is also the caption of the permission warning box.
     ''' </summary>
     Public MyApp As String = "Lanvalor T&T"
+    Public myConfig As clsConfig
+
+    Private blnInitialised As Boolean = False
+    ''' <summary>
+    ''' Later calls do nothing, so myConfig is created only once per process.
+    ''' </summary>
+    Public Sub InitialiseModule()
+        If blnInitialised Then Exit Sub
+        myConfig = New clsConfig
+        blnInitialised = True
+    End Sub
 
 End Module
 

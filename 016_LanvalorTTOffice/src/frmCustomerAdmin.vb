@@ -13,7 +13,7 @@ Public Class frmCustomerAdmin
                                     ByVal e As System.EventArgs) Handles Me.Load
     Try
       ' Find out whether the user can change the data on this screen
-      With New clsTablePermission(SystemGlobals.PMdb.cnn, "PM_Customer")
+      With New clsTablePermission(Common.SystemGlobals.PMdb.cnn, "PM_Customer")
         blnCanEdit = .AllowEdit
       End With
 
@@ -33,7 +33,7 @@ Public Class frmCustomerAdmin
       FillCustomerCombo()
       FillGrid()
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin_Load")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin_Load")
     End Try
   End Sub
 
@@ -60,9 +60,9 @@ Public Class frmCustomerAdmin
       SystemFunctions.Hourglass(False)
 
     Catch ex As SqlException
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillInvoiceCategoryCombo SqlException")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillInvoiceCategoryCombo SqlException")
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillInvoiceCategoryCombo")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillInvoiceCategoryCombo")
     End Try
   End Sub
 
@@ -73,7 +73,7 @@ Public Class frmCustomerAdmin
 
       ' Fill the Country combo
       SystemGlobals.SQL = "SELECT * FROM APP_Country ORDER BY Country"
-      Dim SQLC As New SqlCommand(SystemGlobals.SQL, SystemGlobals.PMdb.cnn)
+      Dim SQLC As New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
       Dim myReader As SqlDataReader = SQLC.ExecuteReader()
       cboCountry.Clear()
 
@@ -88,7 +88,7 @@ Public Class frmCustomerAdmin
 
       ' Fill the Currency combo
       SystemGlobals.SQL = "SELECT * FROM APP_Currency ORDER BY CurrencyCode"
-      SQLC = New SqlCommand(SystemGlobals.SQL, SystemGlobals.PMdb.cnn)
+      SQLC = New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
       myReader = SQLC.ExecuteReader()
 
       cboCurrency.Clear()
@@ -101,9 +101,9 @@ Public Class frmCustomerAdmin
       SystemFunctions.Hourglass(False)
 
     Catch ex As SqlException
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillCountryCombo SqlException")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillCountryCombo SqlException")
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillCountryCombo")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillCountryCombo")
     End Try
   End Sub
 
@@ -112,13 +112,13 @@ Public Class frmCustomerAdmin
       SystemFunctions.Hourglass(True)
 
       SystemGlobals.SQL = "SELECT * FROM PM_Customer WHERE (RecordStatus < 201) ORDER BY CustomerName"
-      Dim SQLC As New SqlCommand(SystemGlobals.SQL, SystemGlobals.PMdb.cnn)
+      Dim SQLC As New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
       Dim myReader As SqlDataReader = SQLC.ExecuteReader()
 
       ' Set the first Combobox entry (the blank value)
       cboCustomer.Clear()
       ' Key 0 is the blank choice. AfterEdit turns it into NULL.
-      cboCustomer.Add(0, SystemGlobals.myCaptions.ReadCaption(CStr(23)))
+      cboCustomer.Add(0, Common.SystemGlobals.myCaptions.ReadCaption(CStr(23)))
       While myReader.Read()
         cboCustomer.Add(myReader("CustomerID"), myReader("CustomerName"))
       End While
@@ -127,9 +127,9 @@ Public Class frmCustomerAdmin
       SystemFunctions.Hourglass(False)
 
     Catch ex As SqlException
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillCustomerCombo SqlException")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillCustomerCombo SqlException")
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillCustomerCombo")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillCustomerCombo")
     End Try
   End Sub
 
@@ -148,7 +148,7 @@ Public Class frmCustomerAdmin
                                  " DelAddress1, DelAddress2, DelAddress3, DelAddress4, DelPostcode, DelCountryID,Hide" & _
                               " FROM PM_Customer" & _
                               " WHERE (RecordStatus < 201) ORDER BY CustomerName"
-      Dim SQLC As New SqlCommand(SystemGlobals.SQL, SystemGlobals.PMdb.cnn)
+      Dim SQLC As New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
       myReader = SQLC.ExecuteReader()
 
       With flexCustomers
@@ -162,7 +162,7 @@ Public Class frmCustomerAdmin
         ' Set captions from the database
         Dim row = .Rows.Add()
         For intCount As Integer = 0 To myReader.FieldCount - 1
-          row(intCount) = SystemGlobals.myCaptions.ReadDBCaption(myReader.GetName(intCount))
+          row(intCount) = Common.SystemGlobals.myCaptions.ReadDBCaption(myReader.GetName(intCount))
           .Cols(intCount).Name = myReader.GetName(intCount)
           .Cols(intCount).UserData = myReader.GetName(intCount)
 
@@ -259,9 +259,9 @@ Reorder:
       flexCustomers.Cols("CustomerGroup").ComboList = GetCustomerGroupCombo(1)
 
     Catch ex As SqlException
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillGrid SqlException", eErrorLevel.medium)
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillGrid SqlException", eErrorLevel.medium)
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillGrid")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FillGrid")
     Finally
       If Not myReader Is Nothing Then
         If Not myReader.IsClosed Then
@@ -280,7 +280,7 @@ Reorder:
       SystemFunctions.Hourglass(True)
 
       SystemGlobals.SQL = "SELECT DISTINCT CustomerGroup FROM PM_Customer WHERE (CustomerGroup IS NOT NULL) ORDER BY CustomerGroup"
-      Dim SQLC As New SqlCommand(SystemGlobals.SQL, SystemGlobals.PMdb.cnn)
+      Dim SQLC As New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
       Dim myReader As SqlDataReader = SQLC.ExecuteReader()
 
       While myReader.Read()
@@ -293,16 +293,16 @@ Reorder:
       SystemFunctions.Hourglass(False)
 
     Catch ex As SqlException
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin GetCustomerGroupCombo SqlException")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin GetCustomerGroupCombo SqlException")
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin GetCustomerGroupCombo")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin GetCustomerGroupCombo")
     End Try
 
     Return strCombo
   End Function
 
   Private Sub btnClose_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnClose.Click
-    SystemGlobals.Forms.Remove(Me)
+    Common.SystemGlobals.Forms.Remove(Me)
   End Sub
 
   ''' <summary>
@@ -373,7 +373,7 @@ Reorder:
           End If
 
           SystemGlobals.SQL = cl.BuildUpdateCommand("CustomerID = " & CType(intRecordID, String), True)
-          Dim SQLC As New SqlCommand(SystemGlobals.SQL, SystemGlobals.PMdb.cnn)
+          Dim SQLC As New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
           SQLC.ExecuteNonQuery()
         Else
           'Check to see if we actually have data entered for the record
@@ -382,7 +382,7 @@ Reorder:
 
 
             ' Insert the record
-            .Item(e.Row, 0) = cl.ExecuteAppend(SystemGlobals.PMdb.cnn, "CustomerID")
+            .Item(e.Row, 0) = cl.ExecuteAppend(Common.SystemGlobals.PMdb.cnn, "CustomerID")
 
             'Add a new blank row for the user
             Dim row As Row = .Rows.Add()
@@ -396,7 +396,7 @@ Reorder:
       FillCustomerCombo()
 
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin flexCustomers_AfterEdit", eErrorLevel.low)
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin flexCustomers_AfterEdit", eErrorLevel.low)
     End Try
   End Sub
 
@@ -411,7 +411,7 @@ Reorder:
       ' deleted.
       If .Row > 0 And _
         SystemFunctions.NullToZero(.Item(CType(.Row, Integer), 0)) > 0 Then
-        If MessageBox.Show(SystemGlobals.myCaptions.ReadCaption("MSG_0006"), SystemGlobals.MyApp, _
+        If MessageBox.Show(Common.SystemGlobals.myCaptions.ReadCaption("MSG_0006"), SystemGlobals.MyApp, _
                            MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
                            MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
           Dim cl As New clsColumnList("PM_Customer")
@@ -419,7 +419,7 @@ Reorder:
           ' filters on RecordStatus < 201. Its children keep their ParentCustomerID and reload at
           ' the top level.
           cl.AddFieldValue("RecordStatus", 201, False)
-          cl.ExecuteUpdate(SystemGlobals.PMdb.cnn, "CustomerID = " & .Item(CType(.Row, Integer), 0), True)
+          cl.ExecuteUpdate(Common.SystemGlobals.PMdb.cnn, "CustomerID = " & .Item(CType(.Row, Integer), 0), True)
           FillGrid()
         End If
       End If
@@ -446,7 +446,7 @@ Reorder:
       Next
 
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FormatNewRow")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmCustomerAdmin FormatNewRow")
     End Try
   End Sub
 
@@ -483,7 +483,7 @@ Reorder:
       Case "CustomerName", "CustomerCode"
         ' Code and name may not be blank or whitespace. Cancelling keeps the editor open.
         If grd.Editor.Text.Trim = "" Then
-          MessageBox.Show(SystemGlobals.myCaptions.ReadCaption("MSG_0100"), SystemGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+          MessageBox.Show(Common.SystemGlobals.myCaptions.ReadCaption("MSG_0100"), SystemGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
           e.Cancel = True
         End If
 
@@ -507,7 +507,7 @@ Reorder:
           Dim strSql As String = "SELECT DISTINCT CustomerGroup FROM PM_Customer WHERE (CustomerGroup IS NOT NULL) " & _
                                   " ORDER BY CustomerGroup"
 
-          Dim SQLC As New SqlCommand(strSql, SystemGlobals.PMdb.cnn)
+          Dim SQLC As New SqlCommand(strSql, Common.SystemGlobals.PMdb.cnn)
           Dim myReader As SqlDataReader = SQLC.ExecuteReader()
           Dim strCombo As String = ""
           While myReader.Read()
@@ -520,7 +520,7 @@ Reorder:
       End Select
 
     Catch ex As Exception
-      SystemGlobals.ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexCustomers_BeforeEdit")
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexCustomers_BeforeEdit")
     End Try
   End Sub
 End Class

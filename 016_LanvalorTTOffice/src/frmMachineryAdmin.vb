@@ -189,7 +189,7 @@ Partial Public Class frmMachineryAdmin
     End Sub
 
     Private Sub btnClose_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnClose.Click
-        SystemGlobals.Forms.Remove(Me)
+        Common.SystemGlobals.Forms.Remove(Me)
     End Sub
 
     Private Sub flexMachinerys_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles flexItems.AfterEdit

@@ -406,7 +406,7 @@ GetParents:
 		' Justification for the Close button.
 		'-------------------------------------------------------------------------
 
-		SystemGlobals.Forms.Remove(Me)
+		Common.SystemGlobals.Forms.Remove(Me)
 
 	End Sub
 
