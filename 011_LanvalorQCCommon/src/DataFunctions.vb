@@ -62,7 +62,7 @@ Public Module DataFunctions
                 For Each p As SqlParameter In cmd.Parameters
                     ' Clones are cached because a SqlParameter can belong to only one collection;
                     ' adding the command's own instances to another command would throw.
-                    parameters.Add(DirectCast(p.Clone, SqlParameter))
+                    parameters.Add(DirectCast(CType(p, ICloneable).Clone, SqlParameter))
                 Next
                 cmdParamCache(cmd.CommandText) = parameters
             Else
@@ -73,7 +73,7 @@ Public Module DataFunctions
                 For Each p As SqlParameter In source
                     ' Cloned again so each command gets its own instances and the cached list is
                     ' never attached to a collection.
-                    Dim p1 As SqlParameter = DirectCast(p.Clone, SqlParameter)
+                    Dim p1 As SqlParameter = DirectCast(CType(p, ICloneable).Clone, SqlParameter)
                     cmd.Parameters.Add(p1)
                 Next
 

@@ -1,4 +1,4 @@
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 
 Public Module LocalizationFunctions
 #Region "Localization Functions"
@@ -53,6 +53,7 @@ Public Module LocalizationFunctions
     ''' Drops the time part and returns the last whole second of that day, e.g. 5 Mar 14:10 gives 5
     ''' Mar 23:59:59 with no fraction.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function EndOfDate(ByVal pDate As Date) As Date
         EndOfDate = DateSerial(pDate.Year, pDate.Month, pDate.Day)
         EndOfDate = EndOfDate.AddHours(23)

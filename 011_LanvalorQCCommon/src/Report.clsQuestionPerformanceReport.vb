@@ -1,11 +1,11 @@
-Imports Lanvalor.QC.Reporting
-Imports Lanvalor.QC.Infrastructure
+Imports RentaRio.Lanvalor.QC.Reporting
+Imports RentaRio.Lanvalor.QC.Infrastructure
 Imports C1.C1Report
 Imports System.Data.SqlClient
 Imports DocumentFormat.OpenXml
 Imports Infragistics.UltraChart.Data
 Imports Infragistics.UltraChart.Shared.Styles
-Imports Lanvalor.QC.HelpersAndExtensions.LocalizationFunctions
+Imports Lanvalor.QC.Common.LocalizationFunctions
 
 ''' <summary>
 ''' Builds the question performance report: red, amber and green counts per ReportOn item, plus a

@@ -1,5 +1,5 @@
-Imports Lanvalor.QC.Reporting
-Imports Lanvalor.QC.Infrastructure
+Imports RentaRio.Lanvalor.QC.Reporting
+Imports RentaRio.Lanvalor.QC.Infrastructure
 Imports C1.C1Report
 Imports System.Data.SqlClient
 

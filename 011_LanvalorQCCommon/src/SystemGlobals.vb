@@ -46,6 +46,74 @@ Public Module SystemGlobals
         MultipleReportPerChild = 5
         MultipleReportPerTopLevel = 6
         AQCMultiSummary = 7     'ActiveQualityChain specific
+        ' Names the callers use for the formats above.
+        LabelCheck = Label
+        ShelfLifeCheck = ShelfLife
+        AQCMultiCheck = AQCMultiSummary
+        MultiCheck = MultipleReportPerChild
+        Multi = MultipleReportPerChild
+        MultiCheckList = MultipleReportPerChild
+        MultiCheck_Sample = MultipleReportPerChild
+        MultiCheck_SamplingCount = MultipleReportPerChild
+        MultiCheck_SamplingCount_Reject = MultipleReportPerChild
+        MultiCheckSummary = MultipleReportPerTopLevel
+        MultiCheckIncludeInSummary = MultipleReportPerTopLevel
+        Multi_Sample_MultiCheck = MultipleReportPerTopLevel
+        ' Formats no assessment type stores: they never match a stored format.
+        ApprovedSupplier = 100
+        Assessment = 101
+        Audio = 102
+        Barcode = 103
+        BatchCheck = 104
+        BatchIDCheck = 105
+        Boolean_Discrepancy = 106
+        CURCheck = 107
+        CollatedCheck = 108
+        Complaint = 109
+        EndMatch = 110
+        FitCheck = 111
+        FullAssessment = 112
+        Grid = 113
+        GrowerWaybillCheck = 114
+        HorizontalQuestionGrid = 115
+        HorizontalQuestionItemGrid = 116
+        MeasuredSeal = 117
+        MultiAudit = 118
+        MultiCheck2 = 119
+        MultiCheck3 = 120
+        MultiCheck4 = 121
+        MultiChoice = 122
+        MultiGuided = 123
+        MultiPlusCriticalChild = 124
+        MultiPlusMinMax = 125
+        MultiQuestion = 126
+        MultiScore = 127
+        MultiVariant = 128
+        Multi_MultiCheck = 129
+        Multiform = 130
+        OutOfSpec = 131
+        PlanningCheckList = 132
+        RSC = 133
+        Risks = 134
+        SAG = 135
+        ShortForm = 136
+        SimplifiedQuestionGrid = 137
+        SingleCheck = 138
+        SingleSelection_DropdownList = 139
+        SingleSelection_MenuTabs = 140
+        SpreadSheet = 141
+        SummaryCheck = 142
+        SummaryLabelCheckAssessment = 143
+        SummaryShelfLifeAssessment = 144
+        Supplemental = 145
+        Supplemental_Extension = 146
+        TableCheck = 147
+        Traditional = 148
+        Transparency_Soil = 149
+        UniversalWaybillCheck = 150
+        WEB = 151
+        WaterfallCheck = 152
+        WaybillCheck = 153
     End Enum
 
     Public Enum eCorrectiveActionSource
@@ -53,6 +121,7 @@ Public Module SystemGlobals
         AssessmentQuestion = 2
         CorrectiveAction = 3
         AdHoc = 4
+        Response = AssessmentQuestion
     End Enum
 
     Public Enum eAttachmentSource
@@ -61,6 +130,10 @@ Public Module SystemGlobals
         Guidance = 3
         SpecificationHeader = 4
         CompanyLogo = 5
+        eAssessment = AssessmentResponse
+        ResponseAttachment = AssessmentResponse
+        eCorrectiveAction = CorrectiveAction
+        GuardRailGuidance = Guidance
     End Enum
 
     Public Enum eQAFlag
@@ -68,6 +141,99 @@ Public Module SystemGlobals
         Green = 1
         Amber = 2
         Red = 3
+        ' Names the callers use for the flags above.
+        None = Unknown
+        Blank = Unknown
+        NA = Unknown
+        NoColour = Unknown
+        NotCompleted = Unknown
+        NotEntered = Unknown
+        _NoResponse = Unknown
+        ErrorType = Unknown
+        Pass = Green
+        Yellow = Amber
+        CAPRequired = Amber
+        UnacceptableMinor = Amber
+        Fail = Red
+        Failed = Red
+        Critical = Red
+        UnacceptableMajor = Red
+        Skilled_CriticalFinding = Red
+        ' Marks a check removed from a multi-check grid; never stored.
+        Deleted = -1
+    End Enum
+
+    ''' <summary>
+    ''' RecordStatus of a row; the spec download list also gives Download and Modified.
+    ''' </summary>
+    Public Enum eRecordStatus
+        Inserted = RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators.RecordStatus.Inserted
+        Updated = RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators.RecordStatus.Updated
+        Exported = RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators.RecordStatus.Exported
+        Void = RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators.RecordStatus.Void
+        Deleted = RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators.RecordStatus.Deleted
+        Download = Inserted
+        Modified = Updated
+        Disallowed = Void
+    End Enum
+
+    ''' <summary>
+    ''' Question data types (DataTypeID) as the check screens name them.
+    ''' </summary>
+    Public Enum eDataTypes
+        Alphanumeric = Enumerators.DataType.ShortText
+        TrueFalse = Enumerators.DataType.YesNo
+        [Date] = Enumerators.DataType.DateOnly
+        DateTime = Enumerators.DataType.DateTime
+        Time = Enumerators.DataType.TimeOnly
+        Numeric = Enumerators.DataType.NumericInteger
+        [Integer] = Enumerators.DataType.NumericInteger
+        [Decimal] = Enumerators.DataType.NumericDecimal
+        List = Enumerators.DataType.CustomLookup
+        Image = Enumerators.DataType.Image
+        Document = 100
+    End Enum
+
+    ''' <summary>
+    ''' Question data types as the QAS screens and the check screens name them.
+    ''' </summary>
+    Public Enum eDataType
+        Lookup = Enumerators.DataType.SystemLookup
+        CustomLookup = Enumerators.DataType.CustomLookup
+        QC_Combo = Enumerators.DataType.SystemLookup
+        QC_Combo_Conditional = Enumerators.DataType.CustomLookup
+        MultiChoice = Enumerators.DataType.CustomLookup
+        MultiChoiceList = Enumerators.DataType.CustomLookup
+    End Enum
+
+    ''' <summary>
+    ''' QuestionLevelID of a question.
+    ''' </summary>
+    Public Enum eQuestionLevel
+        parentQuestion = eAssessmentQuestionLevel.Parent_Question
+        subQuestion = eAssessmentQuestionLevel.Sub_Question
+    End Enum
+
+    ''' <summary>
+    ''' ScoreCalculationID of a sampled question.
+    ''' </summary>
+    Public Enum eScoreCalculationTypes
+        Value = 1
+        PercentageOfSample = 2
+    End Enum
+
+    ''' <summary>
+    ''' Supplier lookups (DataLookupID).
+    ''' </summary>
+    Public Enum eSupplierLookup
+        Supplier = clsDataLookup.eDataLookupID.Supplier
+    End Enum
+
+    ''' <summary>
+    ''' How offline specifications are kept (SYNC_OfflineSpec_DownloadList @SpecStorageMode).
+    ''' </summary>
+    Public Enum eSpecStorageMode
+        None = 0
     End Enum
 
 
@@ -919,7 +1085,7 @@ Public Module SystemGlobals
 
     End Function
 
-    Public Function CustomMessageBox(strText As String, strCaption As String, buttons As MessageBoxButtons, icon As MessageBoxIcon, Optional defButton As MessageBoxDefaultButton = MessageBoxDefaultButton.Button1, Optional formHeight As Integer = 0, Optional iAcceptDefaultAfterSeconds As Integer = 0) As DialogResult
+    Public Function CustomMessageBox(strText As String, Optional strCaption As String = Nothing, Optional buttons As MessageBoxButtons = MessageBoxButtons.OK, Optional icon As MessageBoxIcon = MessageBoxIcon.Information, Optional defButton As MessageBoxDefaultButton = MessageBoxDefaultButton.Button1, Optional formHeight As Integer = 0, Optional iAcceptDefaultAfterSeconds As Integer = 0) As DialogResult
 
         Try
 
@@ -937,7 +1103,7 @@ Public Module SystemGlobals
             Dim font As New Font("Verdana", CSng(QMSSettings("FontSize")))
             frmDynamicMessageBox.Font = font
 
-            frmDynamicMessageBox.Title = strCaption
+            frmDynamicMessageBox.Title = If(strCaption, ApplicationName)
             frmDynamicMessageBox.Message = CType(strMessage, String)
             frmDynamicMessageBox.ButtonDisplay = buttons
             frmDynamicMessageBox.IconDisplay = icon
@@ -1473,7 +1639,7 @@ Public Module SystemGlobals
                     ' Only these extensions are resized, and .jpg/.jpeg fall through to the
                     ' Jpeg default. Any other file returns False and no new file is written.
                     If {".jpg", ".jpeg", ".gif", ".bmp", ".png"}.Contains(fi.Extension.ToLower) Then
-                        Dim ImageFormat As System.Drawing.Imaging.ImageFormat = Drawing.Imaging.ImageFormat.Jpeg
+                        Dim ImageFormat As System.Drawing.Imaging.ImageFormat = System.Drawing.Imaging.ImageFormat.Jpeg
                         Select Case fi.Extension.ToLower
                             Case ".gif"
                                 ImageFormat = System.Drawing.Imaging.ImageFormat.Gif
@@ -1538,7 +1704,7 @@ Public Module SystemGlobals
         End Try
     End Function
 
-    Public Function NumberDecimalFormat(bytType As Byte) As String
+    Public Function NumberDecimalFormat(Optional bytType As Byte = 2) As String
         Dim strDecimalFormat As String
 
         Select Case bytType

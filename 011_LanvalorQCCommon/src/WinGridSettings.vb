@@ -1,6 +1,6 @@
 Imports System.Drawing.Printing
 
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports LanvalorStorage.Core
 Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinGrid.ExcelExport
@@ -10,13 +10,23 @@ Imports Infragistics.Win.UltraWinGrid.ExcelExport
 ''' export and print preview always act on that grid.
 ''' </summary>
 Public Module WinGridSettings
+
+    ''' <summary>
+    ''' Display mode of an assessment (clsResponse.GetAssessment_DisplayMode).
+    ''' </summary>
+    Public Enum eDisplayMode
+        Standard = 1
+        Waterfall = 2
+        Training = 3
+    End Enum
     'Sets a grid up, with scrollbars hidden, correct appearances etc
     Private CurrentGrid As UltraGrid
     ''' <summary>
     ''' Each call attaches the click, print-preview and filter-dialog handlers again, so call this
     ''' once per grid.
     ''' </summary>
-    Public Sub FormatWinGrid(ByVal grid As Infragistics.Win.UltraWinGrid.UltraGrid, ByVal blnAdminMode As Boolean, Optional blnDisableSorting As Boolean = False)
+    <System.Runtime.CompilerServices.Extension>
+    Public Sub FormatWinGrid(ByVal grid As Infragistics.Win.UltraWinGrid.UltraGrid, Optional ByVal blnAdminMode As Boolean = False, Optional blnDisableSorting As Boolean = False)
         With grid
             'Delete the useless 'Drag a column header here.' part (we are not going to use this function anyway)
             .DisplayLayout.GroupByBox.Hidden = True
@@ -213,6 +223,7 @@ Public Module WinGridSettings
     ''' table do not remain. Captions come from GetDBCaption for bound columns only, and each column
     ''' is auto-sized.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Sub FillGridFromTable(ByVal grid As UltraGrid, ByVal dt As DataTable)
         Try
 

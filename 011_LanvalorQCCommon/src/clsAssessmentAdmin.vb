@@ -324,7 +324,7 @@ Public Class clsAssessmentAdmin
     ''' <summary>Get the version number of the new version being created</summary>
     ''' <returns>string</returns>
     ''' <remarks></remarks>
-    Public Function GetNewVersionNo(ByVal intOriginalAssessmentID As Integer, ByVal blnTempSpec As Boolean) As String
+    Public Function GetNewVersionNo(ByVal intOriginalAssessmentID As Integer, Optional ByVal blnTempSpec As Boolean = False) As String
         ' Callers must handle Nothing. It comes back for a non-numeric version without a dot and
         ' for any error.
         Dim strNewVersionNo As String = Nothing

@@ -82,6 +82,18 @@ Public Class clsCache(Of T)
         End Set
     End Property
 
+    ''' <summary>
+    ''' The same entry as Value, by its other name.
+    ''' </summary>
+    Public Property Item(ByVal key As String) As T
+        Get
+            Return Value(key)
+        End Get
+        Set(ByVal value As T)
+            Me.Value(key) = value
+        End Set
+    End Property
+
     Public ReadOnly Property Values() As IEnumerable(Of T)
         Get
             ' Select is deferred, so the cast runs during enumeration and can throw there.

@@ -273,6 +273,62 @@ Public Class clsConfig
 		DisplayPOItemNumberOnFindScreen = 182
 
 		LockHeadersPopulatedFromFindScreen = 183
+
+		AdaptiveGrid_Notes = 184
+
+		AllowFutureReceiptDate = 185
+
+		ComboImageSupplierProfile = 186
+
+		EnableQtyAccepted = 187
+
+		IsCommenting = 188
+
+		PrevMaskScore = 189
+
+		QuantityImprovementNo = 190
+
+		RepeatRate = 191
+
+		SYSTEM_12_EnableResponseAlerting = 192
+
+		ScoringApproach = 193
+
+		SupplierList = 194
+
+		cfgAssessmentHistoryDateRange = 195
+
+		clsResponse_Association_Options = 196
+
+		ufsParamGuidanceDefaultExpand = 197
+
+		ufsParamRoundQuestionResponse = 198
+
+		ufsShowTakeNotes = 199
+
+		ufs_System_MakeSuggestions = 200
+
+		' Names the callers use for the options above.
+		StartupAction = MobileStartupAction
+		HideScores = HideQAScore
+		UserCanSetScoreFlag = UserOverrideRAG
+		QuantityStandards = UseQuantityStandard
+		cfgMultiSampleSets = EnableSampleSets
+		cfgScoreDecimals = DecimalPlaces
+		NumMultiChecks = MultiCheckDefault
+		BreakerReceivingTolerance = MobileReceivedTolerance
+		BreakerRejectTolerance = MobileRejectedTolerance
+		DiagnosticsMinDiskSpace = DiskSpaceAlert
+		DiagnosticsEmailAddress = EmailAddressOfItHelpdesk
+		AQC_31_AutocalculateQtyAccepted = AutoCalculateQuantityAcceptedForAssessmentTypes
+		BatchCheckAssessmentType = BatchCheckAssessmentTypeId
+	End Enum
+
+	' scoring approaches of the ScoringApproach option
+	Public Enum eRatingOption
+		CalculatedBlank = 0
+		SelectBlank = 1
+		SelectScore = 2
 	End Enum
 
 	' hard-coded list of data types against configuration Option Ids
@@ -475,6 +531,23 @@ Public Class clsConfig
 		_181 = OptionDataType.IsBoolean
 		_182 = OptionDataType.IsBoolean
 		_183 = OptionDataType.IsBoolean
+		_184 = OptionDataType.IsBoolean
+		_185 = OptionDataType.IsBoolean
+		_186 = OptionDataType.IsInteger
+		_187 = OptionDataType.IsInteger
+		_188 = OptionDataType.IsInteger
+		_189 = OptionDataType.IsInteger
+		_190 = OptionDataType.IsInteger
+		_191 = OptionDataType.IsInteger
+		_192 = OptionDataType.IsInteger
+		_193 = OptionDataType.IsInteger
+		_194 = OptionDataType.IsInteger
+		_195 = OptionDataType.IsInteger
+		_196 = OptionDataType.IsInteger
+		_197 = OptionDataType.IsInteger
+		_198 = OptionDataType.IsInteger
+		_199 = OptionDataType.IsBoolean
+		_200 = OptionDataType.IsInteger
 	End Enum
 	
 	

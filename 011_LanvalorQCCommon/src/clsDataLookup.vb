@@ -48,6 +48,7 @@ Public Class clsDataLookup
         Assessment = 1
         AssessmentQuestion = 2
         AssessmentQuestionConstraint = 3
+        Instrument = 4
     End Enum
 
     Private UserID As Integer
@@ -247,6 +248,7 @@ Public Class clsDataLookup
     Public Enum AssessmentTypeStartAction
         ShowHeader
         ShowFindScreen
+        LaunchHeaderSearch = ShowFindScreen
     End Enum
 
     ''' <summary>

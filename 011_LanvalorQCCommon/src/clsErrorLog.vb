@@ -1,7 +1,7 @@
 Imports System.Diagnostics
 Imports System.IO
 Imports System.Windows.Forms
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 
 
 ''' <summary>
@@ -121,7 +121,7 @@ Public Class clsErrorLog
     ''' The depth limit allows at most six entries for one call: the outer exception plus five
     ''' nested ones.
     ''' </summary>
-    Public Sub WriteToErrLog(ByVal err As Exception, ByVal sSource As String, ByVal iSeverity As eErrorLevel, Optional ByVal sMessage As String = "", Optional ByVal blnSuppressMsg As Boolean = False, Optional ByVal innerDepth As Integer = 0)
+    Public Sub WriteToErrLog(ByVal err As Exception, ByVal sSource As String, Optional ByVal ErrorLevel As eErrorLevel = eErrorLevel.Medium, Optional ByVal sMessage As String = "", Optional ByVal blnSuppressMsg As Boolean = False, Optional ByVal innerDepth As Integer = 0)
 
         Try
 
@@ -129,7 +129,7 @@ Public Class clsErrorLog
             ' already closed its file before the next one appends, so two writers never hold
             ' the same file.
             If (Not (err) Is Nothing AndAlso Not (err.InnerException) Is Nothing) And innerDepth < 5 Then
-                WriteToErrLog(err.InnerException, sSource, iSeverity, sMessage, blnSuppressMsg, innerDepth + 1)
+                WriteToErrLog(err.InnerException, sSource, ErrorLevel, sMessage, blnSuppressMsg, innerDepth + 1)
             End If
             Dim fs As StreamWriter = Nothing
             If (Me.CanLogToFile) Then
@@ -154,7 +154,7 @@ Public Class clsErrorLog
                 Dim strSev As String = My.Resources.EL_Unknown
                 ' Only Medium and High warn the user. Low, and any other value, stay silent;
                 ' any other value is labelled EL_Unknown.
-                Select Case iSeverity
+                Select Case ErrorLevel
                     Case eErrorLevel.Low
                         strSev = My.Resources.EL_Low
                     Case eErrorLevel.Medium

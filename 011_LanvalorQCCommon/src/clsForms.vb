@@ -390,7 +390,7 @@ Public Class clsForms
     ''' Finds the form by reference. The loop exits right after List.Remove, so the shifted indexes
     ''' are never read.
     ''' </summary>
-    Public Sub Remove(ByVal frm As Form, ByVal blnCloseForm As Boolean)
+    Public Sub Remove(ByVal frm As Form, Optional ByVal blnCloseForm As Boolean = False)
         'This should close AND remove the form instance from
         'the objForms collection
 

@@ -274,7 +274,7 @@ Public Class clsGenericPOSummaryReport
             If imageSize <> 0 Then
                 ' One image takes 20 rows by default. With a size set, it takes size / 20 rounded
                 ' up, e.g. 300 gives 15 rows and 310 gives 16.
-                verticalCells = Math.Ceiling(imageSize / 20)
+                verticalCells = System.Math.Ceiling(imageSize / 20)
             End If
 
             For Each row As DataRow In dt.Rows

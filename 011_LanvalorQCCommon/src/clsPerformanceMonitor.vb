@@ -13,6 +13,7 @@ Public Class clsPerformanceMonitor
         CSV = 1
         EventLog = 2
         Database = 3
+        txtFile = CSV
     End Enum
 
     Private LogTo As eLogTo

@@ -26,6 +26,7 @@ Public Class clsProductProfileReport
 		StockCodeArea = 3
 		StockCodeGroup = 4
 		StockCodeSubGroup = 5
+		ReworkReject = StockCode
 	End Enum
 
 	Public ReportOn As eReportOn

@@ -209,6 +209,22 @@ Partial Public Class clsQCTrendReport
         End If
     End Function
 
+    ''' <summary>
+    ''' Draws each Threshold value of GraphThresholdTable as a dashed line across the plot area.
+    ''' </summary>
+    Private Sub UltraChart_FillSceneGraph(sender As Object, e As Infragistics.UltraChart.Shared.Events.FillSceneGraphEventArgs)
+        Dim thresholds As DataTable = GraphThresholdTable
+        If thresholds Is Nothing OrElse Not thresholds.Columns.Contains("Threshold") Then Exit Sub
+        Using pen As New Pen(Color.Red, 2)
+            pen.DashStyle = System.Drawing.Drawing2D.DashStyle.Dash
+            For Each dr As DataRow In thresholds.Rows
+                If IsNull(dr("Threshold")) Then Continue For
+                Dim y As Single = e.MapY(CDbl(dr("Threshold")))
+                e.Graphics.DrawLine(pen, e.PlotArea.Left, y, e.PlotArea.Right, y)
+            Next
+        End Using
+    End Sub
+
     Protected Sub ChartSetYAxisRange(chart As UltraChart, dt As DataTable)
         If dt IsNot Nothing Then
             ' Every numeric column widens the range, including the first column if it is numeric.

@@ -1,4 +1,13 @@
 Public Class clsRegistry
+    ''' <summary>
+    ''' Sync_ClientType: 1 syncs through the service, 2 through files, and a client machine
+    ''' syncs with a local server only.
+    ''' </summary>
+    Public Enum eClientType
+        Service = 1
+        File = 2
+        Client = 3
+    End Enum
     Private RegDir As String
     Sub New()
         ' A RegKey of Nothing or an empty string compares equal to Nothing, so both keep

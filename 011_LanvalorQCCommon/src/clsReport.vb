@@ -1,4 +1,4 @@
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports C1.C1Report
 Imports System.Xml
 Imports System.Drawing.Printing

@@ -192,6 +192,11 @@ Partial Public Class clsResponse
     Public Enum eResponseStatus
         NewResponse
         Complete
+        ' Names the callers use for the statuses above.
+        Active = NewResponse
+        Incomplete = NewResponse
+        Approved = Complete
+        Published = Complete
     End Enum
 
     ''' <summary>

@@ -85,7 +85,7 @@ Partial Public Class clsResponse
     ''' Saves each header row through SAVE_ResponseHeader, then the multi-select rows. Returns False
     ''' on an error or a non-positive ID.
     ''' </summary>
-    Public Function SaveResponseHeader(ByVal headers As DataTable, ByVal multiples As DataTable) As Boolean
+    Public Function SaveResponseHeader(ByVal headers As DataTable, Optional ByVal multiples As DataTable = Nothing) As Boolean
         Dim returnVal As Boolean = False
 
         Try

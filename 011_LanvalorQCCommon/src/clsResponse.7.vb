@@ -44,7 +44,7 @@ Partial Public Class clsResponse
 
     End Function
 
-    Public Function SaveResponseAction(relatedQaActionId As Integer, comments As String, qaFlagId As Integer, reasonId As Integer) As Boolean
+    Public Function SaveResponseAction(relatedQaActionId As Integer, comments As String, Optional qaFlagId As Integer = 0, Optional reasonId As Integer = 0) As Boolean
         Dim blnResult As Boolean = False
 
         Try

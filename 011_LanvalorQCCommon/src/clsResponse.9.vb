@@ -1,4 +1,4 @@
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports System.Data.SqlClient
 Imports RentaRio.Lanvalor.QC.Infrastructure
 

@@ -304,7 +304,7 @@ Partial Public Class clsResponse
         Return response
     End Function
 
-    Public Function SaveTempResponseHeader(responseHeaders As DataTable, includeTargetLookupsOnly As Boolean) As Boolean
+    Public Function SaveTempResponseHeader(responseHeaders As DataTable, Optional includeTargetLookupsOnly As Boolean = False) As Boolean
         Dim response As Boolean = False
 
         Try

@@ -349,8 +349,8 @@ Public Class clsResponseReport
         Dim days As New List(Of Integer)
         Dim dayNumber As Integer
 
-        For Each dr In tempDataTable.Rows
-            dayNumber = ConvInteger(dr("SampleNo"), 0)
+        For Each dayRow As DataRow In tempDataTable.Rows
+            dayNumber = ConvInteger(dayRow("SampleNo"), 0)
             If Not days.Contains(dayNumber) Then
                 days.Add(dayNumber)
             End If

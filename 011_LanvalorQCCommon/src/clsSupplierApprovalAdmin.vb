@@ -1,4 +1,4 @@
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 
 ''' <summary>
 ''' Links suppliers, growers and customers to sites, and stock codes to products, through stored

@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports System.IO
-Imports Lanvalor.QC.Infrastructure
+Imports RentaRio.Lanvalor.QC.Infrastructure
 Imports Infragistics.Win.UltraWinChart
 Imports Infragistics.UltraChart.Shared.Styles
 Imports C1.C1Report

@@ -1,6 +1,6 @@
 Imports C1.C1Report
 Imports System.Data.SqlClient
-Imports Lanvalor.QC.Infrastructure
+Imports RentaRio.Lanvalor.QC.Infrastructure
 Imports Infragistics.Win
 Imports Infragistics.UltraChart.Shared.Styles
 Imports System.IO

@@ -5,7 +5,7 @@ Imports Infragistics.Win.UltraWinChart
 Imports Infragistics.UltraChart.Resources.Appearance
 Imports Infragistics.UltraChart.Shared.Styles
 Imports Infragistics.Win
-Imports Lanvalor.QC.Infrastructure
+Imports RentaRio.Lanvalor.QC.Infrastructure
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 
 Public Class clsSupplierProfileReport

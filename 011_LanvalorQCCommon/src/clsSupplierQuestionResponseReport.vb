@@ -1,5 +1,5 @@
 Imports C1.C1Report.CustomFields
-Imports Lanvalor.QC.Infrastructure
+Imports RentaRio.Lanvalor.QC.Infrastructure
 
 
 Public Class clsSupplierQuestionResponseReport

@@ -103,7 +103,7 @@ Public Class clsSyncLog
     ''' Inner exceptions are logged first, innermost first, down to five levels. That gives at most
     ''' six rows per call.
     ''' </summary>
-    Public Sub SaveErrorLogEntry(err As Exception, sSource As String, iSeverity As eErrorLevel, Optional sMessage As String = "", Optional blnSuppressMsg As Boolean = False, Optional innerDepth As Integer = 0)
+    Public Sub SaveErrorLogEntry(err As Exception, sSource As String, Optional iSeverity As eErrorLevel = eErrorLevel.Medium, Optional sMessage As String = "", Optional blnSuppressMsg As Boolean = False, Optional innerDepth As Integer = 0)
         Try
             If err.InnerException IsNot Nothing And innerDepth < 5 Then
                 SaveErrorLogEntry(err.InnerException, sSource, iSeverity, sMessage, blnSuppressMsg, innerDepth + 1)

@@ -1,6 +1,6 @@
 Imports System.Data
 Imports System.Data.SqlClient
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 
 Public Class clsTTAdmin
 

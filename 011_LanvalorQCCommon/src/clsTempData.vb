@@ -1,4 +1,4 @@
-Imports Lanvalor.QC.Infrastructure
+Imports RentaRio.Lanvalor.QC.Infrastructure
 Imports System.Data.SqlClient
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 

@@ -702,7 +702,9 @@ Public Class clsUser
 
 
     Public Function GetUserLevel(pUserID As Integer, Optional ByRef userLevelDescription As String = "") As Integer
-
+        Dim level As KeyValuePair(Of Integer, String) = GetUserLevelPair(pUserID)
+        userLevelDescription = level.Value
+        Return level.Key
     End Function
 
     ''' <summary>

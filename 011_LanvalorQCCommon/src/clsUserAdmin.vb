@@ -1,6 +1,26 @@
 Public Class clsUserAdmin
 
   ''' <summary>
+  ''' User levels (UserLevel), as the comment on clsUser.UserLevel lists them.
+  ''' </summary>
+  Public Enum eUserLevel
+    Administrator = 1
+    Manager = 2
+    User = 3
+  End Enum
+
+  ''' <summary>
+  ''' Permission types of the rows in the user's permission table (PermissionType).
+  ''' </summary>
+  Public Enum ePermissionType
+    MENU_ACCESS = RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators.UserPermissionType.MenuPermissions
+    MENU_ADD = 1
+    MENU_EDIT = 2
+    MENU_DELETE = 3
+    SYSTEM_OPTION_ACCESS = 4
+  End Enum
+
+  ''' <summary>
   ''' Stored passwords are replaced by this value on load. On save it means "keep the stored
   ''' password": SaveUsersBase does not hash it and ValidatePassword accepts it without checks.
   ''' </summary>

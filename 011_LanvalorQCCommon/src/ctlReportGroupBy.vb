@@ -1,4 +1,4 @@
-Imports Lanvalor.QC.Reporting
+Imports RentaRio.Lanvalor.QC.Reporting
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports RentaRio.Lanvalor.QC.Infrastructure
 Imports System.Windows.Forms

@@ -27,5 +27,10 @@ Public Enum eReportFilterID
     Barcode = 21
     DepotDate = 22
     Delivery = 23
+    AssessmentType = 24
+    ' Names the callers use for the filters above.
+    Product = StockCode
+    eSupplier = Supplier
+    SupplierCode = Supplier
 
 End Enum

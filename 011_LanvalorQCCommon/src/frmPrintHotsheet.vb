@@ -1,8 +1,8 @@
 #Region " Namespaces "
 Imports Microsoft.VisualBasic
 Imports System
-Imports Lanvalor.QC.Infrastructure
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.Infrastructure
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 #End Region
 Public Class frmPrintHotsheet
 

@@ -1,4 +1,4 @@
-Imports Lanvalor.QC.HelpersAndExtensions
+Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 
 Public Class frmViewHotsheet
     ''' <summary>

@@ -5,6 +5,7 @@ Public Module modExtensions
     ''' offset is at most dayRequiredInFirstWeek. Example with 1 and 3: a year starting Friday has
     ''' offset 4 &gt; 3, so 1 January falls in week 0 and is handed to the previous year.
     ''' </summary>
+    <System.Runtime.CompilerServices.Extension>
     Public Function GetWeekAndYearByParameters(ByVal sourceDateTime As Date, ByVal firstDayOfWeek As Integer, ByVal dayRequiredInFirstWeek As Integer) As WeekAndYear
 
         Dim doy As Integer = sourceDateTime.DayOfYear

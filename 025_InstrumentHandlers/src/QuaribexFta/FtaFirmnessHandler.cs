@@ -274,7 +274,8 @@ namespace InstrumentHandlers.QuaribexFta
                 if (!_ftaWcfServiceProcess.HasExited)
                 {
                     _ftaWcfServiceProcess.CloseMainWindow();
-                    _ftaWcfServiceProcess.Kill();
+                    // CloseMainWindow may already have ended it, and Kill of an ended process throws.
+                    try { _ftaWcfServiceProcess.Kill(); } catch (Exception) when (_ftaWcfServiceProcess.HasExited) { }
                     _ftaWcfServiceProcess.Close();
                     _ftaWcfServiceProcess.Dispose();
                     _ftaWcfServiceProcess = null;
