@@ -9,6 +9,9 @@ Public Interface ISyncClient
 	Property DatabaseConnection As SqlConnection
 	Property Progress As Single
 	Property UserId As Integer
+	Property SubscriptionCount As Integer
+	''' <summary>Light or full; Nothing lets the client decide from the schedule.</summary>
+	Property SyncMode As LanvalorWcfService.eSyncMode?
 
 	Function GetRemoteVersion() As String
 	Function PingServer(Optional serviceUrl As String = "") As Boolean

@@ -12,6 +12,10 @@ Friend Class MobileCommandProcessor
     ''' Base64 CSP blob read by ImportCspBlob in VerifyHash. Replacing it changes which signatures
     ''' VerifyCommand accepts.
     ''' </summary>
+    Friend Sub New(Optional signingPublicKey As String = "")
+        ' A configured key (Sync_CommandPublicKey) names the signer this device trusts.
+        If Not String.IsNullOrEmpty(signingPublicKey) Then clientPublicKey = signingPublicKey
+    End Sub
     Private clientPublicKey As String = "BgIAAAAiAABEU1MxAAQAAIvdsFWmQtXSg4phuWU9i7bThwzTlgAlHqlXl0l3P4AcztFqIWM/DTFRt1ZdmKLdoyZMIuxGmd0sCp1PoNnJB6AgCLk4R01gGBa0BSi+g89OF2XIkYKPe1pMjO3DoXQF7wjFQuG3tAAiIYVsdXbWuFBP4Sa7BEP7k3dTaKV7j+PMX5by69bt+CCjk4Zh9bpkb6BQ0uxj7qFSwGrbZZL6Q7AqVmFII+4HV4nbreAatdJZLaaG953LjhN+xxwBrVN1mRddN3iI3UCO0a2/fWedixoF4jcuUjCCGsn4dd65YzTMm7bnJCx+iIvOTLNYYsY8IglkxC+4FvVsqdZ5M2TvhN+dqKIheifnzvrS4cDPuxBuEZEkKjeSclxpyz150xVt63xMmQ1JEkSmdeZmj0g7D+wpq7/ek1c7VJ6JqdyO3t1n4XpnDijtGJhnTRuvmKiscVMnXrLRGWwhh5liGOybxx6PqS/UTN6us89fj+4cSaQlDPXS6x4F8wnIb0D5u+B1bf3CdP30ago5fwKOVqyeOWt/4ArBdQAAAB0trIU6xMgVhxWYXvrkYe+k5lvJ"
     ''' <summary>
     ''' The digest algorithm here must match the "SHA1" set on the deformatter in VerifyHash. Change

@@ -11,7 +11,7 @@ Public Class SyncLinkData
     Public Property SyncUserId As Integer
     Public Property SyncServiceGuid As Guid
     Public Property Base64PublicKey As String
-    Public Property Encryptor As Security.Cryptography.ICryptoTransform
+    Public Property Encryptor As System.Security.Cryptography.ICryptoTransform
     Public Property ServerDelta As TimeSpan
     Public GetToken As New Func(Of String)(Function() "")
 

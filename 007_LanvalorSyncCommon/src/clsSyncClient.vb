@@ -107,12 +107,21 @@ Public Class clsSyncClient
         End Set
     End Property
 
-    Public Property SubscriptionCount As Integer
+    Public Property SubscriptionCount As Integer Implements ISyncClient.SubscriptionCount
         Get
             Return _syncClient.SubscriptionCount
         End Get
         Set(value As Integer)
             _syncClient.SubscriptionCount = value
+        End Set
+    End Property
+
+    Public Property SyncMode As LanvalorWcfService.eSyncMode? Implements ISyncClient.SyncMode
+        Get
+            Return _syncClient.SyncMode
+        End Get
+        Set(value As LanvalorWcfService.eSyncMode?)
+            _syncClient.SyncMode = value
         End Set
     End Property
 

@@ -13,6 +13,7 @@ Module AppGlobals
 
         MyApp = My.Application.Info.Description
         myConfig = New Common.clsConfig
+        blnInitialised = True
 
     End Sub
 

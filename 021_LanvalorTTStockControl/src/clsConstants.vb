@@ -1,6 +1,9 @@
 Public Enum eBarcodeEngine
     Standard = 1
     Homegrown = 2
+    AppliedPrecision = 3
+    ' 019 scans with Regular, which reads barcodes as Standard does.
+    Regular = Standard
 End Enum
 
 Public Enum eBarcodeType
@@ -10,6 +13,22 @@ Public Enum eBarcodeType
     Production = 3
     CustomerReturn = 4
     Consignment = 5
+    PalletOrFieldCode = 6
+    BatchFieldOrConsignment = 7
+    StockFieldCode = 8
+    StockBatch = 9
+    GoodsIntakeEntry = 10
+    ProcessOutputEntry = 11
+    SalesReturn = 12
+
+    ' Names the other modules use for the same lookups: a scanned product or arrival QA label is
+    ' a stock batch barcode, a job or waste output is a production output, and REF is a customer
+    ' return.
+    Product = StockBatch
+    ArrivalQA = StockBatch
+    LOGIZTIKO_JOB = ProcessOutputEntry
+    TextOnly = ProcessOutputEntry
+    REF = SalesReturn
 End Enum
 
 ''' <summary>
@@ -46,6 +65,24 @@ Public Enum eMovementSource
     
     ToProductionJob = 111
 
+    ' Names that clsStockItem.AddMovement and the other modules use for the sources above: each
+    ' reads the record its source names (intake, job input/output, dispatch item, QA action,
+    ' sales return).
+    GoodIntake = GoodsIntake
+    JobInput = ToProduction
+    JobOutput = FromProduction
+    Production = FromProduction
+    PR = FromProduction
+    JobOutputRetrieval = Dispatched
+    DispatchItem = Dispatched
+    StockQAApplication = Rejects
+    ArrivalQA = Rejects
+    QAAction = Rejects
+    QA_Failure = Rejects
+    RejectWeights = Rejects
+    SalesReturnItem = ReturnCustomer
+    CustomerReturn = ReturnCustomer
+
 End Enum
 
 ''' <summary>
@@ -59,8 +96,46 @@ Public Enum eStockBatchSource
     CustomerReturn = 4
     SplitPallet = 5
     CombinedPallet = 6
+    BATCH_CONVERTED = 7
+    ScanIn = 8
+    VehicleStock = 9
 End Enum
 
 Public Enum eQAType As Integer
     ArrivalQA = 1
+End Enum
+
+''' <summary>
+''' APP_StockType IDs: 1 raw, 2 inspected and 3 final produce (the batch's primary item), 10 pack
+''' and 11 pallet.
+''' </summary>
+Public Enum eStockType
+    stType1_Item = 1
+    stType1A_Variety = 2
+    stType2_Item = 3
+    stTypePack = 10
+    stTypePallet = 11
+
+    SecondaryPack = stTypePack
+    Pallets = stTypePallet
+End Enum
+
+''' <summary>
+''' APP_QAStatus IDs, kept in PM_StockBatch.QAStatus.
+''' </summary>
+Public Enum eQAStatus
+    Quarantine = 1
+    QuarantineOnHold = 2
+    Checked = 3
+End Enum
+
+''' <summary>
+''' A stock code's default QA status (VW_StockCode.QAStatusID, an APP_QAStatus ID).
+''' </summary>
+Public Enum eStockStatus
+    statAutoAccept = 4
+End Enum
+
+Public Enum eRecordStatus
+    Deleted = 201
 End Enum

@@ -20,6 +20,17 @@ Public Class clsStockItem
 	Public LastMovement As Date
 	Public DefaultWeight As Single
 
+    ''' <summary>
+    ''' StockTypeID values as production reads them: produce up to MixedBox, packs and pallets
+    ''' counted in units.
+    ''' </summary>
+    Public Enum eStockType
+        KgOnly = 1
+        MixedBox = 3
+        Units = 10
+        MixedPallet = 11
+    End Enum
+
 	'Saved Item
 	Public Sub New(ByVal pStockItemID As Integer)
 		'Saved Item, Lookup the Item

@@ -175,12 +175,12 @@ Public Class frmAdjustStockMulti
                 aRow.Item(0) = SystemGlobals.myCaptions.ReadDBCaption("Select")
                 ' Columns are named by caption, and the click handlers and BeforeEdit look up
                 ' "Select" and "Barcode" by name, so those captions have to return the same text.
-                .Cols(0).Name = SystemGlobals.myCaptions.ReadDBCaption("Select")
+                .Cols(0).Name = "Select"
                 .Cols(0).DataType = GetType(System.Boolean)
 
                 For iCol = 0 To sDataRdr.FieldCount - 1
                     aRow.Item(iCol + 1) = SystemGlobals.myCaptions.ReadDBCaption(sDataRdr.GetName(iCol))
-                    .Cols(iCol + 1).Name = SystemGlobals.myCaptions.ReadDBCaption(sDataRdr.GetName(iCol))
+                    .Cols(iCol + 1).Name = sDataRdr.GetName(iCol)
                     Select Case sDataRdr.GetName(iCol)
                         Case "Barcode"
                             iBarcodeCol = iCol

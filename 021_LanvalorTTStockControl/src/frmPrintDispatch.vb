@@ -66,6 +66,8 @@ Public Class frmPrintDispatch
 
         Catch
 
+        Finally
+            SystemFunctions.Hourglass(False)
         End Try
 
     End Sub

@@ -74,6 +74,8 @@ Public Class frmStockMovementReport
             ' Fill the location combo
             FillComboSQL(cboLocation, "SELECT LocationID, LocationName FROM VW_Location WHERE (StockLocation = 1)", True, 0)
         Catch
+        Finally
+            Hourglass(False)
         End Try
 
     End Sub

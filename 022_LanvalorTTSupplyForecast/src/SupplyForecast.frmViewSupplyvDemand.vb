@@ -323,11 +323,9 @@ Public Class frmViewSupplyvDemand
 
                             If r.Item(1) = dtr.Item("SupplierID") Then
 
-                                If Year(dtr.Item("DateRequired")) = intYearStart Then
-                                    intCol = CInt(dtr.Item("WeekRequired") - intWeekStart)
-                                Else
-                                    intCol = CInt(dtr.Item("WeekRequired") + (52 - intWeekStart))
-                                End If
+                                ' The week's offset from the first week, counted by date so that a range
+                                ' running into next year after a 53-week year finds its column.
+                                intCol = DateDiff(DateInterval.Day, datWeekStart, GetWeekStartDate(dtr.Item("DateRequired"))) \ 7
 
                                 ' Turns the week offset into that week's demand column.
                                 intCol = (intCol * 3) + 3
@@ -372,11 +370,9 @@ Public Class frmViewSupplyvDemand
 
                             If r.Item(1) = dtr.Item("SupplierID") Then
 
-                                If Year(dtr.Item("AssessmentDate")) = intYearStart Then
-                                    intCol = CInt(dtr.Item("AssessmentWeek") - intWeekStart)
-                                Else
-                                    intCol = CInt(dtr.Item("AssessmentWeek") + (52 - intWeekStart))
-                                End If
+                                ' The week's offset from the first week, counted by date so that a range
+                                ' running into next year after a 53-week year finds its column.
+                                intCol = DateDiff(DateInterval.Day, datWeekStart, GetWeekStartDate(dtr.Item("AssessmentDate"))) \ 7
 
                                 intCol = (intCol * 3) + 3 + 1
 

@@ -329,14 +329,14 @@ Public Class frmSupplyGrowthCurve
                         ' the minimum down to 0.
                         If serie1.Y(i) > 0 Then
                             If iMinHarvestTime = 0 Then
-                                iMinHarvestTime = serie1.Y(i)
-                            ElseIf serie1.Y(i) < iMinHarvestTime Then
-                                iMinHarvestTime = serie1.Y(i)
+                                iMinHarvestTime = serie1.Y1(i)
+                            ElseIf serie1.Y1(i) < iMinHarvestTime Then
+                                iMinHarvestTime = serie1.Y1(i)
                             End If
                         End If
-                        ' The axis upper bound comes from CropDuration, while the lower bound
-                        ' comes from the end duration.
-                        If serie1.Y1(i) > iMaxHarvestTime Then iMaxHarvestTime = serie1.Y1(i)
+                        ' The axis lower bound comes from CropDuration (the harvest start) and the
+                        ' upper bound from the end duration, so each candle fits between them.
+                        If serie1.Y(i) > iMaxHarvestTime Then iMaxHarvestTime = serie1.Y(i)
                         ' Y and Y2 take the end duration, and Y1 and Y3 take the start duration,
                         ' so each week's candle covers the range between the two.
                         serie1.Y2(i) = serie1.Y(i)
