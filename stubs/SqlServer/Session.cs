@@ -146,6 +146,7 @@ namespace SqlServerStandIn
             {
                 SendError(e);
                 _tds.Done(_inProc ? (byte)0xFE : (byte)0xFD, TdsConnection.DoneError, 0);
+                _fmtOnly = false; // the error ended the batch before its SET FMTONLY OFF
             }
             _inProc = false;
             _tds.Flush(true);

@@ -17,7 +17,8 @@ namespace RentaRio
         public Color BorderColor
         {
             get { return FlatAppearance.BorderColor; }
-            set { FlatAppearance.BorderColor = value; }
+            // WinForms refuses a transparent border colour; the designers set one for "no border".
+            set { if (value.A < 255) FlatAppearance.BorderSize = 0; else FlatAppearance.BorderColor = value; }
         }
     }
 }
