@@ -206,6 +206,8 @@ Public Module SystemFunctions
     ''' The Monday that starts week intWeek of intYear.
     ''' </summary>
     Public Function GetWeekStart(ByVal intWeek As Integer, ByVal intYear As Integer) As Date
+        ' A week the year doesn't have (week 53 of a 52-week year) has no start: callers hide its column.
+        If intWeek < 1 OrElse intWeek > GetWeekNo(New Date(intYear, 12, 28)) Then Return Nothing
         Dim datJan4 As New Date(intYear, 1, 4)
         Return datJan4.AddDays(1 - ISODayOfWeek(datJan4)).AddDays((intWeek - 1) * 7)
     End Function

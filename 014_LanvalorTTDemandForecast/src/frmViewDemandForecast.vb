@@ -174,7 +174,7 @@ Public Class frmViewDemandForecast
 
             If radCustomer.Checked Then
                 ' Customers
-                sSQL = "QRY_DemandForecastByCustomer " & SQLDate(dtmStart, False) & ", " & SQLDate(dtmEnd, False)
+                sSQL = "QRY_DemandForecastByCustomer " & SQLDate(dtmStart, False) & ", " & SQLDate(dtmEnd, True)
                 sStockLine = "CustomerID" & vbTab & myCaptions.ReadDBCaption("CustomerName") & vbTab & _
                     "StockCodeID" & vbTab & myCaptions.ReadDBCaption("StockCode")
 
@@ -189,7 +189,7 @@ Public Class frmViewDemandForecast
 
             ElseIf radStockCode.Checked Then
                 ' Stockcodes
-                sSQL = "QRY_DemandForecastByStockCode " & SQLDate(dtmStart, False) & ", " & SQLDate(dtmEnd, False)
+                sSQL = "QRY_DemandForecastByStockCode " & SQLDate(dtmStart, False) & ", " & SQLDate(dtmEnd, True)
                 sStockLine = "StockCodeID" & vbTab & _
                     myCaptions.ReadDBCaption("StockCode") & vbTab & _
                     "CustomerID" & vbTab & _
@@ -203,7 +203,7 @@ Public Class frmViewDemandForecast
 
             ElseIf radStockGroup.Checked Then
                 ' Stockcode Groups
-                sSQL = "QRY_DemandForecastByStockGroup " & SQLDate(dtmStart, False) & ", " & SQLDate(dtmEnd, False)
+                sSQL = "QRY_DemandForecastByStockGroup " & SQLDate(dtmStart, False) & ", " & SQLDate(dtmEnd, True)
                 sStockLine = "StockCodeGroup" & vbTab & _
                     myCaptions.ReadDBCaption("StockCodeGroup") & vbTab & _
                     "StockCodeID" & vbTab & _

@@ -95,7 +95,7 @@ Public Class frmCustomerAvailability
 					' pair.
 					crQtyTop = .GetCellRange(0, intColStart, 0, intColStart + 1)
 					crAvailTop = .GetCellRange(1, intColStart, 1, intColStart + 1)
-					crQtyTop.Data = WeekFrom.WeekNo + intWeek
+					crQtyTop.Data = GetWeekNo(datTemp)
 					crAvailTop.Data = datTemp
 					rowAttribute(intColStart) = myCaptions.ReadCaption(eCaptions.Forecast)
 					rowAttribute(intColStart + 1) = myCaptions.ReadCaption(eCaptions.Available)

@@ -188,6 +188,8 @@ namespace SqlServerStandIn
         void Batch(string sql, List<Arg> parms)
         {
             var groups = TSql.Split(TSql.Parse(sql));
+            // A batch that starts with a bare procedure name runs it, as EXEC does.
+            if (groups.Count > 0 && groups[0][0].Kind == K.Word && !TSql.IsStatementStart(groups[0][0].Text)) groups[0].Insert(0, new Node(K.Word, "EXEC"));
             int i = 0;
             while (i < groups.Count) RunOne(groups, ref i, parms);
             if (!_inProc) _tds.Done(0xFD, 0, 0);

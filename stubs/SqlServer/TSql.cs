@@ -33,6 +33,8 @@ namespace SqlServerStandIn
         { "SELECT", "INSERT", "UPDATE", "DELETE", "CREATE", "DROP", "ALTER", "TRUNCATE", "IF", "ELSE", "BEGIN", "END", "EXEC", "EXECUTE",
           "DECLARE", "SET", "PRINT", "USE", "RETURN", "WHILE", "COMMIT", "ROLLBACK", "RAISERROR", "GRANT", "GO" };
 
+        public static bool IsStatementStart(string w) => StmtStart.Contains(w) || w.Equals("WITH", StringComparison.OrdinalIgnoreCase);
+
         // ---------- tokenizer ----------
         public static List<Node> Parse(string sql)
         {
