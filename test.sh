@@ -16,7 +16,7 @@ passed=0; failed=0; status=0
 for dll in tests/*/bin/Debug/net48/*Tests.dll; do
   [ -f "$dll" ] || continue
   xml=$(mktemp)
-  xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow -xml "$xml" || status=1
+  xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow -parallel none -xml "$xml" || status=1
   read -r p f < <(python3 - "$xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
 try:
