@@ -45,6 +45,8 @@ Namespace TTCore
         <Fact>
         Public Sub TerminalServerModeKeepsEachUsersOwnRows()
             TTDatabase.Open()
+            ' T&T Office is no service (a screen test may have left the flag set).
+            SystemGlobals.IsService = False
             Dim shared1 As New clsSettings
             shared1("TSMode") = True
             shared1("TestShared") = "everyone"
