@@ -438,7 +438,7 @@ Public Class frmRejectCheck
                     .AddFieldValue("GRN", cboDeliveryNote.Text, True)
                     .AddFieldValue("SupplierID", cboSupplier.ID(), False)
                     .AddFieldValue("ConsignmentItemID", cboStockCode.ID(), False)
-                    If strBarcode <> "" Then .AddFieldValue("Barcode", txtBarcode.Text, False)
+                    If strBarcode <> "" Then .AddFieldValue("Barcode", strBarcode, False)
                     If cboField.ID > 0 Then .AddFieldValue("PalletNo", cboField.ID, False)
                     .AddFieldValue("SupplierRef", txtSupplierRef.Text, True)
                     .ExecuteAppend(SystemGlobals.PMdb.cnn, "ArrivalQAStockID")
@@ -478,7 +478,7 @@ Public Class frmRejectCheck
                     cls.AddFieldValue("StockQuantity", SystemFunctions.NullToZero(txtWeight.Text))
                     ' Share of the batch net weight, capped at 100. For example, 30 kg rejected
                     ' from a 120 kg batch gives 25.
-                    Dim sngPerc As Single = SystemFunctions.NullToZero(txtWeight.Text) / objBatch.PrimaryItem.NetWeight() * 100
+                    Dim sngPerc As Single = SystemFunctions.NullToZero(txtWeight.Text) / objBatch.PrimaryItem.NetWeight * 100
                     If sngPerc > 100 Then sngPerc = 100
                     cls.AddFieldValue("StockPercentage", sngPerc)
                     If strCmt <> "" Then cls.AddFieldValue("Comments", strCmt)

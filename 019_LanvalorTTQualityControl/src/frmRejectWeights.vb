@@ -394,11 +394,11 @@ Public Class frmRejectWeights
                             ' we now need to record the movements applied to the stock batch by the action just created
                             ' this means we need to know what the new action ID is
                             myStockBatch = New clsStockBatch
-                            myStockItem = New clsStockItem(CInt(flexItems(myRow, "StockBatchID")), CInt(flexItems(myRow, "StockCodeID")), 0)
+                            myStockItem = New clsStockItem(CInt(SystemFunctions.NullToZero(SystemGlobals.PMdb.DLookup("StockItemID", "PM_StockBatchItems", "StockBatchID=" & CInt(flexItems(myRow, "StockBatchID")) & " AND StockCodeID=" & CInt(flexItems(myRow, "StockCodeID")) & " AND RecordStatus < 201"))))
                             myStockItem.AddMovement(eMovementSource.QAAction, ArrivalQAActionID, Date.MinValue, "", "")
                         ElseIf flexItems(myRow, "ORGRejectCrates") <> flexItems(myRow, "Reject Crates") Then
                             myStockBatchAdj = New clsStockBatch
-                            myStockItemAdj = New clsStockItem(CInt(flexItems(myRow, "StockBatchID")), CInt(flexItems(myRow, "StockCodeID")), 0)
+                            myStockItemAdj = New clsStockItem(CInt(SystemFunctions.NullToZero(SystemGlobals.PMdb.DLookup("StockItemID", "PM_StockBatchItems", "StockBatchID=" & CInt(flexItems(myRow, "StockBatchID")) & " AND StockCodeID=" & CInt(flexItems(myRow, "StockCodeID")) & " AND RecordStatus < 201"))))
                             ' Adjusts by original crates minus new crates, so 5 to 3 gives 2.
                             myStockItemAdj.AddAdjustment(CSng(flexItems(myRow, "ORGRejectCrates") - flexItems(myRow, "Reject Crates")),
                                                      0, "From Reject Weight", eMovementSource.RejectWeights, 0, "")

@@ -87,7 +87,7 @@ Public Class frmWeightPerformanceReport
         Hourglass(False)
     End Sub
 
-    Private Sub rad_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles radOverallSummary.CheckedChanged, radSupplier.CheckedChanged, radRegion.CheckedChanged, radByGRN.CheckedChanged
+    Private Sub rad_CheckedChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles radOverallSummary.CheckedChanged, radSupplier.CheckedChanged, radRegion.CheckedChanged, radStockCode.CheckedChanged, radByGRN.CheckedChanged
         ' This runs for the option being unchecked as well as the one being checked, so the list
         ' is cleared before any refill.
         ClearCombo(Me.cboSelect, True)

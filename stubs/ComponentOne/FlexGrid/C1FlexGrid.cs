@@ -167,6 +167,7 @@ namespace C1.Win.C1FlexGrid
         public void SetCellStyle(int r, int c, string styleName) { SetCellStyle(r, c, styles[styleName]); }
         public CellRange GetCellRange(int r1, int c1, int r2, int c2) { return new CellRange(this, r1, c1, r2, c2); }
 
+        public string GetDataDisplay(int r, string c) { return GetDataDisplay(r, ColIndex(c)); }
         /// <summary>The text a cell shows: DataMap entry, else the value in the column's format.</summary>
         public string GetDataDisplay(int r, int c)
         {
