@@ -33,6 +33,9 @@ Public Class frmStockCodeMixAdmin
         btnClose.Text = "Close"
         btnSave.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
         btnClose.Anchor = AnchorStyles.Bottom Or AnchorStyles.Right
+        gridMix.Name = "gridMix"
+        btnSave.Name = "btnSave"
+        btnClose.Name = "btnClose"
         Controls.AddRange(New Control() {gridMix, btnSave, btnClose})
     End Sub
 

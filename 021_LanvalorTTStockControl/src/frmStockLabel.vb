@@ -39,6 +39,10 @@ Public Class frmStockLabel
         btnClose.Text = "Close"
         btnClose.DialogResult = DialogResult.Cancel
         CancelButton = btnClose
+        lblBarcode.Name = "lblBarcode"
+        nudCopies.Name = "nudCopies"
+        btnPrint.Name = "btnPrint"
+        btnClose.Name = "btnClose"
         Controls.AddRange(New Control() {lblBarcode, lblCopies, nudCopies, btnPrint, btnClose})
     End Sub
 
