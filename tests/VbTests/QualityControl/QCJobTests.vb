@@ -34,7 +34,7 @@ Namespace QualityControl
         Public Sub RejectCheck_ScannedArrivalRejectIsSavedWithItsDefectsAndTakesItsShareOutOfTheBatch()
             Dim d As New QCData()
             ProcurementFixture.Exec("INSERT INTO PM_ArrivalQADefects (DefectName, DefectLevel, ListIndex) VALUES (@p0, 2, 1)", d.Tag & " bruise")
-            Ui.Run(Sub(ui) d.RejectCheck(10, 55))
+            Ui.Run(Sub(ui) d.RejectCheck(10, 55, d.Tag & " bruise"))
             ' 55 kg gross less 10 crates of 2.5 kg leaves 30 kg rejected: a quarter of the batch's 120 kg.
             Dim row = ProcurementFixture.Table("SELECT c.SampleCount, c.UsableSize, c.SampleSize, c.RejectType, c.QAFlag, s.Barcode, s.PalletNo, v.DefectCount " &
                                                "FROM PM_ArrivalQACheck c JOIN PM_ArrivalQACheckStock s ON s.ArrivalQAID = c.ArrivalQAID " &
@@ -120,7 +120,7 @@ Namespace QualityControl
         <Fact>
         Public Sub PrintSupplierRejection_PreviewsTheTickedActionsOnTheSuppliersBatches()
             Dim d As New QCData()
-            Ui.Run(Sub(ui) d.RejectCheck(10, 55))
+            Ui.Run(Sub(ui) d.RejectCheck(10, 55, d.Tag & " bruise"))
             Ui.Run(Sub(ui)
                        Dim f = QCData.Open("frmPrintSupplierRejection")
                        QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboSupplier"), d.SupplierID)
