@@ -256,6 +256,7 @@ Reorder:
       End With
 
       ' PM_122 : add customer group combo 
+      myReader.Close() ' the combo reads on the same connection, which allows one open reader
       flexCustomers.Cols("CustomerGroup").ComboList = GetCustomerGroupCombo(1)
 
     Catch ex As SqlException

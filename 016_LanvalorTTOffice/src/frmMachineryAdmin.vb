@@ -20,7 +20,7 @@ Partial Public Class frmMachineryAdmin
 
     Private Sub frmMachineryAdminAdmin_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
-            Dim objAccess As New clsTablePermission(PMdb.cnn, "PM_Machinery")
+            Dim objAccess As New clsTablePermission(PMdb.cnn, "PM_Machine")
             blnCanEdit = objAccess.AllowEdit
             btnDelete.Enabled = blnCanEdit
             ' The table permission decides first. The screen flags can only narrow it, so a table

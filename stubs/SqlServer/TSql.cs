@@ -242,7 +242,11 @@ namespace SqlServerStandIn
                 if (x.Is("tempdb") && i + 2 < xs.Count && xs[i + 1].Kind == K.Dot) { i++; while (i + 1 < xs.Count && xs[i + 1].Kind == K.Dot) i++; continue; }
                 if (x.Kind == K.Group && x.U == "WITH" && x.Kids.All(k => k.Kind == K.Comma || k.Kind == K.Word && k.U is "NOLOCK" or "READUNCOMMITTED" or "ROWLOCK" or "UPDLOCK" or "HOLDLOCK" or "READPAST" or "TABLOCK" or "TABLOCKX" or "PAGLOCK" or "NOWAIT"))
                     continue;
+                // a table-valued function in FROM/JOIN is a view of that name here: FROM fn(args) -> FROM fn
+                if (x.Kind == K.Group && x.Text != null && o.Count > 0 && (o[^1].Is("FROM") || o[^1].Is("JOIN"))) { o.Add(new Node(K.Word, x.Text)); continue; }
                 if (x.Kind == K.Group) { o.AddRange(TrCall(x)); continue; }
+                // a column named as a word MariaDB reserves and T-SQL does not
+                if (x.Kind == K.Word && x.Is("SHOW")) { o.Add(new Node(K.Ident, x.Text)); continue; }
                 if (x.Kind == K.SysVar)
                 {
                     string v = x.U switch
