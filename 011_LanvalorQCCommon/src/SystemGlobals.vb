@@ -1226,7 +1226,7 @@ Public Module SystemGlobals
 
                 ' Types are matched on their simple Name, so the namespace is ignored, and
                 ' only the first type with that name is used.
-                For Each t As Type In System.Reflection.Assembly.LoadFile(mainDll).GetTypes()
+                For Each t As Type In System.Reflection.Assembly.LoadFrom(mainDll).GetTypes()
                     If t.Name = pModuleName Then
                         Try
                             Dim mi As System.Reflection.MethodInfo

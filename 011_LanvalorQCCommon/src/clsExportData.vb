@@ -432,7 +432,7 @@ Public Class clsExportData
             ' "Weekly" give "QCReports.Weekly".
             Dim fileName As String = My.Application.Info.DirectoryPath & "\" & assemblyName
             If (New FileInfo(fileName)).Exists Then
-                Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.LoadFile(fileName)
+                Dim asm As System.Reflection.Assembly = System.Reflection.Assembly.LoadFrom(fileName)
                 Dim tString As String = asm.GetName.Name & "." & reportClass
                 Dim reportType As Type = asm.GetType(tString)
                 ' If the type is not found, reportType is Nothing and this line throws; the error

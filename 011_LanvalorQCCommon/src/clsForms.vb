@@ -310,7 +310,7 @@ Public Class clsForms
                 Dim strFullPath As String = My.Application.Info.DirectoryPath & "\" & pAssemblyName
                 If IO.File.Exists(strFullPath) Then
                     'Get the DLL which has the requested form
-                    Dim s As Assembly = Assembly.LoadFile(strFullPath)
+                    Dim s As Assembly = Assembly.LoadFrom(strFullPath)
 
                     'Strip out DLL/EXE from namespace
                     Dim strName As String = pAssemblyName

@@ -433,7 +433,7 @@ Public Class clsUser
                     ' instead of from the executing assembly.
                     If GetApplicationName() = "Lanvalor QC Mobile" Then
                         'Get the version of the auto-updated executable
-                        fv = FileVersionInfo.GetVersionInfo(My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".exe")
+                        fv = FileVersionInfo.GetVersionInfo(If(Reflection.Assembly.GetEntryAssembly(), Reflection.Assembly.GetExecutingAssembly()).Location)
                     Else
                         fv = FileVersionInfo.GetVersionInfo(crntAss.Location)
                     End If

@@ -163,7 +163,7 @@ Public Class frmDiagnostics
             bodytext.AppendLine("Database:" & QMSSettings.Item("DatabaseName"))
 
             Dim objExeVersion As FileVersionInfo = FileVersionInfo.GetVersionInfo( _
-            My.Application.Info.DirectoryPath & "\" & My.Application.Info.AssemblyName & ".exe")
+            If(Reflection.Assembly.GetEntryAssembly(), Reflection.Assembly.GetExecutingAssembly()).Location)
             bodytext.AppendLine("Version:" & objExeVersion.FileVersion)
             bodytext.AppendLine("Culture:" & myCulture.DisplayName)
             alert.Message = bodytext.ToString

@@ -1,0 +1,111 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports Infragistics.Win.UltraWinEditors
+Imports Lanvalor.QC.Common
+Imports Xunit
+
+Namespace QCCommon
+
+    ''' <summary>Report parameter screens producing their reports (frmPrintHotsheet, frmPrintCADetail) and the report preview
+    ''' (frmViewReport: export to PDF, e-mail) with the embedded layouts.</summary>
+    <Collection("QC")>
+    Public Class ReportTests
+        Public Sub New()
+            QcSession.Start()
+            QcSession.SignIn()
+        End Sub
+
+        Friend Shared Iterator Function AllControls(c As Control) As IEnumerable(Of Control)
+            For Each child As Control In c.Controls
+                Yield child
+                For Each grand In AllControls(child)
+                    Yield grand
+                Next
+            Next
+        End Function
+
+        ''' <summary>Answers a file dialog as a user does: types the full path into the file name box and presses Save/Open.</summary>
+        Friend Shared Function AnswerFileDialog(d As Form, path As String) As Boolean
+            Dim name = AllControls(d).OfType(Of ComboBox).FirstOrDefault(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown)
+            Dim accept = AllControls(d).OfType(Of Button).FirstOrDefault(Function(b) {"Save", "Open"}.Contains(b.Text.Replace("&", "")))
+            If name Is Nothing OrElse accept Is Nothing Then Return False
+            name.Text = path
+            accept.PerformClick()
+            Return True
+        End Function
+
+        Friend Shared Function AnswerInputBox(d As Form, text As String) As Boolean
+            Dim box = AllControls(d).OfType(Of TextBox).FirstOrDefault()
+            If box Is Nothing Then Return False
+            box.Text = text
+            Dim ok = AllControls(d).OfType(Of Button).FirstOrDefault(Function(b) b.DialogResult = DialogResult.OK OrElse b.Text.Replace("&", "") = "OK")
+            If ok IsNot Nothing Then ok.PerformClick() Else d.DialogResult = DialogResult.OK
+            Return True
+        End Function
+
+        Private Shared Function OpenReport() As frmViewReport
+            Return Application.OpenForms.OfType(Of frmViewReport)().LastOrDefault()
+        End Function
+
+        <Fact>
+        Public Sub HotsheetReport_PreviewExportAndEmail()
+            Dim pdf = Path.Combine(Path.GetTempPath(), "qc-hotsheet-" & Guid.NewGuid().ToString("N") & ".pdf")
+            Dim sent = SystemGlobals.myResources.LookupResource("MSG_EmailSent")
+            QcSession.Dialogs.Answer(Function(d)
+                                         If AnswerFileDialog(d, pdf) Then Return True
+                                         If d.GetType().Name = "MessageBoxForm" Then Return DialogDriver.TextOf(d).Contains(sent) AndAlso DialogDriver.Reply(d, DialogResult.OK)
+                                         Return AnswerInputBox(d, "buyer@lanvalor.example")
+                                     End Function)
+            Dim rows As DataTable = Nothing, pages As String = Nothing
+            QcSession.Run(Sub()
+                              Dim f As New frmPrintHotsheet
+                              f.Show()
+                              DialogDriver.Ctl(Of Button)(f, "btnPreview").PerformClick()
+                              Dim viewer = OpenReport()
+                              Assert.NotNull(viewer)
+                              Assert.False(f.Visible)
+                              rows = viewer.MyReport.ReportDataTable
+                              pages = DialogDriver.Ctl(Of ToolStripLabel)(viewer, "lblPageCount").Text
+                              DialogDriver.Ctl(Of ToolStripButton)(viewer, "btnReportExport").PerformClick()
+                              DialogDriver.Ctl(Of ToolStripButton)(viewer, "btnReportEmail").PerformClick()
+                              DialogDriver.Ctl(Of ToolStripButton)(viewer, "btnReportClose").PerformClick()
+                              Assert.True(f.Visible)
+                              f.Close()
+                          End Sub)
+
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Assert.Equal({"LETICE01", "STRAW250"}, rows.AsEnumerable().Select(Function(r) CStr(r("StockCode"))).OrderBy(Function(s) s).ToArray())
+            Assert.Equal("of 1", pages)
+            Assert.True(File.Exists(pdf), "exported PDF missing")
+            Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(File.ReadAllBytes(pdf), 0, 4))
+            Dim mail = QcSession.Query("SELECT Subject, AttachmentTitle, Attachment FROM tblNotification WHERE SendTo = 'buyer@lanvalor.example' ORDER BY NotificationID DESC").Rows(0)
+            Assert.Equal("Lanvalor QC Report: Hotsheet Report.pdf", CStr(mail("Subject")))
+            Assert.Equal("%PDF", Text.Encoding.ASCII.GetString(DirectCast(mail("Attachment"), Byte()), 0, 4))
+            File.Delete(pdf)
+        End Sub
+
+        <Fact>
+        Public Sub CorrectiveActionDetailReport_ForAUser()
+            Dim id = CorrectiveActionTests.NewCorrectiveAction("Detail report item " & Guid.NewGuid().ToString("N").Substring(0, 6))
+            QcSession.Dialogs.Answer(Nothing)
+            Dim main As DataTable = Nothing, trail As DataTable = Nothing
+            QcSession.Run(Sub()
+                              SystemGlobals.myForms.CustomAction = "FilterBy=1,Days=7"
+                              Dim f As New frmPrintCADetail
+                              f.Show()
+                              DialogDriver.Ctl(Of UltraComboEditor)(f, "cboSelect").Value = 2
+                              DialogDriver.Ctl(Of Button)(f, "btnPreview").PerformClick()
+                              Dim viewer = OpenReport()
+                              main = viewer.MyReport.ReportDataTable
+                              trail = viewer.MyReport.SubReports.First(Function(s) s.SubReportName = "CADetailReport_SubAuditTrail").SubReportDataTable
+                              Assert.Equal("CADetailReport", viewer.MyReport.Report.ReportName)
+                              viewer.Close()
+                              f.Close()
+                          End Sub)
+
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Assert.Contains(main.AsEnumerable(), Function(r) CInt(r("CorrectiveActionID")) = id AndAlso CStr(r("AssignedTo")) = "QC Inspector")
+            Assert.Contains(trail.AsEnumerable(), Function(r) CInt(r("CorrectiveActionID")) = id AndAlso CStr(r("Action")) = "Created")
+        End Sub
+    End Class
+End Namespace
