@@ -283,7 +283,7 @@ Public Module SystemFunctions
     ''' <summary>
     ''' With blnClearItems the list is emptied; without it only the selection is cleared.
     ''' </summary>
-    Public Sub ClearCombo(ByVal cbo As FlatComboBox, Optional ByVal blnClearItems As Boolean = True)
+    Public Sub ClearCombo(ByVal cbo As FlatComboBox, Optional ByVal blnClearItems As Boolean = False)
         Try
             If blnClearItems Then cbo.Items.Clear()
             cbo.SelectedIndex = -1

@@ -121,21 +121,22 @@ Public Enum eStockType
 End Enum
 
 ''' <summary>
-''' APP_QAStatus IDs, kept in PM_StockBatch.QAStatus.
+''' APP_QAStatus IDs, kept in PM_StockBatch.QAStatus. Integer constants rather than an enum: clsColumnList writes an
+''' enum value by its name.
 ''' </summary>
-Public Enum eQAStatus
-    Quarantine = 1
-    QuarantineOnHold = 2
-    Checked = 3
-End Enum
+Public NotInheritable Class eQAStatus
+    Public Const Quarantine As Integer = 1
+    Public Const QuarantineOnHold As Integer = 2
+    Public Const Checked As Integer = 3
+End Class
 
 ''' <summary>
 ''' A stock code's default QA status (VW_StockCode.QAStatusID, an APP_QAStatus ID).
 ''' </summary>
-Public Enum eStockStatus
-    statAutoAccept = 4
-End Enum
+Public NotInheritable Class eStockStatus
+    Public Const statAutoAccept As Integer = 4
+End Class
 
-Public Enum eRecordStatus
-    Deleted = 201
-End Enum
+Public NotInheritable Class eRecordStatus
+    Public Const Deleted As Integer = 201
+End Class

@@ -101,15 +101,19 @@ BEGIN
    ORDER BY si.StockTypeID, si.StockItemID;
 END$$
 
--- The items of a batch whose stock code may be changed; HasAllocation when any of it is allocated.
+-- The items of a batch whose stock code may be changed; HasAllocation (a bit: the screen tests Not HasAllocation)
+-- when any of it is allocated.
 CREATE OR REPLACE PROCEDURE QRY_StockBatch_AdjustItems(IN Barcode VARCHAR(50))
 BEGIN
-  SELECT si.StockItemID, si.Description, si.StockTypeID, si.TotalQuantity, si.StockCodeID AS AdjustStockCodeID,
-         EXISTS(SELECT 1 FROM PM_StockBatchAllocation a
-                 WHERE a.StockItemID = si.StockItemID AND a.RecordStatus < 201) AS HasAllocation
-    FROM PM_StockBatch b JOIN VW_StockItems si ON si.StockBatchID = b.StockBatchID
-   WHERE b.Barcode = Barcode AND b.RecordStatus < 201
-   ORDER BY si.StockTypeID, si.StockItemID;
+  CREATE OR REPLACE TEMPORARY TABLE TMP_AdjustItems (StockItemID INT, Description VARCHAR(300), StockTypeID INT,
+    TotalQuantity DECIMAL(18,4), AdjustStockCodeID INT, HasAllocation BOOLEAN);
+  INSERT INTO TMP_AdjustItems
+    SELECT si.StockItemID, si.Description, si.StockTypeID, si.TotalQuantity, si.StockCodeID,
+           EXISTS(SELECT 1 FROM PM_StockBatchAllocation a WHERE a.StockItemID = si.StockItemID AND a.RecordStatus < 201)
+      FROM PM_StockBatch b JOIN VW_StockItems si ON si.StockBatchID = b.StockBatchID
+     WHERE b.Barcode = Barcode AND b.RecordStatus < 201;
+  SELECT t.* FROM TMP_AdjustItems t ORDER BY t.StockTypeID, t.StockItemID;
+  DROP TEMPORARY TABLE TMP_AdjustItems;
 END$$
 
 -- Changes a stock item's code; the caller records the change when a row was changed.

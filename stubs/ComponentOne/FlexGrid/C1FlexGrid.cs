@@ -159,6 +159,7 @@ namespace C1.Win.C1FlexGrid
         }
 
         public object GetUserData(int r, int c) { var cell = rows[r].GetCell(cols[c], false); return cell == null ? null : cell.UserData; }
+        public object GetUserData(int r, string c) { return GetUserData(r, ColIndex(c)); }
         public void SetUserData(int r, int c, object value) { rows[r].GetCell(cols[c], true).UserData = value; }
         public Image GetCellImage(int r, int c) { var cell = rows[r].GetCell(cols[c], false); return cell == null ? null : cell.Image; }
         public void SetCellImage(int r, int c, Image img) { rows[r].GetCell(cols[c], true).Image = img; Changed(); }
