@@ -9,7 +9,6 @@ Partial Public Class frmDispatch
     Inherits System.Windows.Forms.Form
 
 #Region "Form Level Variables"
-    Private blnDispatchSingleOrder As Boolean
 #End Region
 
 #Region "Controls"

@@ -147,13 +147,13 @@ Partial Public Class frmDispatch
                                             'For other stock types, show the unit type after the stock code
                                         Case Else
                                             row(2) = itm.StockCodeText & " (" & itm.UnitText & ")"
-                                            sngTotalWeight += itm.NetWeight()
+                                            sngTotalWeight += itm.NetWeight
                                             ' The close-stock box is set by each non-pack item in
                                             ' turn, so after the loop it reflects only the last
                                             ' such item. It is ticked when that item's whole
                                             ' quantity goes to the order.
                                             If sngQuantity >= itm.Quantity Then
-                                                sngTotalDispatched += itm.NetWeight()
+                                                sngTotalDispatched += itm.NetWeight
                                                 chkCloseStock.Checked = True
                                             Else
                                                 sngTotalDispatched += itm.NetWeight * (sngQuantity / itm.Quantity)

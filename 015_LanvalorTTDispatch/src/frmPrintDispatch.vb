@@ -15,6 +15,7 @@ Public Class frmPrintDispatch
 
     Private Sub frmPrintDispatch_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Try
+            InitialiseModule()
             SystemFunctions.FillCustomerCombo(cboCustomer, True, False)
 
             If DispatchID > 0 Then

@@ -1,0 +1,328 @@
+Imports System.Windows.Forms
+Imports Lanvalor.TT.Common
+Imports Xunit
+Imports VbTests.Procurement
+Imports VbTests.Dispatch.DispatchScreens
+
+Namespace Dispatch
+
+    ''' <summary>
+    ''' One test per Dispatch job, each opened as T&amp;T Office opens it (Forms.Show of the form in
+    ''' Lanvalor.TT.Dispatch.dll) and driven through its controls against the database.
+    ''' </summary>
+    Public Class DispatchJobTests
+        Public Sub New()
+            ProcurementFixture.SignIn()
+        End Sub
+
+        <Fact>
+        Public Sub DispatchEntry_SavesANewLorryForTheDepotWithTheNextGDN()
+            Dim s As New DispatchScenario()
+            s.AddDispatch(complete:=True)
+            Dim lastGDN = CInt(ProcurementFixture.Scalar("SELECT IFNULL((SELECT GDN FROM VW_Dispatch WHERE GDN IS NOT NULL ORDER BY DispatchID DESC LIMIT 1), 0)"))
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       Dim f = OpenDispatch(s)
+                       Assert.Equal(0, ProcurementScreens.Combo(f, "cboDispatch").SelectedIndex)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDepot"), s.DepotID)
+                       Ctl(Of TextBox)(f, "txtLorryReg").Text = "LR" & s.Tag
+                       Ctl(Of TextBox)(f, "txtDriver").Text = "Driver " & s.Tag
+                       ' Hauliers already used are offered.
+                       Dim hauliers = ProcurementScreens.Combo(f, "cboHaulier")
+                       hauliers.SelectedIndex = hauliers.FindStringExact("Haulier " & s.Tag)
+                       ProcurementScreens.Click(f, "btnSaveLorry")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0036"), ui.Messages)
+                       ' The saved lorry is listed for the site and stays selected.
+                       Assert.StartsWith("Customer " & s.Tag & " - Depot " & s.Tag & ": GDN " & (lastGDN + 1), ProcurementScreens.Combo(f, "cboDispatch").Text)
+                   End Sub)
+
+            Dim d = ProcurementFixture.Table("SELECT * FROM PM_Dispatch WHERE LocationID = @p0 AND Complete = 0", s.LocationID)
+            Assert.Equal(1, d.Rows.Count)
+            Assert.Equal(CStr(lastGDN + 1), CStr(d.Rows(0)("GDN")))
+            Assert.Equal(s.DepotID, CInt(d.Rows(0)("CustomerID")))
+            Assert.Equal("LR" & s.Tag, CStr(d.Rows(0)("LorryReg")))
+            Assert.Equal("Driver " & s.Tag, CStr(d.Rows(0)("Driver")))
+            Assert.Equal("Haulier " & s.Tag, CStr(d.Rows(0)("Haulier")))
+            Assert.False(CBool(d.Rows(0)("Complete")))
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub LoadPallet_PartOfTheBatchGoesOnTheLorryAgainstTheOrderLine()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            Dim labels As New List(Of String)
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       ui.Answer = CloseLabels(labels)
+                       Dim f = OpenDispatch(s, dispatchID)
+                       Ctl(Of CheckBox)(f, "chkBarcoded").Checked = False
+                       Ctl(Of CheckBox)(f, "chkFreeStock").Checked = True
+                       Ctl(Of TabControl)(f, "tbcDispatch").SelectedIndex = 1
+                       ' The depot's only order, its only line and the only free batch are chosen for the user.
+                       Assert.Equal(s.SalesOrderID, ProcurementScreens.Combo(f, "cboSalesOrder").ID)
+                       Assert.Equal(s.SalesItemID, ProcurementScreens.Combo(f, "cboStockCode").ID)
+                       Assert.Equal(s.StockBatchID, ProcurementScreens.Combo(f, "cboStockItem").ID)
+                       Assert.StartsWith("100.0", Ctl(Of Label)(f, "lblOrderQuantity").Text)
+                       Dim units = ProcurementScreens.Grid(f, "flexUnits")
+                       Dim r = FindRow(units, 0, s.ProductItemID)
+                       Assert.Equal(60.0F, CSng(units(r, 3)))
+                       ' 40 of the 60 kg: the boxes follow in proportion (4 of 6) and the stock stays open.
+                       TypeCell(units, r, 3, "40")
+                       Assert.Equal(4.0F, CSng(units(FindRow(units, 0, s.BoxItemID), 3)))
+                       Assert.False(Ctl(Of CheckBox)(f, "chkCloseStock").Checked)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboPosition"), 3)
+                       ProcurementScreens.Click(f, "btnLogDispatch")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0036"), ui.Messages)
+                       ' What is left of the order line is shown again.
+                       Assert.StartsWith("60.0", Ctl(Of Label)(f, "lblOrderQuantity").Text)
+                   End Sub)
+
+            Dim items = ProcurementFixture.Table("SELECT StockItemID, SalesItemID, Position, Quantity, NetWeight FROM PM_DispatchItems WHERE DispatchID = @p0 AND RecordStatus < 201 ORDER BY StockItemID", dispatchID)
+            Assert.Equal({s.ProductItemID, s.BoxItemID, s.PalletItemID}, items.Rows.Cast(Of DataRow).Select(Function(x) CInt(x("StockItemID"))).ToArray())
+            Assert.All(items.Rows.Cast(Of DataRow), Sub(x) Assert.Equal(s.SalesItemID, CInt(x("SalesItemID"))))
+            Assert.All(items.Rows.Cast(Of DataRow), Sub(x) Assert.Equal(3, CInt(x("Position"))))
+            Assert.Equal({40D, 4D, 1D}, items.Rows.Cast(Of DataRow).Select(Function(x) CDec(x("Quantity"))).ToArray())
+            Assert.Equal(200D, Math.Round(CDec(items.Rows(0)("NetWeight")), 2))
+            Assert.Equal(20D, s.StockOf(s.ProductItemID))
+            Assert.Equal(2D, s.StockOf(s.BoxItemID))
+            Assert.False(CBool(ProcurementFixture.Scalar("SELECT Closed FROM PM_StockBatch WHERE StockBatchID = @p0", s.StockBatchID)))
+            Assert.Equal({"frmGoodsIntakeAccept:"}, labels.ToArray())
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub LoadedItems_MoveToAnotherPositionThenComeOffTheLorry()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            Dim loadID = s.AddLoad(dispatchID, 30, 3)
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       Dim f = OpenDispatch(s, dispatchID)
+                       Ctl(Of TabControl)(f, "tbcDispatch").SelectedIndex = 2
+                       Dim lorry = ProcurementScreens.Grid(f, "flexLorry")
+                       Dim r = FindRow(lorry, 0, loadID)
+                       Assert.Equal("30", Format(CDec(lorry(r, "Quantity")), "0"))
+                       lorry.Select(r, 2)
+                       Assert.True(Ctl(Of GroupBox)(f, "grpUpdatePosition").Visible)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboUpdatePosition"), 7)
+                       ProcurementScreens.Click(f, "btnUpdatePosition")
+                       r = FindRow(lorry, 0, loadID)
+                       Assert.Equal(7, CInt(lorry(r, "Position")))
+                       lorry.Select(r, 2)
+                       ProcurementScreens.Click(f, "btnRemoveItem")
+                       Assert.Equal(-1, FindRow(lorry, 0, loadID))
+                   End Sub)
+
+            Assert.Equal(7, CInt(ProcurementFixture.Scalar("SELECT Position FROM PM_DispatchItems WHERE DispatchItemID = @p0", loadID)))
+            Assert.Equal(201, CInt(ProcurementFixture.Scalar("SELECT RecordStatus FROM PM_DispatchItems WHERE DispatchItemID = @p0", loadID)))
+            ' The kg come back into stock; the boxes loaded with them are a line of their own, still on the lorry.
+            Assert.Equal(60D, s.StockOf(s.ProductItemID))
+            Assert.Equal(3D, s.StockOf(s.BoxItemID))
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub DispatchLabel_PrintsTheLabelOfTheSelectedLoadedItem()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            Dim loadID = s.AddLoad(dispatchID, 30, 3)
+            Dim labels As New List(Of String)
+            Dim dispatchItem As Integer
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       ui.Answer = Function(dlg)
+                                       If Not TypeOf dlg Is Lanvalor.TT.StockControl.frmStockLabel Then Return False
+                                       dispatchItem = CType(dlg, Lanvalor.TT.StockControl.frmStockLabel).DispatchID
+                                       Return CloseLabels(labels)(dlg)
+                                   End Function
+                       Dim f = OpenDispatch(s, dispatchID)
+                       Ctl(Of TabControl)(f, "tbcDispatch").SelectedIndex = 2
+                       Dim lorry = ProcurementScreens.Grid(f, "flexLorry")
+                       lorry.Select(FindRow(lorry, 0, loadID), 2)
+                       ProcurementScreens.Click(f, "btnDispatchLabel")
+                   End Sub)
+
+            Assert.Equal({"frmGoodsIntakeAccept:"}, labels.ToArray())
+            Assert.Equal(loadID, dispatchItem)
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub OrderStatus_ShowsTheLinesAndClosesTheOrder()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            s.AddLoad(dispatchID, 30, 3)
+            Dim shown As New List(Of String)
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       ui.Answer = Function(dlg)
+                                       If dlg.Name <> "frmDispatchPopup" OrElse shown.Count > 0 Then Return dlg.Name = "frmDispatchPopup"
+                                       Dim grid = ProcurementScreens.Grid(dlg, "flexData")
+                                       Dim r = FindRow(grid, grid.Cols("SalesItemID").Index, s.SalesItemID)
+                                       shown.Add(Format(CDec(grid(r, "QuantityOrdered")), "0") & "/" & Format(CDec(grid(r, "QuantityPicked")), "0"))
+                                       ' Clicked after this tick, so the question it asks is answered by the next one.
+                                       Dim btn = CType(dlg.Controls.Find("btnCloseOrder", True)(0), Button)
+                                       dlg.BeginInvoke(New Action(Sub() btn.PerformClick()))
+                                       Return True
+                                   End Function
+                       Dim f = OpenDispatch(s, dispatchID)
+                       Ctl(Of TabControl)(f, "tbcDispatch").SelectedIndex = 1
+                       Assert.Equal(s.SalesOrderID, ProcurementScreens.Combo(f, "cboSalesOrder").ID)
+                       ProcurementScreens.Click(f, "btnViewStatus")
+                       ' The closed order is no longer offered.
+                       Assert.Equal(0, ProcurementScreens.Combo(f, "cboSalesOrder").Items.Count)
+                   End Sub)
+
+            Assert.Equal({"100/30"}, shown.ToArray())
+            Assert.Equal(3, CInt(ProcurementFixture.Scalar("SELECT OrderStatus FROM PM_SalesOrder WHERE SalesOrderID = @p0", s.SalesOrderID)))
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub StockView_ListsTheFreeStockForTheOrderAtTheSite()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            Dim listed As New List(Of String)
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       ui.Answer = Function(dlg)
+                                       If dlg.Name <> "frmDispatchPopup" Then Return False
+                                       Dim grid = ProcurementScreens.Grid(dlg, "flexData")
+                                       For r As Integer = 1 To grid.Rows.Count - 1
+                                           listed.Add(CStr(grid(r, "Barcode")) & "=" & Format(CDec(grid(r, "TotalQuantity")), "0"))
+                                       Next
+                                       Assert.False(dlg.Controls.Find("btnCloseOrder", True)(0).Visible)
+                                       dlg.Close()
+                                       Return True
+                                   End Function
+                       Dim f = OpenDispatch(s, dispatchID)
+                       Ctl(Of TabControl)(f, "tbcDispatch").SelectedIndex = 1
+                       ProcurementScreens.Click(f, "btnViewStocks")
+                   End Sub)
+
+            Assert.Equal({s.Barcode & "=60"}, listed.ToArray())
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub PrintDispatch_LoadPlanOfACompletedLorry()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch(complete:=True)
+            s.AddLoad(dispatchID, 30, 3, position:=2)
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       Dim f = Open("frmPrintDispatch")
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboCustomer"), s.CustomerID)
+                       ' The customer and its depot are offered; the depot's completed lorries are listed.
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDepot"), s.DepotID)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDispatch"), dispatchID)
+                       Ctl(Of RadioButton)(f, "radLoadPlan").Checked = True
+                       ProcurementScreens.Click(f, "btnPrint")
+                       ' The kg and the boxes in position 2.
+                       AssertReportShown(ui, "rptDispatchLoadPlan", 2, "RPT_Dispatch_LoadPlan", "@DispatchID", dispatchID)
+                   End Sub)
+
+            Assert.Equal(CStr(dispatchID), CStr(ProcurementFixture.Scalar("SELECT GROUP_CONCAT(SelectedID) FROM TEMP_Selected WHERE UserID = @p0", UserGlobals.gUserID)))
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub ViewDispatch_ReopensALorryAndPrintsTheNoteOfAnother()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch(complete:=True)
+            Dim loadID = s.AddLoad(dispatchID, 30, 3)
+            Dim reopenID = s.AddDispatch(complete:=True)
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       Dim f = Open("frmViewDispatch")
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboCustomer"), s.CustomerID)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDispatch"), reopenID)
+                       ProcurementScreens.Click(f, "btnReOpen")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0019"), ui.Messages)
+                       ' A reopened lorry is no longer among the completed ones.
+                       Assert.Equal({dispatchID}, ProcurementScreens.Combo(f, "cboDispatch").Items.Cast(Of RentaRio.FlatComboBoxItem).Select(Function(x) x.ID).ToArray())
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDispatch"), dispatchID)
+                       Dim grid = ProcurementScreens.Grid(f, "flexDispatch")
+                       Assert.Equal(2, grid.Rows.Count - 1)
+                       Assert.True(FindRow(grid, 0, loadID) > 0)
+                       ProcurementScreens.Click(f, "btnPrint")
+                       ' The dispatch note (StockControl's layout) of the kg line.
+                       AssertReportShown(ui, "rptDispatchNote", 1, "RPT_Dispatch", "@UserID", UserGlobals.gUserID, "Lanvalor.TT.StockControl", "StockReports.xml")
+                   End Sub)
+
+            Assert.False(CBool(ProcurementFixture.Scalar("SELECT Complete FROM PM_Dispatch WHERE DispatchID = @p0", reopenID)))
+            Assert.True(CBool(ProcurementFixture.Scalar("SELECT Complete FROM PM_Dispatch WHERE DispatchID = @p0", dispatchID)))
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub CustomerReturns_RecordsAReturnOfADispatchedLineWithItsOwnBarcode()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch(complete:=True)
+            s.AddLoad(dispatchID, 30, 3)
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       Dim f = Open("frmCustomerReturns")
+                       Ctl(Of CheckBox)(f, "chkBarcoded").Checked = False
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboLocation"), s.LocationID)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboCustomer"), s.DepotID)
+                       ' The depot's order and its dispatched line are chosen for the user.
+                       Assert.Equal(s.SalesOrderID, ProcurementScreens.Combo(f, "cboOrder").ID)
+                       Assert.Equal(s.SalesItemID, ProcurementScreens.Combo(f, "cboStockCode").ID)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboUnitType"), s.BoxID)
+                       Ctl(Of TextBox)(f, "txtQuantity").Text = "2"
+                       Ctl(Of TextBox)(f, "txtGrossWeight").Text = "11"
+                       ProcurementScreens.Click(f, "btnAccept")
+                       Dim grid = ProcurementScreens.Grid(f, "flexPrevious")
+                       Assert.True(FindRow(grid, grid.Cols("CustomerName").Index, "Depot " & s.Tag) > 0)
+                   End Sub)
+
+            Dim r = ProcurementFixture.Table("SELECT * FROM PM_SalesOrderReturns WHERE SalesItemID = @p0", s.SalesItemID)
+            Assert.Equal(1, r.Rows.Count)
+            Assert.Equal(s.DepotID, CInt(r.Rows(0)("CustomerID")))
+            Assert.Equal(s.LocationID, CInt(r.Rows(0)("LocationID")))
+            Assert.Equal(s.BoxID, CInt(r.Rows(0)("UnitStockCodeID")))
+            Assert.Equal(2D, CDec(r.Rows(0)("UnitQuantity")))
+            ' Net is the gross less the two boxes at 0.5 kg each, and by weight the kg returned are the net.
+            Assert.Equal(10D, CDec(r.Rows(0)("NetWeight")))
+            Assert.Equal(10D, CDec(r.Rows(0)("ItemCount")))
+            Assert.False(String.IsNullOrEmpty(CStr(r.Rows(0)("Barcode"))))
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+        <Fact>
+        Public Sub FindSalesDispatch_PicksTheCustomersDispatchedLineForTheReturn()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch(complete:=True)
+            s.AddLoad(dispatchID, 30, 3)
+            Dim found As New List(Of String)
+            Dim logStart = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       ui.Answer = Function(dlg)
+                                       If dlg.Name <> "frmFindSalesDispatch" Then Return False
+                                       Dim grid = ProcurementScreens.Grid(dlg, "flexOrders")
+                                       Dim r = FindRow(grid, grid.Cols("Barcode").Index, s.Barcode)
+                                       found.Add(CStr(grid(r, "StockCode")) & "=" & Format(CDec(grid(r, "Quantity")), "0"))
+                                       grid.Select(r, 1)
+                                       GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {EventArgs.Empty})
+                                       Return True
+                                   End Function
+                       Dim f = Open("frmCustomerReturns")
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboCustomer"), s.DepotID)
+                       Dim lnk = Ctl(Of LinkLabel)(f, "lnkOrder")
+                       GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lnk, {New LinkLabelLinkClickedEventArgs(lnk.Links(0))})
+                       Ui.Pump()
+                       Assert.Equal(s.SalesOrderID, ProcurementScreens.Combo(f, "cboOrder").ID)
+                       Assert.Equal(s.SalesItemID, ProcurementScreens.Combo(f, "cboStockCode").ID)
+                   End Sub)
+
+            Assert.Equal({"P" & s.Tag & "=30"}, found.ToArray())
+            Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
+        End Sub
+
+    End Class
+
+End Namespace

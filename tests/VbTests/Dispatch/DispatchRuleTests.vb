@@ -1,0 +1,130 @@
+Imports System.Windows.Forms
+Imports Lanvalor.TT.Common
+Imports Xunit
+Imports VbTests.Procurement
+Imports VbTests.Dispatch.DispatchScreens
+
+Namespace Dispatch
+
+    ''' <summary>
+    ''' The rules loading a lorry rests on: what goes on it is held against the stock of the batch and what the
+    ''' order line still needs, and only QA-released stock goes; lorries and orders are closed off by what is on them.
+    ''' </summary>
+    Public Class DispatchRuleTests
+        Public Sub New()
+            ProcurementFixture.SignIn()
+        End Sub
+
+        ''' <summary>frmDispatch on the lorry's pallet tab, free stock by stock code, with the scenario's batch chosen.</summary>
+        Private Shared Function OpenPallet(ByVal s As DispatchScenario, ByVal dispatchID As Integer) As Form
+            Dim f = OpenDispatch(s, dispatchID)
+            Ctl(Of CheckBox)(f, "chkBarcoded").Checked = False
+            Ctl(Of CheckBox)(f, "chkFreeStock").Checked = True
+            Ctl(Of TabControl)(f, "tbcDispatch").SelectedIndex = 1
+            Return f
+        End Function
+
+        <Fact>
+        Public Sub StockQuantities_MoreThanTheBatchHoldsIsRefused_AndTheWholeBatchClosesIt()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            Dim labels As New List(Of String)
+            Ui.Run(Sub(ui)
+                       ui.Answer = CloseLabels(labels)
+                       Dim f = OpenPallet(s, dispatchID)
+                       Dim units = ProcurementScreens.Grid(f, "flexUnits")
+                       Dim r = FindRow(units, 0, s.ProductItemID)
+                       TypeCell(units, r, 3, "70")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0039"), ui.Messages)
+                       Assert.Equal(60.0F, CSng(units(r, 3)))
+                       ' All 60 kg offered: the stock line is closed by the load.
+                       Assert.True(Ctl(Of CheckBox)(f, "chkCloseStock").Checked)
+                       ProcurementScreens.Click(f, "btnLogDispatch")
+                   End Sub)
+
+            Assert.Equal(0D, s.StockOf(s.ProductItemID))
+            Assert.Equal(0D, s.StockOf(s.BoxItemID))
+            Assert.True(CBool(ProcurementFixture.Scalar("SELECT Closed FROM PM_StockBatch WHERE StockBatchID = @p0", s.StockBatchID)))
+            ' A closed batch needs no label.
+            Assert.Empty(labels)
+            Assert.Equal(40D, 100D - CDec(ProcurementFixture.Scalar("SELECT QuantityPicked FROM VW_SalesOrders WHERE SalesItemID = @p0", s.SalesItemID)))
+        End Sub
+
+        <Fact>
+        Public Sub OrderQuantities_LoadingMoreThanTheLineStillNeedsIsAskedFirst()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            ProcurementFixture.Exec("UPDATE PM_SalesOrderItems SET Quantity = 40 WHERE SalesItemID = @p0", s.SalesItemID)
+            Ui.Run(Sub(ui)
+                       ' The question is answered No with its own button (a Yes/No box given DialogResult No stays open under Mono).
+                       ui.Answer = Function(dlg)
+                                       Dim no = dlg.Controls.OfType(Of Button)().FirstOrDefault(Function(b) b.Text.Replace("&", "") = "No")
+                                       If no Is Nothing Then Return False
+                                       no.PerformClick()
+                                       Return True
+                                   End Function
+                       Dim f = OpenPallet(s, dispatchID)
+                       Assert.StartsWith("40.0", Ctl(Of Label)(f, "lblOrderQuantity").Text)
+                       ProcurementScreens.Click(f, "btnLogDispatch")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0139"), ui.Messages)
+                   End Sub)
+
+            Assert.Equal(0L, CLng(ProcurementFixture.Scalar("SELECT COUNT(*) FROM PM_DispatchItems WHERE DispatchID = @p0", dispatchID)))
+            Assert.Equal(60D, s.StockOf(s.ProductItemID))
+        End Sub
+
+        <Fact>
+        Public Sub QAStatus_StockInQuarantineIsNeitherOfferedNorTakenWhenScanned()
+            Dim s As New DispatchScenario(qaStatus:=1)
+            Dim dispatchID = s.AddDispatch()
+            Ui.Run(Sub(ui)
+                       Dim f = OpenPallet(s, dispatchID)
+                       Assert.Equal(0, ProcurementScreens.Combo(f, "cboStockItem").Items.Count)
+                       Ctl(Of CheckBox)(f, "chkBarcoded").Checked = True
+                       Dim txt = Ctl(Of TextBox)(f, "txtBarcode")
+                       txt.Text = s.Barcode
+                       GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(txt, {New KeyEventArgs(Keys.Enter)})
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0037"), ui.Messages)
+                       Assert.Equal(0, ProcurementScreens.Grid(f, "flexUnits").Rows.Count)
+                   End Sub)
+        End Sub
+
+        <Fact>
+        Public Sub OrderCompletion_AnOrderWithNothingLeftToLoadIsClosedWhenTheUserAgrees()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            s.AddLoad(dispatchID, 100, 10)
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       Dim f = OpenPallet(s, dispatchID)
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0116"), ui.Messages)
+                       Assert.Equal(0, ProcurementScreens.Combo(f, "cboSalesOrder").Items.Count)
+                   End Sub)
+
+            Assert.Equal(3, CInt(ProcurementFixture.Scalar("SELECT OrderStatus FROM PM_SalesOrder WHERE SalesOrderID = @p0", s.SalesOrderID)))
+        End Sub
+
+        <Fact>
+        Public Sub DeleteDispatch_ALorryWithItemsStays_AnEmptyOneGoes()
+            Dim s As New DispatchScenario()
+            Dim loadedID = s.AddDispatch()
+            s.AddLoad(loadedID, 10, 1)
+            Dim emptyID = s.AddDispatch()
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       Dim f = OpenDispatch(s, loadedID)
+                       ProcurementScreens.Click(f, "btnDelete")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0114"), ui.Messages)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDispatch"), emptyID)
+                       ProcurementScreens.Click(f, "btnDelete")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0115"), ui.Messages)
+                       Assert.DoesNotContain(emptyID, ProcurementScreens.Combo(f, "cboDispatch").Items.Cast(Of RentaRio.FlatComboBoxItem).Select(Function(x) x.ID))
+                   End Sub)
+
+            Assert.Equal(0, CInt(ProcurementFixture.Scalar("SELECT RecordStatus FROM PM_Dispatch WHERE DispatchID = @p0", loadedID)))
+            Assert.Equal(201, CInt(ProcurementFixture.Scalar("SELECT RecordStatus FROM PM_Dispatch WHERE DispatchID = @p0", emptyID)))
+        End Sub
+
+    End Class
+
+End Namespace
