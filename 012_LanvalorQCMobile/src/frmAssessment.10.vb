@@ -3,6 +3,7 @@ Imports Lanvalor.QC.Common.SystemGlobals
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinGrid
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
   Inherits Form

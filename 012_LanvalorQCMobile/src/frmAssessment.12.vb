@@ -10,6 +10,7 @@ Imports Lanvalor.QC.Common.eDataLookups
 Imports Lanvalor.QC.Common
 Imports Lanvalor.QC.Common.frmMessage
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

@@ -13,7 +13,7 @@ Partial Public Class frmAssessment
 
 #Region " Properties "
 
-    Public ReadOnly Property SupplierApprovalMobileAction As Integer
+    ' Public ReadOnly Property SupplierApprovalMobileAction As Integer  (declared in full in frmAssessment.2.vb)
 
 #End Region
 
@@ -396,7 +396,7 @@ Partial Public Class frmAssessment
                     cmdProc = Nothing
                     btnAssessmentProcedure.Enabled = Not IsNull(btnAssessmentProcedure.Tag)
                 Catch ex As Exception
-                    ErrLog.WriteToErrLog(ex, "frmAssessment AssessmentSelected GetProcedureURL", eErrorLevel.Fatal, logTranslationLine:=True)
+                    ErrLog.WriteToErrLog(ex, "frmAssessment AssessmentSelected GetProcedureURL", eErrorLevel.Fatal)
                 End Try
             End If
 

@@ -14,6 +14,7 @@ Imports RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators
 
 Imports SpellChecker = Infragistics.Win.UltraWinSpellChecker
 Imports ValueChangedEventArgs = Infragistics.Win.UltraWinGrid.ValueChangedEventArgs
+Imports DataType = Lanvalor.QC.Common.Enumerators.DataType
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

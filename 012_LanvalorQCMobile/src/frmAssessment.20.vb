@@ -4,6 +4,7 @@ Imports RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators
 Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinEditors
 Imports Infragistics.Win
+Imports DataType = Lanvalor.QC.Common.Enumerators.DataType
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

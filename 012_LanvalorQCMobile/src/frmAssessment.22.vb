@@ -3,6 +3,7 @@ Imports Infragistics.Win
 Imports Lanvalor.QC.Common
 Imports InstrumentHandlers
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

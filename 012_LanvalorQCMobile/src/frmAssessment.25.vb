@@ -4,6 +4,8 @@ Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinEditors
 Imports Lanvalor.QC.Common
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
+Imports DataType = Lanvalor.QC.Common.Enumerators.DataType
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

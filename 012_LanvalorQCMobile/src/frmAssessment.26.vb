@@ -4,6 +4,7 @@ Imports Lanvalor.QC.Common.DataFunctions
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators
 Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinEditors
+Imports DataType = Lanvalor.QC.Common.Enumerators.DataType
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

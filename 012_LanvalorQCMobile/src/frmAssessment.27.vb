@@ -7,6 +7,7 @@ Imports System.Windows.Forms
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports Lanvalor.QC.Common
 Imports System.Data.SqlClient
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

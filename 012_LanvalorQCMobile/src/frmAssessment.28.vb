@@ -11,6 +11,7 @@ Imports Lanvalor.QC.Common.WinGridSettings
 Imports Lanvalor.QC.Common.DataFunctions
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports System.Data.SqlClient
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

@@ -10,6 +10,7 @@ Imports Infragistics.Win.UltraWinSpellChecker
 Imports System.Windows.Forms
 Imports System.Math
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators
+Imports DataType = Lanvalor.QC.Common.Enumerators.DataType
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

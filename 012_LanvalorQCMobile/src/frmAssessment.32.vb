@@ -10,6 +10,7 @@ Imports Lanvalor.QC.Common
 Imports Infragistics.Win
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators
+Imports DataType = Lanvalor.QC.Common.Enumerators.DataType
 
 #End Region
 

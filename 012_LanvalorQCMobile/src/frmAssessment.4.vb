@@ -6,6 +6,7 @@ Imports InstrumentHandlers
 Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win.UltraWinEditors
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

@@ -2,6 +2,7 @@ Imports Lanvalor.QC.Common
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
 Imports Infragistics.Win.UltraWinEditors
 Imports Infragistics.Win.UltraWinGrid
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form

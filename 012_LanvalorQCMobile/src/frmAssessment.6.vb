@@ -7,6 +7,7 @@ Imports Infragistics.Win.UltraWinGrid
 Imports Infragistics.Win
 Imports System.Data.SqlClient
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators
+Imports DataType = Lanvalor.QC.Common.Enumerators.DataType
 
 Partial Public Class frmAssessment
     Inherits Form

@@ -7,6 +7,7 @@ Imports Lanvalor.QC.Common.SystemGlobals
 Imports Lanvalor.QC.Common.WinGridSettings
 Imports Lanvalor.QC.Common.DataFunctions
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
     Inherits Form

@@ -10,6 +10,7 @@ Imports Infragistics.Win
 Imports Infragistics.Win.UltraWinCalcManager
 Imports System.ComponentModel
 Imports RentaRio.Lanvalor.QC.HelpersAndExtensions
+Imports Enumerators = Lanvalor.QC.Common.Enumerators
 
 Partial Public Class frmAssessment
     Inherits Form

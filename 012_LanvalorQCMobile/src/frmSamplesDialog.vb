@@ -923,7 +923,7 @@ Public Class frmSamplesDialog
             End If
 
             If frmCombo.ShowDialog(myForms.AppMDIForm) = Windows.Forms.DialogResult.OK Then
-                For Each strSample As String In frmCombo.SelectedSamples()
+                For Each strSample As String In frmCombo.SelectedSamples
                     strSample = strSample.Trim
                     EnterSampleNumber(strSample)
                 Next

@@ -72,29 +72,6 @@ namespace Infragistics.Win.UltraWinGrid
         }
     }
 
-    /// <summary>A point of the grid's display, giving the row, cell or header found there.</summary>
-    public class UIElement
-    {
-        private readonly UltraGrid _grid;
-        private readonly UltraGridRow _row;
-        private readonly UltraGridCell _cell;
-        internal UIElement(UltraGrid grid, UltraGridRow row, UltraGridCell cell) { _grid = grid; _row = row; _cell = cell; }
-        public UIElement ElementFromPoint(Point point)
-        {
-            var hit = _grid.HitTest(point.X, point.Y);
-            UltraGridRow row = hit.RowIndex >= 0 ? _grid.RowAtView(hit.RowIndex) : null;
-            UltraGridCell cell = row != null && hit.ColumnIndex >= 0 ? row.Cells[_grid.ColumnAtView(hit.ColumnIndex)] : null;
-            return new UIElement(_grid, row, cell);
-        }
-        public object GetContext(Type type)
-        {
-            if (type == typeof(UltraGridRow)) return _row;
-            if (type == typeof(UltraGridCell)) return _cell;
-            if (type == typeof(UltraGridColumn)) return _cell?.Column;
-            return _cell ?? (object)_row;
-        }
-    }
-
     public class GroupByBox
     {
         public bool Hidden { get; set; }
@@ -460,7 +437,19 @@ namespace Infragistics.Win.UltraWinGrid
         public int Count => List.Count;
         public UltraGridRow this[int index] => List[index];
         public UltraGridRow FilterRow => _grid.FilterRow;
-        public IEnumerator GetEnumerator() => List.ToList().GetEnumerator();
+        public RowEnumerator GetEnumerator() => new RowEnumerator(List.ToList());
+        IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
+    }
+
+    /// <summary>Walks a snapshot of a rows collection.</summary>
+    public class RowEnumerator : IEnumerator
+    {
+        private readonly List<UltraGridRow> _rows; private int _i = -1;
+        internal RowEnumerator(List<UltraGridRow> rows) { _rows = rows; }
+        public UltraGridRow Current => _rows[_i];
+        object IEnumerator.Current => Current;
+        public bool MoveNext() => ++_i < _rows.Count;
+        public void Reset() => _i = -1;
     }
 
     /// <summary>A row: one item of the data source's list, plus the values of unbound columns.</summary>
@@ -522,7 +511,19 @@ namespace Infragistics.Win.UltraWinGrid
         public UltraGridCell this[string key] => this[_row.Band.Columns[key]];
         public UltraGridCell this[int index] => this[_row.Band.Columns[index]];
         public UltraGridCell this[object key] => key is UltraGridColumn col ? this[col] : key is string s ? this[s] : this[Convert.ToInt32(key)];
-        public IEnumerator GetEnumerator() => _row.Band.Columns.Cast<UltraGridColumn>().Select(c => this[c]).ToList().GetEnumerator();
+        public CellEnumerator GetEnumerator() => new CellEnumerator(_row.Band.Columns.Cast<UltraGridColumn>().Select(c => this[c]).ToList());
+        IEnumerator IEnumerable.GetEnumerator() => GetEnumerator();
+    }
+
+    /// <summary>Walks the cells of a row, one per column.</summary>
+    public class CellEnumerator : IEnumerator
+    {
+        private readonly List<UltraGridCell> _cells; private int _i = -1;
+        internal CellEnumerator(List<UltraGridCell> cells) { _cells = cells; }
+        public UltraGridCell Current => _cells[_i];
+        object IEnumerator.Current => Current;
+        public bool MoveNext() => ++_i < _cells.Count;
+        public void Reset() => _i = -1;
     }
 
     /// <summary>A cell: the value of one column in one row, with its own look and editor.</summary>
@@ -636,5 +637,37 @@ namespace Infragistics.Win.UltraWinGrid
     public static class Resources
     {
         public static Infragistics.Shared.ResourceCustomizer Customizer { get; } = new Infragistics.Shared.ResourceCustomizer();
+    }
+}
+
+namespace Infragistics.Win
+{
+    using Infragistics.Win.UltraWinGrid;
+
+    /// <summary>A point of the grid's display, giving the row, cell or column header found there.</summary>
+    public class UIElement
+    {
+        private readonly UltraGrid _grid;
+        private readonly UltraGridRow _row;
+        private readonly UltraGridCell _cell;
+        private readonly ColumnHeader _header;
+        internal UIElement(UltraGrid grid, UltraGridRow row, UltraGridCell cell, ColumnHeader header = null) { _grid = grid; _row = row; _cell = cell; _header = header; }
+        public UIElement ElementFromPoint(Point point)
+        {
+            var hit = _grid.HitTest(point.X, point.Y);
+            if (hit.Type == DataGridViewHitTestType.ColumnHeader)
+                return new UIElement(_grid, null, null, _grid.ColumnAtView(hit.ColumnIndex)?.Header);
+            UltraGridRow row = hit.RowIndex >= 0 ? _grid.RowAtView(hit.RowIndex) : null;
+            UltraGridCell cell = row != null && hit.ColumnIndex >= 0 ? row.Cells[_grid.ColumnAtView(hit.ColumnIndex)] : null;
+            return new UIElement(_grid, row, cell);
+        }
+        public object GetContext(Type type)
+        {
+            if (type == typeof(ColumnHeader)) return _header;
+            if (type == typeof(UltraGridRow)) return _row;
+            if (type == typeof(UltraGridCell)) return _cell;
+            if (type == typeof(UltraGridColumn)) return _cell?.Column;
+            return _cell ?? (object)_row;
+        }
     }
 }

@@ -69,7 +69,7 @@ BEGIN
   INSERT INTO SYNC_Config (ConfigName, ConfigValue) VALUES (ConfigName, ConfigValue)
     ON DUPLICATE KEY UPDATE ConfigValue = VALUES(ConfigValue);
 END//
-CREATE OR REPLACE PROCEDURE SYNC_Log_Save(LogType INT, LogDescription LONGTEXT)
+CREATE OR REPLACE PROCEDURE SYNC_Log_Save(LogType VARCHAR(10), LogDescription LONGTEXT)
 BEGIN
   INSERT INTO SYNC_Log (LogType, LogDescription) VALUES (LogType, LogDescription);
 END//

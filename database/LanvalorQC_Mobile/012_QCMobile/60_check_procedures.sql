@@ -1,0 +1,289 @@
+-- QC Mobile (012) check screen (frmAssessment, through 011 clsResponse, clsDataLookup, clsAssessmentAdmin): the check type,
+-- its header rows, guidance and flags, as the screen reads them when it opens.
+DELIMITER //
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetAssessmentType(AssessmentTypeID INT)
+BEGIN
+  SELECT t.AssessmentTypeName FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetAssessmentFormat(AssessmentTypeID INT)
+BEGIN
+  SELECT t.AssessmentFormatID FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetShowAction(AssessmentTypeID INT)
+BEGIN
+  SELECT t.ShowAction FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+-- clsDataLookup.GetAssessmentTypeStartAction: 0 show the header, 1 open the header search.
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_StartAction(AssessmentTypeID INT)
+BEGIN
+  SELECT t.StartActionID FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+-- clsResponse.GetResponseHeaderCopyAllowed: the user's latest check of the type whose header may be copied (none: no row).
+CREATE OR REPLACE PROCEDURE QRY_AssessmentHeader_CopyAllowed(AssessmentTypeID INT)
+BEGIN
+  SELECT r.ResponseID FROM tblResponse r
+   WHERE r.AssessmentTypeID = AssessmentTypeID AND r.Deleted = 0
+     AND EXISTS (SELECT 1 FROM tblAssessmentHeader h WHERE h.AssessmentTypeID = r.AssessmentTypeID AND h.AllowCopy = 1)
+   ORDER BY r.StartDate DESC LIMIT 1;
+END//
+-- clsResponse.GetAssessmentHeader: the header rows of a check type, in order.
+CREATE OR REPLACE PROCEDURE QRY_AssessmentHeader_List(AssessmentTypeID INT, AssessmentID INT)
+BEGIN
+  SELECT h.AssessmentHeaderID, h.HeaderText, h.DataTypeID, h.DataLookupID, h.CustomLookupID, h.Lookup_DataTypeID,
+         CASE WHEN h.DataTypeID IN (9, 10) THEN 1 ELSE 0 END AS IsCombo, h.ResponseRequired, h.ClearForNewCheck,
+         h.AllowEdit, h.AllowCopy, h.AllowMultiSelect, h.VariableItem, h.IsMultiCheckUnique, h.SourceObjectColumn
+    FROM tblAssessmentHeader h
+   WHERE h.AssessmentTypeID = AssessmentTypeID
+   ORDER BY h.HeaderOrder, h.AssessmentHeaderID;
+END//
+-- clsResponseHeaderMulti: the extra header rows of a saved multi-item check (none kept for a standard check).
+CREATE OR REPLACE PROCEDURE QRY_ResponseHeaderMulti_ResponseList(ResponseID INT)
+BEGIN
+  SELECT h.ResponseHeaderID, h.ResponseID, h.AssessmentHeaderID, h.Response, h.SourceID
+    FROM tblResponseHeader h WHERE h.ResponseID = ResponseID AND 1 = 0;
+END//
+CREATE OR REPLACE PROCEDURE QRY_Guidance_List(GuidanceSource INT, AssessmentID INT)
+BEGIN
+  SELECT g.GuidanceID, g.GuidanceDesc, g.GuidanceString, g.GuidanceURL, g.ProcedureURL, g.SpecificationURL,
+         0 AS NumAttachments, 0 AS NumLinkedAttachments
+    FROM tblGuidance g
+   WHERE g.GuidanceSource = GuidanceSource AND (COALESCE(AssessmentID, 0) = 0 OR g.AssessmentID = AssessmentID);
+END//
+-- 011 SystemGlobals.QAFlagText / QAFlagColour: a QA flag's name and colours (an empty colour takes the default).
+CREATE OR REPLACE PROCEDURE QRY_QAFlag_GetQAFlag(QAFlagID INT)
+BEGIN
+  SELECT f.QAFlag FROM tblQAFlag f WHERE f.QAFlagID = QAFlagID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_QAFlag_GetQAFlagBackColour(QAFlagID INT)
+BEGIN
+  SELECT COALESCE(f.Colour, '') FROM tblQAFlag f WHERE f.QAFlagID = QAFlagID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_QAFlag_GetQAFlagForeColour(QAFlagID INT)
+BEGIN
+  SELECT CASE WHEN f.Colour IS NULL THEN '' ELSE 'White' END FROM tblQAFlag f WHERE f.QAFlagID = QAFlagID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_DataLookup_SourceCommand(DataLookupID INT)
+BEGIN
+  SELECT l.SourceCommand FROM tblDataLookup l WHERE l.DataLookupID = DataLookupID;
+END//
+-- The items of the supplier and stock code lookups.
+CREATE OR REPLACE PROCEDURE QRY_DataLookup_Supplier()
+BEGIN
+  SELECT s.SupplierID, s.SupplierName FROM tblSupplier s ORDER BY s.SupplierName;
+END//
+CREATE OR REPLACE PROCEDURE QRY_DataLookup_StockCode()
+BEGIN
+  SELECT c.StockCodeID, CONCAT(c.StockCode, ' ', c.StockCodeDescription) FROM tblStockCode c WHERE c.Deleted = 0 ORDER BY c.StockCode;
+END//
+CREATE OR REPLACE PROCEDURE DEL_TEMP_ResponseHeader(UserID INT)
+BEGIN
+  DELETE FROM TEMP_ResponseHeader WHERE TEMP_ResponseHeader.UserID = UserID;
+END//
+CREATE OR REPLACE PROCEDURE APP_TEMP_ResponseHeader(UserID INT, AssessmentHeaderID INT, Header_SourceID INT, Header_Text VARCHAR(500),
+    AssessmentTargetTypeID INT, SourceObjectID INT, SourceObjectText VARCHAR(500))
+BEGIN
+  INSERT INTO TEMP_ResponseHeader (UserID, AssessmentHeaderID, Header_SourceID, Header_Text, AssessmentTargetTypeID, SourceObjectID, SourceObjectText)
+  VALUES (UserID, AssessmentHeaderID, Header_SourceID, Header_Text, AssessmentTargetTypeID, SourceObjectID, SourceObjectText);
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentHeader_GetLookupTargetType(AssessmentHeaderID INT)
+BEGIN
+  SELECT t.AssessmentTargetTypeID, t.LookupSP, t.SourceObjectColumn FROM tblAssessmentHeaderTarget t
+   WHERE t.AssessmentHeaderID = AssessmentHeaderID;
+END//
+-- The checks of the type that can be carried out for the header entered (TEMP_ResponseHeader): a check for a stock code
+-- only when that stock code was chosen (header lookup 2), a check for no stock code always.
+CREATE OR REPLACE PROCEDURE QRY_Assessment_ActiveComboUser(UserID INT, AssessmentTypeID INT)
+BEGIN
+  SELECT a.AssessmentID, a.AssessmentName FROM tblAssessment a
+   WHERE a.AssessmentTypeID = AssessmentTypeID AND a.Active = 1
+     AND (a.StockCodeID IS NULL OR EXISTS (SELECT 1 FROM TEMP_ResponseHeader t JOIN tblAssessmentHeader h ON h.AssessmentHeaderID = t.AssessmentHeaderID
+                                            WHERE t.UserID = UserID AND h.DataLookupID = 2 AND t.Header_SourceID = a.StockCodeID))
+   ORDER BY a.AssessmentName;
+END//
+CREATE OR REPLACE PROCEDURE QRY_Assessment_ActiveCombo(UserID INT, AssessmentTypeID INT)
+BEGIN
+  SELECT a.AssessmentID, a.AssessmentName FROM tblAssessment a
+   WHERE a.AssessmentTypeID = AssessmentTypeID AND a.Active = 1 ORDER BY a.AssessmentName;
+END//
+-- clsAssessmentType (its settings row, one column per setting).
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetDetail(UserID INT, AssessmentTypeID INT)
+BEGIN
+  SELECT t.AssessmentTypeID, t.AssessmentTypeName, t.AssessmentFormatID AS AssessmentFormat, CAST(0 AS INT) AS CanLinkAQC
+    FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+-- The checks of the type carried out between the dates (previous checks tab), newest first; with ShowOutstanding only
+-- those not completed, with AssessmentID only that check.
+CREATE OR REPLACE PROCEDURE QRY_Response_PreviousList(AssessmentTypeID INT, DateFrom DATETIME(3), DateTo DATETIME(3), UserID INT,
+    AssessmentID INT, ShowOutstanding BOOLEAN, DisplayMode INT)
+BEGIN
+  SELECT r.ResponseID, a.AssessmentName, sup.Response AS Supplier, r.StartDate, r.EndDate, u.FullName AS CheckedBy,
+         r.Actual_Score, r.Actual_QAFlagID, CAST(NULL AS INT) AS Override_QAFlagID, 0 AS NumAttachments,
+         r.ResponseStatus AS IsApproved, 0 AS MultiCheckLevel, 0 AS IsWebCheck
+    FROM tblResponse r
+    JOIN tblAssessment a ON a.AssessmentID = r.AssessmentID
+    LEFT JOIN tblUser u ON u.UserID = r.UserID
+    LEFT JOIN (SELECT h.ResponseID, h.Response FROM tblResponseHeader h JOIN tblAssessmentHeader ah ON ah.AssessmentHeaderID = h.AssessmentHeaderID
+                WHERE ah.DataLookupID = 1) sup ON sup.ResponseID = r.ResponseID
+   WHERE r.AssessmentTypeID = AssessmentTypeID AND r.Deleted = 0 AND r.StartDate BETWEEN DateFrom AND DateTo
+     AND (AssessmentID IS NULL OR r.AssessmentID = AssessmentID)
+     AND (COALESCE(ShowOutstanding, 0) = 0 OR r.ResponseStatus = 0)
+   ORDER BY r.StartDate DESC;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_Combo(UserID INT)
+BEGIN
+  SELECT t.AssessmentTypeID, t.AssessmentTypeName FROM tblAssessmentType t WHERE t.Deleted = 0 ORDER BY t.AssessmentTypeName;
+END//
+-- Starting a check: the user's checks of the same check, not completed, whose header answers are those entered
+-- (TEMP_ResponseHeader), newest first; the screen offers to carry on with the first.
+CREATE OR REPLACE PROCEDURE QRY_TEMP_ResponseHeader_PreviousReponse(UserID INT, AssessmentID INT)
+BEGIN
+  SELECT r.ResponseID, r.StartDate FROM tblResponse r
+   WHERE r.AssessmentID = AssessmentID AND r.UserID = UserID AND r.ResponseStatus = 0 AND r.Deleted = 0
+     AND NOT EXISTS (SELECT 1 FROM TEMP_ResponseHeader t
+                      WHERE t.UserID = UserID
+                        AND NOT EXISTS (SELECT 1 FROM tblResponseHeader h WHERE h.ResponseID = r.ResponseID AND h.AssessmentHeaderID = t.AssessmentHeaderID
+                                           AND (h.SourceID <=> t.Header_SourceID OR h.Response = t.Header_Text)))
+   ORDER BY r.StartDate DESC;
+END//
+-- Completed checks of the same check on the same header within the repeat period (none kept: repeat checks are off).
+CREATE OR REPLACE PROCEDURE QRY_TEMP_ResponseHeader_RepeatCheckReponse(UserID INT, AssessmentID INT)
+BEGIN
+  SELECT r.ResponseID, r.StartDate FROM tblResponse r WHERE r.AssessmentID = AssessmentID AND 1 = 0;
+END//
+-- clsResponse.GetAssessmentQuestions: the question rows of a check, in order, as the check screen lays them out.
+CREATE OR REPLACE PROCEDURE QRY_AssessmentQuestion_List(AssessmentID INT)
+BEGIN
+  SELECT 'QMS_AssessmentQuestion' AS DataSource, q.AssessmentQuestionID, q.QuestionOrder AS SortNumber, q.QuestionText AS Question,
+         q.ParentQuestionID, l.QuestionLevelName AS QuestionLevel, q.QuestionLevel AS QuestionLevelID, q.DataTypeID, q.DataLookupID,
+         q.CustomLookupID, CAST(NULL AS INT) AS DataLookupDataTypeID, CAST(NULL AS INT) AS Lookup_DataTypeID,
+         CASE WHEN q.DataTypeID IN (9, 10) THEN 1 ELSE 0 END AS IsCombo, q.GuidanceID, q.ShortGuidance,
+         CASE WHEN q.HasSamples THEN -1 ELSE 0 END AS HasSamples, q.ResponseRequired, q.ScoreCalculationID, q.Hide,
+         CAST(NULL AS CHAR(50)) AS Sys_Question, q.ResponseFormula, q.ScoreFormula, q.Sample_DataTypeID, q.CopyRepeatCheck,
+         q.InstrumentID, q.SampleSummaryID, CAST(NULL AS INT) AS LookupAssessmentQuestionID, CAST(NULL AS INT) AS LookupSampleSet,
+         q.Acceptable_Numeric_Min, q.Acceptable_Numeric_Max, 0 AS DisplayWarning
+    FROM tblAssessmentQuestion q LEFT JOIN tblQuestionLevel l ON l.QuestionLevelID = q.QuestionLevel
+   WHERE q.AssessmentID = AssessmentID
+   ORDER BY q.QuestionOrder, q.AssessmentQuestionID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_Assessment_GetAssessmentDisplay(AssessmentID INT)
+BEGIN
+  SELECT a.DisplayMode FROM tblAssessment a WHERE a.AssessmentID = AssessmentID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentQuestionConstraint_List(AssessmentID INT)
+BEGIN
+  SELECT c.*, q.AssessmentID, f.QAFlag FROM tblAssessmentQuestionConstraint c JOIN tblAssessmentQuestion q ON q.AssessmentQuestionID = c.AssessmentQuestionID
+    LEFT JOIN tblQAFlag f ON f.QAFlagID = c.QAFlagID
+   WHERE q.AssessmentID = AssessmentID ORDER BY c.AssessmentQuestionID, c.ConstraintOrder, c.AssessmentQuestionConstraintID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentConstraint_List(AssessmentID INT)
+BEGIN
+  SELECT c.* FROM tblAssessmentConstraint c WHERE c.AssessmentID = AssessmentID
+   ORDER BY c.AssessmentConstraintTypeID, c.Constraint_Score_Min DESC;
+END//
+CREATE OR REPLACE PROCEDURE QRY_ResponseQuestionSample_ResponseList(ResponseID INT)
+BEGIN
+  SELECT s.ResponseSampleID, s.ResponseQuestionID, s.AssessmentQuestionID, s.SampleNo, s.Sample_Numeric, s.Sample_Boolean,
+         s.Recommended_QAFlagID
+    FROM tblResponseQuestionSample s WHERE s.ResponseID = ResponseID ORDER BY s.AssessmentQuestionID, s.SampleNo, s.ResponseSampleID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AllowCompletionWithNoAssessment(AssessmentTypeID INT)
+BEGIN
+  SELECT 0 FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+-- The procedure that validates a check type's header (its name; NULL: none).
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetValidateHeaderSP(AssessmentTypeID INT)
+BEGIN
+  SELECT t.ValidateHeaderSP FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetValidateAttachment(AssessmentTypeID INT)
+BEGIN
+  SELECT 0 FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentFooter_List(AssessmentTypeID INT, AssessmentID INT)
+BEGIN
+  SELECT f.AssessmentFooterID, f.FooterText, f.DataTypeID, f.DataLookupID, f.CustomLookupID, CAST(NULL AS INT) AS Lookup_DataTypeID,
+         CASE WHEN f.DataTypeID IN (9, 10) THEN 1 ELSE 0 END AS IsCombo, f.ResponseRequired
+    FROM tblAssessmentFooter f WHERE f.AssessmentTypeID = AssessmentTypeID ORDER BY f.FooterOrder, f.AssessmentFooterID;
+END//
+-- Saving a check (clsResponse.SaveResponse): insert or update, giving the ResponseID.
+CREATE OR REPLACE PROCEDURE SAVE_Response(ResponseID INT, AssessmentID INT, StartDate DATETIME(3), EndDate DATETIME(3), Comments LONGTEXT,
+    Recommended_Score DECIMAL(18,4), Recommended_QAFlagID INT, Actual_Score DECIMAL(18,4), Actual_QAFlagID INT, ResponseStatus INT,
+    QuantityReceived INT, QuantityChecked INT, QuantityAccepted INT, QuantityRejected INT, QuantityReplaced INT, UserID INT,
+    AssessmentTypeID INT, AQCResponseGUID CHAR(36), ParentResponseGUID CHAR(36), RecordStatus INT)
+BEGIN
+  DECLARE vID INT DEFAULT COALESCE(ResponseID, 0);
+  IF vID > 0 AND EXISTS (SELECT 1 FROM tblResponse r WHERE r.ResponseID = vID) THEN
+    UPDATE tblResponse r SET r.EndDate = EndDate, r.Comments = Comments, r.Recommended_Score = Recommended_Score,
+           r.Recommended_QAFlagID = Recommended_QAFlagID, r.Actual_Score = Actual_Score, r.Actual_QAFlagID = Actual_QAFlagID,
+           r.ResponseStatus = ResponseStatus, r.QuantityReceived = QuantityReceived, r.QuantityChecked = QuantityChecked,
+           r.QuantityAccepted = QuantityAccepted, r.QuantityRejected = QuantityRejected
+     WHERE r.ResponseID = vID;
+  ELSE
+    INSERT INTO tblResponse (ResponseGUID, AssessmentID, AssessmentTypeID, UserID, StartDate, EndDate, ResponseStatus, Comments,
+        QuantityReceived, QuantityChecked, QuantityAccepted, QuantityRejected, Recommended_Score, Recommended_QAFlagID, Actual_Score, Actual_QAFlagID)
+    VALUES (UUID(), AssessmentID, AssessmentTypeID, UserID, StartDate, EndDate, COALESCE(ResponseStatus, 0), Comments,
+        QuantityReceived, QuantityChecked, QuantityAccepted, QuantityRejected, Recommended_Score, Recommended_QAFlagID, Actual_Score, Actual_QAFlagID);
+    SET vID = LAST_INSERT_ID();
+  END IF;
+  SELECT r.ResponseID, r.ResponseGUID FROM tblResponse r WHERE r.ResponseID = vID;
+END//
+CREATE OR REPLACE PROCEDURE SAVE_ResponseHeader(ResponseHeaderID INT, ResponseID INT, UserID INT, AssessmentHeaderID INT,
+    Header_Boolean BOOLEAN, Header_Date DATETIME(3), Header_Numeric DECIMAL(18,4), Header_SourceID INT, Header_Text VARCHAR(500))
+BEGIN
+  DECLARE vID INT DEFAULT COALESCE(ResponseHeaderID, 0);
+  IF vID = 0 THEN
+    SELECT h.ResponseHeaderID INTO vID FROM tblResponseHeader h WHERE h.ResponseID = ResponseID AND h.AssessmentHeaderID = AssessmentHeaderID LIMIT 1;
+  END IF;
+  IF COALESCE(vID, 0) > 0 THEN
+    UPDATE tblResponseHeader h SET h.Response = Header_Text, h.SourceID = Header_SourceID, h.Header_Boolean = Header_Boolean,
+           h.Header_Date = Header_Date, h.Header_Numeric = Header_Numeric WHERE h.ResponseHeaderID = vID;
+  ELSE
+    INSERT INTO tblResponseHeader (ResponseID, AssessmentHeaderID, Response, SourceID, Header_Boolean, Header_Date, Header_Numeric)
+    VALUES (ResponseID, AssessmentHeaderID, Header_Text, Header_SourceID, Header_Boolean, Header_Date, Header_Numeric);
+    SET vID = LAST_INSERT_ID();
+  END IF;
+  SELECT vID;
+END//
+CREATE OR REPLACE PROCEDURE SAVE_ResponseQuestion(ResponseQuestionID INT, ResponseID INT, UserID INT, AssessmentQuestionID INT,
+    Response_Boolean BOOLEAN, Response_Date DATETIME(3), Response_Numeric DECIMAL(18,4), Response_SourceID INT, Response_Text VARCHAR(500),
+    QuestionComment LONGTEXT, Score DECIMAL(18,4), Recommended_QAFlagID INT)
+BEGIN
+  DECLARE vID INT DEFAULT COALESCE(ResponseQuestionID, 0);
+  IF vID = 0 THEN
+    SELECT q.ResponseQuestionID INTO vID FROM tblResponseQuestion q WHERE q.ResponseID = ResponseID AND q.AssessmentQuestionID = AssessmentQuestionID LIMIT 1;
+  END IF;
+  IF COALESCE(vID, 0) > 0 THEN
+    UPDATE tblResponseQuestion q SET q.Response = COALESCE(Response_Text, CAST(Response_Numeric AS CHAR), CAST(Response_Boolean AS CHAR)),
+           q.SourceID = Response_SourceID, q.Response_Boolean = Response_Boolean, q.Response_Date = Response_Date,
+           q.Response_Numeric = Response_Numeric, q.QuestionComment = QuestionComment, q.Score = Score, q.QAFlagID = Recommended_QAFlagID
+     WHERE q.ResponseQuestionID = vID;
+  ELSE
+    INSERT INTO tblResponseQuestion (ResponseID, AssessmentQuestionID, Response, SourceID, Response_Boolean, Response_Date, Response_Numeric,
+        QuestionComment, Score, QAFlagID)
+    VALUES (ResponseID, AssessmentQuestionID, COALESCE(Response_Text, CAST(Response_Numeric AS CHAR), CAST(Response_Boolean AS CHAR)),
+        Response_SourceID, Response_Boolean, Response_Date, Response_Numeric, QuestionComment, Score, Recommended_QAFlagID);
+    SET vID = LAST_INSERT_ID();
+  END IF;
+  SELECT vID;
+END//
+CREATE OR REPLACE PROCEDURE SAVE_ResponseFooter(ResponseFooterID INT, ResponseID INT, UserID INT, AssessmentFooterID INT,
+    Footer_Boolean BOOLEAN, Footer_Date DATETIME(3), Footer_Numeric DECIMAL(18,4), Footer_SourceID INT, Footer_Text VARCHAR(500))
+BEGIN
+  DELETE FROM tblResponseFooter WHERE tblResponseFooter.ResponseID = ResponseID AND tblResponseFooter.AssessmentFooterID = AssessmentFooterID;
+  INSERT INTO tblResponseFooter (ResponseID, AssessmentFooterID, Response, SourceID, Footer_Boolean, Footer_Date, Footer_Numeric)
+  VALUES (ResponseID, AssessmentFooterID, Footer_Text, Footer_SourceID, Footer_Boolean, Footer_Date, Footer_Numeric);
+  SELECT LAST_INSERT_ID();
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_SaveAction(AssessmentTypeID INT)
+BEGIN
+  SELECT t.SaveActionType, t.SaveAction FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_CompleteAction(AssessmentTypeID INT)
+BEGIN
+  SELECT t.CompleteActionType, t.CompleteAction FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+CREATE OR REPLACE PROCEDURE QRY_AssessmentType_QCActionAction(AssessmentTypeID INT)
+BEGIN
+  SELECT t.QCActionActionType, t.QCActionAction FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+DELIMITER ;

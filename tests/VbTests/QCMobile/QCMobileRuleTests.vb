@@ -1,0 +1,114 @@
+Imports System.Windows.Forms
+Imports Lanvalor.QC.Common
+Imports Lanvalor.QC.Mobile
+Imports VbTests.QCCommon
+Imports Xunit
+
+Namespace QCMobile
+
+    ''' <summary>The rules QC Mobile's answers rest on: sample limits and formulas, sample counts, the number pad's input.</summary>
+    Public Class QCMobileRuleTests
+        Inherits MobileTest
+
+        ''' <summary>Types each sample into the samples dialog (number box, Enter) and returns each sample's flag.</summary>
+        Private Shared Function EnterSamples(f As frmSamplesDialog, ParamArray values As Decimal()) As Integer()
+            Dim box = DialogDriver.Ctl(Of NumericUpDown)(f, "numSample")
+            Dim onKeyUp = GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Dim grid = DialogDriver.Ctl(Of Infragistics.Win.UltraWinGrid.UltraGrid)(f, "gridSamples")
+            Dim flags As New List(Of Integer)
+            For Each v In values
+                box.Value = v
+                onKeyUp.Invoke(box, {New KeyEventArgs(Keys.Enter)})
+                Dim flag = grid.Rows(grid.Rows.Count - 1).Cells("Recommended_QAFlagID").Value
+                flags.Add(If(IsDBNull(flag), 0, CInt(flag)))
+            Next
+            Return flags.ToArray()
+        End Function
+
+        <Fact>
+        Public Sub SampleLimits_FirstLimitHeldGivesItsFlag_OutsideTheGreenLimitsIsRed()
+            QcSession.Dialogs.Answer(Function(d) False)
+            Dim flags = QcSession.Run(Function()
+                                          Using f = QCMobileJobTests.SamplesDialog()
+                                              f.Show()
+                                              ' Firmness: green 4 to 9 kgf, amber 3 to 4 kgf (a limit value meets both: green, the first).
+                                              Return EnterSamples(f, 4, 3.2D, 2.5D, 9.5D, 7)
+                                          End Using
+                                      End Function)
+            Assert.Equal({1, 2, 3, 3, 1}, flags)
+        End Sub
+
+        <Fact>
+        Public Sub SampleLimits_FormulaLimitsReadOtherAnswersAndTheHeader()
+            ' A question whose samples must lie between a quarter of question 7's answer and the header's received
+            ' quantity / 24 (with answer 20 and header 240: 5 to 10 kgf).
+            Query("INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionText, DataTypeID, HasSamples, MinSampleCount, SampleSummaryID) VALUES (90, 1, 'Firmness by formula', 8, 1, 1, 4)")
+            Query("INSERT INTO tblAssessmentSampleConstraint (AssessmentQuestionID, SampleConstraint_Formula_Min, SampleConstraint_Formula_Max, QAFlagID) VALUES (90, '[Response(7)] / 4', '[Header(4)] / 24', 1)")
+            Try
+                QcSession.Dialogs.Answer(Function(d) False)
+                Dim flags = QcSession.Run(Function()
+                                              Using f = QCMobileJobTests.SamplesDialog()
+                                                  f.AssessmentQuestionID = 90
+                                                  f.QuestionResponsesDataTable.Rows.Add(90, Nothing, Nothing, Nothing, Nothing)
+                                                  f.Show()
+                                                  Return EnterSamples(f, 4.5D, 6, 10.5D)
+                                              End Using
+                                          End Function)
+                Assert.Equal({3, 1, 3}, flags)
+            Finally
+                Query("DELETE FROM tblAssessmentSampleConstraint WHERE AssessmentQuestionID = 90")
+                Query("DELETE FROM tblAssessmentQuestion WHERE AssessmentQuestionID = 90")
+            End Try
+        End Sub
+
+        <Fact>
+        Public Sub Samples_FewerThanTheMinimumAreRefused_EnoughGiveTheirAverage()
+            Dim refused As Boolean = False
+            QcSession.Dialogs.Answer(Function(d)
+                                         refused = TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_MinSampleCount").Replace("{MINCOUNT}", "3")
+                                         Return refused AndAlso DialogDriver.Reply(d, DialogResult.OK)
+                                     End Function)
+            Dim result = QcSession.Run(Function()
+                                           Using f = QCMobileJobTests.SamplesDialog()
+                                               f.Show()
+                                               EnterSamples(f, 5, 6)
+                                               DialogDriver.Ctl(Of Button)(f, "btnEnterSummary").PerformClick()
+                                               Application.DoEvents()
+                                               Dim afterTwo = f.DialogResult
+                                               EnterSamples(f, 8)
+                                               DialogDriver.Ctl(Of Button)(f, "btnEnterSummary").PerformClick()
+                                               Return Tuple.Create(afterTwo, f.DialogResult, f.ReturnValue)
+                                           End Using
+                                       End Function)
+            Assert.True(refused, "minimum sample count message; seen: " & String.Join("; ", QcSession.Dialogs.Seen))
+            Assert.NotEqual(DialogResult.OK, result.Item1)
+            Assert.Equal(DialogResult.OK, result.Item2)
+            Assert.Equal(Math.Round(19 / 3, 2), Math.Round(CDbl(result.Item3), 2))
+        End Sub
+
+        <Fact>
+        Public Sub NumberPad_DropsALeadingZero_PrefixesOneMinus_RefusesADecimalPointWhenWholeNumbers()
+            QcSession.Dialogs.Answer(Function(d) False)
+            Dim texts = QcSession.Run(Function()
+                                          Using f As New frmNumberPad With {.AllowDecimal = False}
+                                              f.Show()
+                                              Dim press = Sub(keys As String())
+                                                              For Each k In keys
+                                                                  DialogDriver.Ctl(Of Button)(f, k).PerformClick()
+                                                              Next
+                                                          End Sub
+                                              press({"btn_0", "btn_7"})
+                                              Dim first = f.txtValue.Text
+                                              Dim onKeyUp = GetType(Form).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                                              onKeyUp.Invoke(f, {New KeyEventArgs(Keys.OemMinus)})
+                                              onKeyUp.Invoke(f, {New KeyEventArgs(Keys.OemMinus)})
+                                              onKeyUp.Invoke(f, {New KeyEventArgs(Keys.OemPeriod)})
+                                              Return {first, f.txtValue.Text, CStr(DialogDriver.Ctl(Of Button)(f, "btn_DP").Enabled)}
+                                          End Using
+                                      End Function)
+            Assert.Equal({"7", "-7", "False"}, texts)
+        End Sub
+
+    End Class
+
+End Namespace
