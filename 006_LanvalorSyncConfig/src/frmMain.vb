@@ -360,6 +360,7 @@ Public Class frmMain
   Private Sub btnSyncLight_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnSyncLight.Click, btnSyncFull.Click
     'Runs a manual trigger of sync
     SyncClient = New clsSyncClient
+    SyncClient.SyncMode = If(sender Is btnSyncFull, Global.Lanvalor.Sync.Common.LanvalorWcfService.eSyncMode.FullSync, Global.Lanvalor.Sync.Common.LanvalorWcfService.eSyncMode.LightSync)
 
     Try
       ' We do a light-weight key exchange sequence with the server 

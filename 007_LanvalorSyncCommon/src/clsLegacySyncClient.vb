@@ -10,7 +10,7 @@ Public Class clsLegacySyncClient
     Public Overrides Function GetRemoteVersion() As String
         Dim client = NewServiceClient()
         Try
-            Return client.ConnectionStatus()
+            Return Detached(Function() client.ConnectionStatus())
         Finally
             CloseClient(client)
         End Try

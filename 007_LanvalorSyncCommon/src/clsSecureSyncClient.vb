@@ -12,7 +12,7 @@ Public Class clsSecureSyncClient
     Public Overrides Function GetRemoteVersion() As String
         Dim client = NewServiceClient()
         Try
-            Return client.GetVersion()
+            Return Detached(Function() client.GetVersion())
         Finally
             CloseClient(client)
         End Try

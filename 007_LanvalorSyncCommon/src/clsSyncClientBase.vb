@@ -92,7 +92,7 @@ Public MustInherit Class clsSyncClientBase
         If String.IsNullOrEmpty(Link.ServiceUrl) Then Return False
         Dim client = NewServiceClient()
         Try
-            Return client.PingService()
+            Return Detached(Function() client.PingService())
         Catch ex As Exception
             Log.SaveErrorLogEntry(ex, "SyncClient PingServer " & Link.ServiceUrl, eErrorLevel.Warning)
             Return False
@@ -171,6 +171,24 @@ Public MustInherit Class clsSyncClientBase
 
 #Region " Sync "
     Public Function Sync() As Boolean Implements ISyncClient.Sync
+        Return Detached(AddressOf RunSync)
+    End Function
+
+    ''' <summary>
+    ''' Runs the service calls with no synchronization context: the callers sync on their UI thread,
+    ''' where a WCF call that hands its reply to that thread's context would wait on itself.
+    ''' </summary>
+    Protected Shared Function Detached(Of T)(work As Func(Of T)) As T
+        Dim context = Threading.SynchronizationContext.Current
+        Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
+        Try
+            Return work()
+        Finally
+            Threading.SynchronizationContext.SetSynchronizationContext(context)
+        End Try
+    End Function
+
+    Private Function RunSync() As Boolean
         Dim mode As eSyncMode = If(SyncMode.HasValue, SyncMode.Value, If(GetNextSyncDate(True) <= Now, eSyncMode.FullSync, eSyncMode.LightSync))
         Link.SyncMode = mode
         SyncWarnings = New StringBuilder
@@ -394,6 +412,10 @@ Public MustInherit Class clsSyncClientBase
 
 #Region " Specs and application "
     Public Function DownloadSpec(assessmentGuid As Guid, strSpecFile As String) As Boolean Implements ISyncClient.DownloadSpec
+        Return Detached(Function() RunDownloadSpec(assessmentGuid, strSpecFile))
+    End Function
+
+    Private Function RunDownloadSpec(assessmentGuid As Guid, strSpecFile As String) As Boolean
         Dim client = NewServiceClient()
         Try
             If Not OpenLink(client) Then Return False
@@ -401,11 +423,14 @@ Public MustInherit Class clsSyncClientBase
             Dim compressed As Byte() = RemoteDownloadSpecification(client, assessmentGuid, length)
             If compressed Is Nothing Then Return False
             File.WriteAllBytes(strSpecFile, DecompressImage(compressed, length))
+            ' The service answers Date.MinValue for a spec it has no date for.
+            Dim lastUpdate As Date = RemoteGetAssessmentLastUpdate(client, assessmentGuid)
             LocalExecute("SYNC_OfflineSpec_FileDownloaded", New SqlParameter("@AssessmentGUID", assessmentGuid), New SqlParameter("@SpecReportFile", strSpecFile),
-                         New SqlParameter("@LastUpdate", RemoteGetAssessmentLastUpdate(client, assessmentGuid)))
+                         New SqlParameter("@LastUpdate", If(lastUpdate = Date.MinValue, CObj(DBNull.Value), lastUpdate)))
             Return True
         Catch ex As Exception
             Log.SaveErrorLogEntry(ex, "SyncClient DownloadSpec", eErrorLevel.Error)
+            WriteToLog("Spec download failed: " & ex.Message)
             Return False
         Finally
             CloseClient(client)

@@ -731,7 +731,7 @@ Public Class frmProductionIn
                                 intProductionInputID = cl.ExecuteAppend(PMdb.cnn, "ProductionInputID")
 
                                 If intProductionInputID > 0 Then
-                                    item.AddMovement(eMovementSource.Production, intProductionInputID, Nothing, "", "")
+                                    item.AddMovement(eMovementSource.JobInput, intProductionInputID, Nothing, "", "")
                                 End If
                                 Exit For
                             End If

@@ -134,7 +134,7 @@ Public Class frmProductionJobs
             cboPriority.SelectedIndex = 0
         Else
             ' A job number such as 42 displays as 000042.
-            lblNo.Text = Format(gProductionID, "000000")
+            lblNo.Text = Strings.Format(gProductionID, "000000")
             lblNo.ForeColor = Color.MidnightBlue
 
             ' Now get the rest of the data

@@ -844,7 +844,7 @@ Public Class frmProductionOut
                             'Sales Order has been selected and return combo is filled only
                             'when output process has ben chosen in outtake method
                             'therefore it should never be allocated
-                            mBatch.PrimaryItem.AllocateToOrder(cboSalesOrder.ID)
+                            mBatch.PrimaryItem.AllocateToOrder(cboSalesOrder.ID, -1)
                         End If
                     End If
                 End If

@@ -257,9 +257,10 @@ Partial Public Class frmSalesForecast
                         rowData.Item("Customer") = r.Item("CustomerName")
                         rowData.Item("UnitName") = r.Item("UnitName")
                         rowData.Item("QuantityPerUnit") = r.Item("QuantityPerUnit")
-                        ' Items with StockTypeID 3 get an icon in column 6 (UnitName).
+                        ' Items with StockTypeID 3 get an icon in the AdjustMix column, where a
+                        ' double-click opens their mix (flexForecast_DoubleClick).
                         If SystemFunctions.NullToZero(r.Item("StockTypeID"), 0) = 3 Then
-                            .SetCellImage(rowData.Index, 6, images.LoadResource("Textdoc_16x16"))
+                            .SetCellImage(rowData.Index, .Cols("AdjustMix").Index, images.LoadResource("Textdoc_16x16"))
                         End If
                     Loop
                     .TopRow = 1

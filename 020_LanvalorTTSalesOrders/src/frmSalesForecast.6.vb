@@ -232,11 +232,11 @@ Partial Public Class frmSalesForecast
                             N = .Col + 1
                         Case 1
                             If nQty > 0 Then
-                                ' Spreading divides the quantity over the days up to the target,
-                                ' counting both ends. For example, a column dated the 1st with a
-                                ' target of the 10th gives nDay = 10, so a quantity of 50 becomes
-                                ' 5.
-                                nDay = DateDiff(DateInterval.Day, CDate(.Cols(.Col).UserData), dtpFunction.Value) + 1
+                                ' Spreading divides the quantity over the days the loop below
+                                ' fills: from the column's day up to the day before the target.
+                                ' For example, a column dated the 1st with a target of the 11th
+                                ' gives nDay = 10, so a quantity of 50 becomes 5 on each of 10 days.
+                                nDay = DateDiff(DateInterval.Day, CDate(.Cols(.Col).UserData), dtpFunction.Value)
                                 nQty = nQty / nDay
                             End If
                     End Select

@@ -13,24 +13,11 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
             if (!String.IsNullOrEmpty(serviceUrl)) {
                 if (serviceUrl.ToLower().StartsWith("https")) {
                     client = new MicroSyncServiceClient(
-                                                        new WSHttpBinding("wsHttp") {
-                                                            Security = {
-                                                                           Mode = SecurityMode.Transport
-                                                                       }
-                                                        },
+                                                        new BasicHttpBinding(BasicHttpSecurityMode.Transport),
                                                         new EndpointAddress(serviceUrl));
                 } else {
                     client = new MicroSyncServiceClient(
-                                                        new WSHttpBinding("wsHttp") {
-                                                                                        Security = {
-                                                                                                       Transport = {
-                                                                                                                       ClientCredentialType
-                                                                                                                           =
-                                                                                                                           HttpClientCredentialType
-                                                                                                                               .None
-                                                                                                                   }
-                                                                                                   }
-                                                                                    },
+                                                        new BasicHttpBinding(),
                                                         new EndpointAddress(serviceUrl));
                 }
             } else {
