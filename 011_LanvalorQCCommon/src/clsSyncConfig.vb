@@ -309,7 +309,9 @@ Public Class clsSyncConfig
     ''' </summary>
     Private Function EncryptWithServerPublicKey(password As String) As String
         Dim serverPublicKey As New RSACryptoServiceProvider
-        serverPublicKey.ImportCspBlob(Convert.FromBase64String(_serverPublicRsaKey170201))
+        ' The sync server this device talks to may name its own key (setting Sync_ServerPublicKey).
+        Dim strKey As String = If(TryCast(GetConfigSetting("Sync_ServerPublicKey"), String), "")
+        serverPublicKey.ImportCspBlob(Convert.FromBase64String(If(strKey <> "", strKey, _serverPublicRsaKey170201)))
 
         Return Convert.ToBase64String(serverPublicKey.Encrypt(Text.Encoding.UTF8.GetBytes(password), True))
     End Function

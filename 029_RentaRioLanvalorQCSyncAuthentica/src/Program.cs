@@ -15,7 +15,8 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
             var rsa = new RSACryptoServiceProvider();
             // The embedded blob holds the server's public key; with OAEP padding, 1024-bit RSA can
             // encrypt at most 86 bytes, so a longer UTF-8 password makes Encrypt throw.
-            rsa.ImportCspBlob(Convert.FromBase64String(_serverPublicRsaKey170201));
+            // The sync server may name its own key (appSetting Sync_ServerPublicKey).
+            rsa.ImportCspBlob(Convert.FromBase64String(System.Configuration.ConfigurationManager.AppSettings["Sync_ServerPublicKey"] ?? _serverPublicRsaKey170201));
             return Convert.ToBase64String(rsa.Encrypt(Encoding.UTF8.GetBytes(password), true));
         }
 
