@@ -1,0 +1,215 @@
+Imports System.Windows.Forms
+Imports Lanvalor.TT.Common
+Imports VbTests.Procurement
+Imports Xunit
+
+Namespace SalesOrders
+
+    ''' <summary>The rules the Sales Orders jobs rest on, grouped by screen.</summary>
+    Public Class SalesRuleTests
+
+        Private Shared Function ForecastLines(ByVal d As SalesData) As DataTable
+            Return ProcurementFixture.Table("SELECT o.SalesOrderID, o.DateRequired, i.StockCodeID, i.QuantityOrdered, i.UnitQuantity, i.RecordStatus FROM PM_SalesOrder o " &
+                                            "JOIN PM_SalesOrderItems i ON i.SalesOrderID = o.SalesOrderID WHERE o.DepotID = @p0 AND o.OrderStatus = 1 ORDER BY o.DateRequired, i.SalesItemID", d.HeadID)
+        End Function
+
+        ' ---------------------------------------------------------------- sales forecast entry
+        <Fact>
+        Public Sub SalesForecast_TodayIsReadOnlyAndUnitsEditedLaterReplaceTheLineOnTheDaysOneOrder()
+            Dim d As New SalesData()
+            Dim day As Date = Date.Today.AddDays(1)
+            Ui.Run(Sub(ui)
+                       Dim flex = SalesJobTests.OpenForecast(d)
+                       Dim r = SalesData.FindRow(flex, 1, d.HeadID, 3, d.Product)
+                       Assert.Throws(Of InvalidOperationException)(Sub() SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", Date.Today), "5"))
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "40")
+                       ' Units replace the quantity: 6 boxes of 10.
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "UnitQuantity", day), "6")
+                       Assert.Equal(60D, CDec(flex(r, SalesData.DayCol(flex, "Prov", day))))
+                   End Sub)
+            Dim lines = ForecastLines(d).Rows
+            Assert.Equal(1, lines.Count)
+            Assert.Equal({60D, 6D, 20D}, {CDec(lines(0)("QuantityOrdered")), CDec(lines(0)("UnitQuantity")), CDec(lines(0)("RecordStatus"))})
+        End Sub
+
+        <Fact>
+        Public Sub SalesForecast_SpreadSharesTheQuantityOverTheDaysBeforeTheTargetDate()
+            Dim d As New SalesData()
+            Dim day As Date = Date.Today.AddDays(1)
+            Ui.Run(Sub(ui)
+                       Dim flex = SalesJobTests.OpenForecast(d)
+                       Dim f = flex.FindForm()
+                       Dim r = SalesData.FindRow(flex, 1, d.HeadID, 3, d.Product)
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "90")
+                       ' The functions sit in the info panel, which opens collapsed.
+                       SalesData.Ctl(Of Infragistics.Win.Misc.UltraExpandableGroupBox)(f, "grpeInfo").Expanded = True
+                       SalesData.Ctl(Of ComboBox)(f, "cboFunctions").SelectedIndex = 1
+                       SalesData.Ctl(Of DateTimePicker)(f, "dtpFunction").Value = day.AddDays(2)
+                       SalesData.Click(f, "btnFunction")
+                       Assert.Empty(ui.Messages)
+                   End Sub)
+            ' 90 from tomorrow to the day before the target: 45 on each of two days, nothing lost.
+            Dim lines = ForecastLines(d).Rows
+            Assert.Equal({day, day.AddDays(1)}, lines.Cast(Of DataRow).Select(Function(x) CDate(x("DateRequired"))).ToArray())
+            Assert.Equal({45D, 45D}, lines.Cast(Of DataRow).Select(Function(x) CDec(x("QuantityOrdered"))).ToArray())
+            Assert.Equal(2, lines.Cast(Of DataRow).Select(Function(x) CInt(x("SalesOrderID"))).Distinct().Count())
+        End Sub
+
+        <Fact>
+        Public Sub SalesForecast_DeleteKeyRemovesTheSelectedDaysForecastLine()
+            Dim d As New SalesData()
+            Dim day As Date = Date.Today.AddDays(2)
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       Dim flex = SalesJobTests.OpenForecast(d)
+                       Dim r = SalesData.FindRow(flex, 1, d.HeadID, 3, d.Product)
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "25")
+                       flex.Select(r, SalesData.DayCol(flex, "Prov", day))
+                       SalesData.Key(flex, Keys.Delete)
+                       flex = SalesData.Grid(flex.FindForm(), "flexForecast")
+                       r = SalesData.FindRow(flex, 1, d.HeadID, 3, d.Product)
+                       Assert.Equal(0D, SystemFunctions.NullToZero(flex(r, SalesData.DayCol(flex, "Prov", day)), 0))
+                   End Sub)
+            Assert.Equal(201, CInt(ForecastLines(d).Rows(0)("RecordStatus")))
+        End Sub
+
+        <Fact>
+        Public Sub SalesForecast_DoubleClickOnAFinalProductsMixIconOpensItsMixForTheCustomer()
+            Dim d As New SalesData()
+            Dim mix As Lanvalor.TT.StockControl.frmStockCodeMixAdmin = Nothing
+            Ui.Run(Sub(ui)
+                       ui.Answer = Function(dlg)
+                                       If TypeOf dlg IsNot Lanvalor.TT.StockControl.frmStockCodeMixAdmin Then Return False
+                                       mix = CType(dlg, Lanvalor.TT.StockControl.frmStockCodeMixAdmin)
+                                       dlg.Close()
+                                       Return True
+                                   End Function
+                       Dim flex = SalesJobTests.OpenForecast(d)
+                       Dim r = SalesData.FindRow(flex, 1, d.HeadID, 3, d.Product)
+                       Dim c = flex.Cols("AdjustMix").Index
+                       Assert.NotNull(flex.GetCellImage(r, c))
+                       GetType(C1.Win.C1FlexGrid.C1FlexGridBase).GetProperty("MouseRow").SetValue(flex, r)
+                       GetType(C1.Win.C1FlexGrid.C1FlexGridBase).GetProperty("MouseCol").SetValue(flex, c)
+                       GetType(Control).GetMethod("OnDoubleClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(flex, New Object() {EventArgs.Empty})
+                       Ui.Pump()
+                   End Sub)
+            Assert.NotNull(mix)
+            Assert.Equal({d.Product, d.HeadID}, {mix.FinalStockCodeID, mix.CustomerID})
+            Assert.Equal(Date.Today, mix.CurrentDate.Date)
+        End Sub
+
+        ' ---------------------------------------------------------------- customer stock
+        <Fact>
+        Public Sub CustomerStock_AChangedStatusKeepsThePreviousOneInTheLinesHistory()
+            Dim d As New SalesData()
+            Dim item = d.Order(3, Date.Today, 100)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesJobTests.OpenCustomerStock(d, item)
+                       Dim flex = SalesData.Grid(f, "flexItems")
+                       Dim r = GridInput.FindRow(flex, "SalesItemID", item)
+                       GridInput.Type(flex, r, "CustomerStockStatusID", "Awaiting returns")
+                       GridInput.Type(flex, r, "CustomerStockStatusID", "Invoiced")
+                       flex.Select(r, flex.Cols("OrderRef").Index)
+                       GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(flex, New Object() {EventArgs.Empty})
+                       Ui.Pump()
+                       Dim hist = SalesData.Grid(f, "flexHistory")
+                       Assert.Equal(2, hist.Rows.Count)
+                       Assert.Equal("Awaiting returns", CStr(hist(1, "CustomerStockStatus")))
+                   End Sub)
+            Assert.Equal(3, CInt(ProcurementFixture.Scalar("SELECT CustomerStockStatusID FROM PM_CustomerStock WHERE SalesItemID = @p0", item)))
+        End Sub
+
+        <Fact>
+        Public Sub CustomerStock_UninvoicedOnlyLeavesOutInvoicedLinesAndLorryQuantitiesCannotBeRetyped()
+            Dim d As New SalesData()
+            Dim invoiced = d.Order(3, Date.Today, 100)
+            Dim open = d.Order(3, Date.Today, 50)
+            d.Dispatch(open, 50, 5)
+            ProcurementFixture.Exec("INSERT INTO PM_CustomerStock (SalesItemID, InvoiceNumber) VALUES (@p0, @p1)", invoiced, "INV" & d.Tag)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmCustomerStock")
+                       SalesData.Ctl(Of DateTimePicker)(f, "dtpFrom").Value = Date.Today.AddDays(-1)
+                       SalesData.Ctl(Of DateTimePicker)(f, "dtpTo").Value = Date.Today.AddDays(1)
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboCustomer"), d.DepotID)
+                       SalesData.Ctl(Of RadioButton)(f, "rdoInvoicingView").Checked = True
+                       Assert.Contains("INV" & d.Tag, SalesData.Ctl(Of ComboBox)(f, "cboInvoiceNumber").Items.Cast(Of RentaRio.FlatComboBoxItem).Select(Function(x) x.Text))
+                       SalesData.Ctl(Of CheckBox)(f, "chkShowUninvoiced").Checked = True
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexItems")
+                       Assert.Equal(-1, GridInput.FindRow(flex, "SalesItemID", invoiced))
+                       Dim r = GridInput.FindRow(flex, "SalesItemID", open)
+                       Assert.Equal({50D, 5D}, {CDec(flex(r, "QuantityDispatched")), CDec(flex(r, "ItemsDispatched"))})
+                       Assert.Throws(Of InvalidOperationException)(Sub() GridInput.Type(flex, r, "QuantityDispatched", "45"))
+                   End Sub)
+        End Sub
+
+        ' ---------------------------------------------------------------- forecast v actual
+        <Fact>
+        Public Sub ForecastvActual_MonthWithCustomerStocksShowsWhatTheClosedOrdersHadAcceptedAndRejected()
+            Dim d As New SalesData()
+            Dim item = d.Order(3, Date.Today, 100, 2D)
+            ProcurementFixture.Exec("INSERT INTO PM_CustomerStock (SalesItemID, QuantityDispatched, QuantityAccepted, QuantityRejected) VALUES (@p0, 100, 80, 20)", item)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmForecastvActual")
+                       SalesData.Ctl(Of RadioButton)(f, "cboShowByMonth").Checked = True
+                       SalesData.Ctl(Of CheckBox)(f, "chkShowCustomerStocks").Checked = True
+                       For Each c In {"cboYearFrom", "cboYearTo"}
+                           SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, c), SystemFunctions.GetISOYear(Date.Today))
+                       Next
+                       For Each c In {"cboWeekFrom", "cboWeekTo"}
+                           SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, c), SystemFunctions.GetWeekNo(Date.Today))
+                       Next
+                       SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.DepotID)
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexForecast")
+                       Dim r = SalesData.FindRow(flex, 0, d.Product, 2, d.DepotID)
+                       Assert.Equal(New Date(Date.Today.Year, Date.Today.Month, 1), CDate(flex(1, 6)))
+                       ' The month's block: accepted value, confirmed, dispatched, accepted, rejected.
+                       Assert.Equal({160D, 100D, 100D, 80D, 20D}, {CDec(flex(r, 11)), CDec(flex(r, 13)), CDec(flex(r, 14)), CDec(flex(r, 15)), CDec(flex(r, 16))})
+                   End Sub)
+        End Sub
+
+        ' ---------------------------------------------------------------- dispatches and printing
+        <Fact>
+        Public Sub ViewDispatch_ListsAHeadCustomersConfirmedOrdersButNotItsForecasts()
+            Dim d As New SalesData()
+            Dim confirmed = d.OrderOf(d.Order(2, Date.Today, 10))
+            Dim forecast = d.OrderOf(d.Order(1, Date.Today, 10))
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmViewDispatch")
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboCustomer"), d.HeadID)
+                       Dim ids = SalesData.Ctl(Of ComboBox)(f, "cboOrder").Items.Cast(Of RentaRio.FlatComboBoxItem).Select(Function(x) x.ID).ToList()
+                       Assert.Equal({confirmed}, ids.ToArray())
+                       Assert.DoesNotContain(forecast, ids)
+                   End Sub)
+        End Sub
+
+        <Fact>
+        Public Sub PrintSalesOrders_ProvisionalByLoadCodeByDepotPrintsOnlyTheForecastLinesUnderTheirLoad()
+            Dim d As New SalesData()
+            d.Order(2, Date.Today, 50, 3D, Nothing, "L1")
+            d.Order(1, Date.Today, 30, 0, Nothing, "L2")
+            d.Order(1, Date.Today, 20, 0, Nothing, "L2")
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmPrintSalesOrders")
+                       SalesData.Ctl(Of RadioButton)(f, "radDepot").Checked = True
+                       Ui.Pump()
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboCustomer"), d.DepotID)
+                       SalesData.Ctl(Of RadioButton)(f, "rdoProvisional").Checked = True
+                       SalesData.Ctl(Of CheckBox)(f, "chkGroupByLoadCode").Checked = True
+                       SalesData.Click(f, "btnPreview")
+                       Dim cmd As New SqlClient.SqlCommand("RPT_SalesOrders") With {.CommandType = CommandType.StoredProcedure}
+                       cmd.Parameters.AddWithValue("@UserID", UserGlobals.gUserID)
+                       cmd.Parameters.AddWithValue("@GroupBy", 2)
+                       cmd.Parameters.AddWithValue("@OrderStatus", 1)
+                       cmd.Parameters.AddWithValue("@DateFrom", Date.Today.AddDays(-2))
+                       cmd.Parameters.AddWithValue("@DateTo", LocalizationFunctions.EndOfDate(Date.Today))
+                       SalesData.AssertReport(ui, "rptSalesOrders_ItemRefGrp", cmd, 2)
+                       Dim rows = SystemFunctions.OpenDataTable(cmd).Rows.Cast(Of DataRow)
+                       Assert.All(rows, Sub(x) Assert.Equal({"L2", d.Tag & " depot"}, {CStr(x("ItemRef")), CStr(x("GroupName"))}))
+                   End Sub)
+        End Sub
+
+    End Class
+
+End Namespace
