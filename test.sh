@@ -7,16 +7,28 @@ export MONO_IOMAP=all
 if ! dotnet build Lanvalor.sln -nologo -v q -clp:ErrorsOnly; then
   echo "build failed"; echo "0 passed, 1 failed"; exit 1
 fi
+# Programs start their helpers (029, the FTA server) by file name, which needs the execute bit here.
+chmod +x bin/*.exe tests/*/bin/Debug/net48/*.exe 2>/dev/null
 if [ -x stubs/SqlServer/start-db.sh ]; then
   stubs/SqlServer/start-db.sh start || { echo "database start failed"; echo "0 passed, 1 failed"; exit 1; }
 fi
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
-runner="$packages/xunit.runner.console/2.9.3/tools/net48/xunit.console.exe"
+runner="$packages/xunit.runner.console/2.9.3/tools/net48"
 passed=0; failed=0; status=0
-for dll in tests/*/bin/Debug/net48/*Tests.dll; do
-  [ -f "$dll" ] || continue
-  xml=$(mktemp)
-  xvfb-run -a -s "-screen 0 1280x1024x24" mono "$runner" "$dll" -noshadow -parallel none -xml "$xml" || status=1
+
+# One runner process per test assembly (or per namespace): the tests run in the process's own domain (with the
+# test assembly's .config as the runner's), as a program would; the results file is complete once written.
+run() {
+  local dll=$1; shift
+  local dir xml pid waited=0
+  dir=$(dirname "$dll"); xml=$(mktemp -u)
+  cp "$runner"/xunit.console.exe "$runner"/xunit.runner.*.dll "$dir"/
+  cp "$dll.config" "$dir/xunit.console.exe.config" 2>/dev/null || cp "$runner/xunit.console.exe.config" "$dir"/
+  setsid xvfb-run -a -s "-screen 0 1280x1024x24" mono "$dir/xunit.console.exe" "$dll" -noshadow -noappdomain -parallel none -xml "$xml" "$@" &
+  pid=$!
+  while kill -0 "$pid" 2>/dev/null && [ ! -s "$xml" ] && [ "$waited" -lt 1800 ]; do sleep 2; waited=$((waited + 2)); done
+  for _ in $(seq 10); do kill -0 "$pid" 2>/dev/null || break; sleep 1; done
+  kill -9 -- -"$pid" 2>/dev/null; wait "$pid" 2>/dev/null
   read -r p f < <(python3 - "$xml" <<'PY'
 import sys, xml.etree.ElementTree as ET
 try:
@@ -27,7 +39,14 @@ except Exception:
     print(0, 1)
 PY
 )
+  [ "$f" -eq 0 ] || status=1
   passed=$((passed + p)); failed=$((failed + f)); rm -f "$xml"
+}
+
+run tests/CSharpTests/bin/Debug/net48/CSharpTests.dll
+# The VB parts keep their state in shared modules, as each program does: each part's tests run in a process of their own.
+for ns in $(cd tests/VbTests && ls -d */ | tr -d / | grep -vx 'bin\|obj'); do
+  run tests/VbTests/bin/Debug/net48/VbTests.dll -namespace "VbTests.$ns"
 done
 echo "$passed passed, $failed failed"
 [ "$status" -eq 0 ] && [ "$failed" -eq 0 ]

@@ -474,13 +474,13 @@ Public Class frmTracePackCode
     End Sub
 #End Region
 
-    Private Sub ctrl_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ctrl_GotFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPackCode.GotFocus, cboStockCode.GotFocus
         Dim ctrl As Control
         ctrl = CType(sender, Control)
         ctrl.BackColor = Color.Yellow
     End Sub
 
-    Private Sub ctrl_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub ctrl_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtPackCode.LostFocus, cboStockCode.LostFocus
         Dim ctrl As Control
         ctrl = CType(sender, Control)
         ctrl.BackColor = SystemColors.Window

@@ -18,7 +18,8 @@ namespace CSharpTests
     /// </summary>
     public class SyncAuthenticateTests : IDisposable
     {
-        private const string ServiceUrl = "http://127.0.0.1:8735/LanvalorSync/SyncService.svc";
+        // (8735 is the FTA server's net.tcp port in FtaFirmnessHandlerTests)
+        private const string ServiceUrl = "http://127.0.0.1:8736/LanvalorSync/SyncService.svc";
         private static readonly Assembly Program = Assembly.Load("RentaRio.Lanvalor.QC.Sync.Authenticate");
         private static string ProgramFolder => Path.GetDirectoryName(new Uri(Program.CodeBase).LocalPath);
         private readonly Process _server;
@@ -114,7 +115,7 @@ namespace CSharpTests
             Assert.Contains("AUTH: OK", output);
 
             // the device's key pair is the .ppk the program keeps beside itself for this URL
-            var ppk = Directory.GetFiles(ProgramFolder, "RSA-http%3A%2F%2F127.0.0.1%3A8735*.ppk").Single();
+            var ppk = Directory.GetFiles(ProgramFolder, "RSA-http%3A%2F%2F127.0.0.1%3A8736*.ppk").Single();
             using (var device = new RSACryptoServiceProvider()) {
                 device.ImportCspBlob(File.ReadAllBytes(ppk));
                 var key = device.Decrypt(Convert.FromBase64String(Line(output, "KEY: ")), true);
@@ -134,7 +135,7 @@ namespace CSharpTests
         [Fact]
         public void ListAllShowsTheKeyStoredOnTheDevice() {
             Run("authenticate", ServiceUrl, "admin", EncryptToServer("Lanvalor#2026"));
-            var ppk = Directory.GetFiles(ProgramFolder, "RSA-http%3A%2F%2F127.0.0.1%3A8735*.ppk").Single();
+            var ppk = Directory.GetFiles(ProgramFolder, "RSA-http%3A%2F%2F127.0.0.1%3A8736*.ppk").Single();
             string publicKey;
             using (var device = new RSACryptoServiceProvider()) {
                 device.ImportCspBlob(File.ReadAllBytes(ppk));

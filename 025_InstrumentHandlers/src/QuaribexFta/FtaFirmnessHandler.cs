@@ -121,7 +121,11 @@ namespace InstrumentHandlers.QuaribexFta
 
                 var duplexChannelFactory = new DuplexChannelFactory<IFtaInterface>(new InstanceContext(new FtaInterfaceCallBack(this)),
                     $"{typeof(IFtaInterface).Name}_Endpoint");
+                // Mono's net.tcp binding opens a TransactionScope on this thread in Open and never disposes it;
+                // the caller's ambient transaction is put back so later connections on this thread do not enlist.
+                var ambientTransaction = System.Transactions.Transaction.Current;
                 duplexChannelFactory.Open();
+                System.Transactions.Transaction.Current = ambientTransaction;
                 // The server has only just been started and refuses connections until its host is open,
                 // so connecting is tried again until the binding's open timeout.
                 var openBy = DateTime.Now + duplexChannelFactory.Endpoint.Binding.OpenTimeout;

@@ -40,7 +40,7 @@ BEGIN
 END//
 CREATE OR REPLACE PROCEDURE QRY_ReportFilter_StockCodeFilter(UserID INT)
 BEGIN
-  SELECT DISTINCT h.StockCode FROM tblHotsheet h WHERE h.StockCode IS NOT NULL ORDER BY h.StockCode;
+  SELECT f.ReportFilterID, f.ReportFilterName FROM tblReportFilter f WHERE f.ReportFilterID BETWEEN 2 AND 5 ORDER BY f.ReportFilterID;
 END//
 CREATE OR REPLACE PROCEDURE APP_Temp_ReportGroupBy_Response(UserID INT, GroupBy INT)
 BEGIN

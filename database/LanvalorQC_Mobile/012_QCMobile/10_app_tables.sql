@@ -71,8 +71,8 @@ CREATE TABLE IF NOT EXISTS tblAssessmentSampleConstraint (
   SampleConstraint_Formula_Max VARCHAR(500) NULL,
   QAFlagID INT NOT NULL
 );
--- The limits of a question's answer (frmAssessment CheckQuestionConstraints): an answer outside them fails with the
--- constraint's QA flag (and may raise a corrective action of CorrectiveActionTypeID).
+-- The limits of a question's answer (frmAssessment CheckRowConstraints): an answer within them takes the constraint's
+-- QA flag and Score (the points it takes off the check's 100) and may raise a corrective action of CorrectiveActionTypeID.
 CREATE TABLE IF NOT EXISTS tblAssessmentQuestionConstraint (
   AssessmentQuestionConstraintID INT AUTO_INCREMENT PRIMARY KEY,
   AssessmentQuestionID INT NOT NULL,
@@ -89,6 +89,8 @@ CREATE TABLE IF NOT EXISTS tblAssessmentQuestionConstraint (
   Constraint_Formula_Min VARCHAR(500) NULL,
   Constraint_Formula_Max VARCHAR(500) NULL,
   QAFlagID INT NOT NULL,
+  Score DECIMAL(18,4) NULL,
+  ShowHiddenSubQuestions BOOLEAN NOT NULL DEFAULT 0,
   ShortGuidance VARCHAR(500) NULL,
   GuidanceID INT NULL,
   CorrectiveActionTypeID INT NULL
@@ -259,4 +261,21 @@ CREATE TABLE IF NOT EXISTS tblResponseFooter (
   Footer_Boolean BOOLEAN NULL,
   Footer_Date DATETIME(3) NULL,
   Footer_Numeric DECIMAL(18,4) NULL
+);
+-- The corrective action a check type raises by default when an answer takes a QA flag (frmAssessment
+-- DoesAssessmentTypeHaveDefaultCorrectiveAction, through 011 clsCorrectiveActionAdmin.GetAssessmentTypeCATypes).
+CREATE TABLE IF NOT EXISTS tblAssessmentTypeCAType (
+  AssessmentTypeCATypeID INT AUTO_INCREMENT PRIMARY KEY,
+  AssessmentTypeID INT NOT NULL,
+  Question_QAFlagID INT NOT NULL,
+  CorrectiveActionTypeID INT NOT NULL,
+  Hide BOOLEAN NOT NULL DEFAULT 0
+);
+-- The find screens of a check type's header (frmHeaderLookup): each runs SourceCommand, whose Lookup_<column> values fill
+-- the header rows whose SourceObjectColumn is <column>.
+CREATE TABLE IF NOT EXISTS tblHeaderLookup (
+  HeaderLookupID INT AUTO_INCREMENT PRIMARY KEY,
+  AssessmentTypeID INT NOT NULL,
+  HeaderLookupName VARCHAR(200) NOT NULL,
+  SourceCommand VARCHAR(200) NOT NULL
 );

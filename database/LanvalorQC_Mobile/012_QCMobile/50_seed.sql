@@ -36,8 +36,12 @@ INSERT INTO tblQuantityStandard (QuantityFrom, QuantityTo, MinQtyChecked, MinQty
 
 UPDATE tblAssessmentType SET ProcedureURL = 'http://127.0.0.1/qc/procedures/intake-check.html' WHERE AssessmentTypeID = 1;
 
-INSERT INTO tblAssessmentHeader (AssessmentHeaderID, AssessmentTypeID, HeaderText, DataTypeID, DataLookupID, HeaderOrder) VALUES
-  (1, 1, 'Supplier', 9, 1, 1), (2, 1, 'Stock code', 9, 2, 2), (3, 1, 'AWB', 1, NULL, 3), (4, 1, 'Quantity received', 7, NULL, 4);
+INSERT INTO tblAssessmentHeader (AssessmentHeaderID, AssessmentTypeID, HeaderText, DataTypeID, DataLookupID, HeaderOrder, SourceObjectColumn) VALUES
+  (1, 1, 'Supplier', 9, 1, 1, 'SupplierID'), (2, 1, 'Stock code', 9, 2, 2, 'StockCodeID'), (3, 1, 'AWB', 1, NULL, 3, NULL),
+  (4, 1, 'Quantity received', 7, NULL, 4, NULL);
+-- The header's find screen (tbtnFind): the stock each supplier sends, filling the supplier and stock code.
+INSERT INTO tblHeaderLookup (HeaderLookupID, AssessmentTypeID, HeaderLookupName, SourceCommand) VALUES
+  (1, 1, 'Supplier stock', 'QRY_HeaderLookup_SupplierStock');
 
 INSERT INTO tblAssessment (AssessmentID, AssessmentTypeID, AssessmentName, StockCodeID) VALUES
   (1, 1, 'Avocado arrival check', 1);
@@ -61,14 +65,17 @@ INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionT
 INSERT INTO tblAssessmentSampleConstraint (AssessmentQuestionID, ConstraintOrder, SampleConstraint_Numeric_Min, SampleConstraint_Numeric_Max, QAFlagID) VALUES
   (8, 1, 4, 9, 1), (8, 2, 3, 4, 2);
 
--- Answer limits: packaging must be intact (else red); 18 to 24 fruit per box green, 16 to 17 amber, else red;
--- the pallet label must start with 'AVO' (else amber). Whole-check bands on the points the answers lose (frmAssessment
+-- Answer limits (an answer within one takes its flag and loses its Score points; one that misses a green "pass" limit
+-- is red): packaging intact green, damaged red (50 points); 18 to 24 fruit per box green, 16 to 17 amber (25 points);
+-- the pallet label must start with 'AVO'. Whole-check bands on the points the answers lose (frmAssessment
 -- CheckAssessmentConstraints; the check's score is 100 less them): up to 20 green, up to 40 amber, more red.
+-- Damaged packaging raises a corrective action of its own type.
+INSERT INTO tblCorrectiveActionType (CorrectiveActionTypeID, CorrectiveActionType) VALUES (3, 'Damaged packaging');
 INSERT INTO tblAssessmentQuestionConstraint (AssessmentQuestionID, ConstraintOrder, Constraint_Boolean, Constraint_Numeric_Min,
-    Constraint_Numeric_Max, Constraint_Text, Constraint_Text_LeftChars, QAFlagID, ShortGuidance) VALUES
-  (2, 1, 1, NULL, NULL, NULL, NULL, 1, 'Reject damaged packaging.'),
-  (7, 1, NULL, 18, 24, NULL, NULL, 1, NULL), (7, 2, NULL, 16, 17, NULL, NULL, 2, 'Undersize count: check the box weight.'),
-  (1, 1, NULL, NULL, NULL, 'AVO', 3, 1, 'Pallet labels start with AVO.');
+    Constraint_Numeric_Max, Constraint_Text, Constraint_Text_LeftChars, QAFlagID, Score, ShortGuidance, CorrectiveActionTypeID) VALUES
+  (2, 1, 1, NULL, NULL, NULL, NULL, 1, 0, NULL, NULL), (2, 2, 0, NULL, NULL, NULL, NULL, 3, 50, 'Reject damaged packaging.', 3),
+  (7, 1, NULL, 18, 24, NULL, NULL, 1, 0, NULL, NULL), (7, 2, NULL, 16, 17, NULL, NULL, 2, 25, 'Undersize count: check the box weight.', NULL),
+  (1, 1, NULL, NULL, NULL, 'AVO', 3, 1, 0, 'Pallet labels start with AVO.', NULL);
 INSERT INTO tblAssessmentConstraint (AssessmentID, AssessmentConstraintTypeID, Constraint_Score_Min, Constraint_Score_Max, QAFlagID) VALUES
   (1, 1, 0, 20, 1), (1, 1, 20.01, 40, 2), (1, 1, 40.01, NULL, 3);
 

@@ -48,6 +48,14 @@ Namespace QCMobile
         Public Sub Dispose() Implements IDisposable.Dispose
             QcSession.Run(Sub()
                               SystemGlobals.myDb.cnn.Close()
+                              ' 011's clsCache keeps commands (lookups, for minutes) bound to the connection just closed; the program keeps
+                              ' one connection for its life, the tests one each, so the next test must not be handed them.
+                              DirectCast(GetType(clsCacheBase).GetField("_sharedCacheData", Reflection.BindingFlags.Static Or Reflection.BindingFlags.NonPublic).GetValue(Nothing), IDictionary).Clear()
+                              ' Screens a test left open were disposed with its host window without closing, so clsForms still lists them
+                              ' (and would bring the dead screen forward instead of opening the next test's).
+                              For Each f In SystemGlobals.myForms.Cast(Of Windows.Forms.Form).Where(Function(x) x.IsDisposed).ToList()
+                                  DirectCast(SystemGlobals.myForms, IList).Remove(f)
+                              Next
                               SystemGlobals.myDb = _db : SystemGlobals.RegSettings = _regSettings
                               SystemGlobals.myForms.AppID = _appId : SystemGlobals.myUser = _user
                               SystemGlobals.myForms.AppMDIForm = _mdi : SystemGlobals.myForms.AppToolStrip = _toolStrip

@@ -81,38 +81,29 @@ Namespace QCMobile
         Public Sub Check_HeaderListsTheCheck_StartLoadsItsQuestions_CompleteSavesIt()
             Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
             Dim listed As Integer = -1, questions As DataTable = Nothing
-            QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK))
+            QcSession.Dialogs.Answer(Function(d)
+                                         ' The short-text answer is typed in its text dialog (double-click on the answer).
+                                         If TypeOf d Is frmTextDialog Then DirectCast(d, frmTextDialog).txt.Text = "AVO-0042" : Return DialogDriver.Reply(d, DialogResult.OK)
+                                         Return TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK)
+                                     End Function)
             QcSession.Run(Sub()
                               Dim host As New Form With {.IsMdiContainer = True}
                               host.Show()
                               SystemGlobals.myForms.SetMDIForm(host)
                               Try
-                                  ' The check's menu row: "Lanvalor.QC.Mobile.exe;frmAssessment;True;AssessmentTypeID=1".
-                                  SystemGlobals.myForms.CustomAction = "AssessmentTypeID=1"
-                                  SystemGlobals.myForms.Show("Lanvalor.QC.Mobile.exe", "frmAssessment", True)
-                                  Dim f = host.MdiChildren.Single()
-                                  For Each r As DataRow In DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridHeader").DataSource, DataTable).Rows
-                                      Select Case CInt(r("AssessmentHeaderID"))
-                                          Case 1 : r("Response") = 2 : r("ResponseText") = "Flamingo Farms Kenya"
-                                          Case 2 : r("Response") = 1 : r("ResponseText") = "AVO-HASS-22"
-                                          Case 3 : r("Response") = awb : r("ResponseText") = awb
-                                          Case 4 : r("Response") = "300" : r("ResponseText") = "300"
-                                      End Select
-                                  Next
-                                  DialogDriver.Ctl(Of Button)(f, "btnGetAssessments").PerformClick()
-                                  Dim checks = DialogDriver.Ctl(Of UltraComboEditor)(f, "cboAssessment")
-                                  listed = checks.Items.Count
-                                  checks.SelectedIndex = 0
-                                  DialogDriver.Ctl(Of Button)(f, "btnStartAssessment").PerformClick()
+                                  Dim f = StartIntakeCheck(host, awb, listed)
                                   questions = DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment").DataSource, DataTable)
                                   For Each r As DataRow In questions.Rows
                                       Select Case CInt(r("AssessmentQuestionID"))
-                                          Case 1 : r("Response") = "AVO-0042"
                                           Case 2 : r("Response") = 1
                                           Case 7 : r("Response") = 20
                                           Case 8 : r("Response") = 6.5
                                       End Select
                                   Next
+                                  ' Written behind the grid, the first answer would be lost: the form holds that cell in edit
+                                  ' mode, and the save's ExitEditMode commits the editor's empty text over it.
+                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
+                                  GetType(DataGridView).GetMethod("OnCellDoubleClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(grid, {New DataGridViewCellEventArgs(DirectCast(grid, DataGridView).Columns("Response").Index, 0)})
                                   DialogDriver.Ctl(Of RadioButton)(f, "radQAGreen").Checked = True
                                   DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnComplete").PerformClick()
                               Finally
@@ -126,8 +117,173 @@ Namespace QCMobile
             Assert.Equal(1, saved.Rows.Count)
             Assert.Equal({1, 1, 1}, {CInt(saved.Rows(0)("ResponseStatus")), CInt(saved.Rows(0)("Actual_QAFlagID")), CInt(saved.Rows(0)("UserID"))})
             ' The typed answers: yes/no, whole number, decimal.
-            Dim answers = Query("SELECT AssessmentQuestionID, Response_Boolean, Response_Numeric FROM tblResponseQuestion WHERE ResponseID = @p0 AND AssessmentQuestionID IN (2, 7, 8) ORDER BY AssessmentQuestionID", saved.Rows(0)("ResponseID"))
+            Dim answers = Query("SELECT AssessmentQuestionID, Response_Boolean, Response_Numeric, Response FROM tblResponseQuestion WHERE ResponseID = @p0 AND AssessmentQuestionID IN (1, 2, 7, 8) ORDER BY AssessmentQuestionID", saved.Rows(0)("ResponseID"))
+            Assert.Equal("AVO-0042", answers.Rows(0)("Response"))
+            answers.Rows.RemoveAt(0)
             Assert.Equal({"2:True:", "7::20", "8::6.5"}, answers.Rows.Cast(Of DataRow).Select(Function(r) CStr(r(0)) & ":" & If(IsDBNull(r(1)), "", CStr(CBool(r(1)))) & ":" & If(IsDBNull(r(2)), "", CDec(r(2)).ToString("0.##", Globalization.CultureInfo.InvariantCulture))).ToArray())
+        End Sub
+
+        <Fact>
+        Public Sub PreviousChecks_ListTheOutstandingCheck_DoubleClickReloadsIt()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim listed As List(Of Integer) = Nothing, saved As Integer, header As String = Nothing, answer As String = Nothing
+            QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK))
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim f = SaveOutstandingCheck(host, awb, saved)
+                                  Dim previous = DialogDriver.Ctl(Of UltraGrid)(f, "gridPrevious")
+                                  listed = previous.Rows.Cast(Of UltraGridRow).Select(Function(r) CInt(r.Cells("ResponseID").Value)).ToList()
+                                  ' A double-click on its row (the grid's DoubleClickRow) reloads it.
+                                  Dim row = previous.Rows.Cast(Of UltraGridRow).Single(Function(r) CInt(r.Cells("ResponseID").Value) = saved)
+                                  Dim args = Activator.CreateInstance(GetType(DoubleClickRowEventArgs), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {row}, Nothing)
+                                  f.GetType.GetMethod("gridPrevious_DoubleClickRow", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {previous, args})
+                                  header = DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridHeader").DataSource, DataTable).Select("AssessmentHeaderID = 3")(0)("Response").ToString
+                                  answer = DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment").DataSource, DataTable).Select("AssessmentQuestionID = 7")(0)("Response").ToString
+                              Finally
+                                  For Each c In host.MdiChildren : c.Close() : Next
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Contains(saved, listed)
+            Assert.DoesNotContain(1001, listed)
+            Assert.Equal(awb, header)
+            Assert.Equal(20D, CDec(answer))
+        End Sub
+
+        <Fact>
+        Public Sub DeleteCheck_TheChosenPreviousCheckIsConfirmedAndDeleted()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim saved As Integer, confirmed As Boolean, listedAfter As List(Of Integer) = Nothing
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmMessageBox Then Return False
+                                         If DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") Then Return DialogDriver.Reply(d, DialogResult.OK)
+                                         confirmed = DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_ConfirmDeleteCheck").Replace("{CHECKNUM}", saved.ToString)
+                                         Return confirmed AndAlso DialogDriver.Reply(d, DialogResult.Yes)
+                                     End Function)
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim f = SaveOutstandingCheck(host, awb, saved)
+                                  Dim previous = DialogDriver.Ctl(Of UltraGrid)(f, "gridPrevious")
+                                  previous.ActiveRow = previous.Rows.Cast(Of UltraGridRow).Single(Function(r) CInt(r.Cells("ResponseID").Value) = saved)
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnDelete").PerformClick()
+                                  listedAfter = previous.Rows.Cast(Of UltraGridRow).Select(Function(r) CInt(r.Cells("ResponseID").Value)).ToList()
+                                  For Each c In host.MdiChildren : c.Close() : Next
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.True(confirmed)
+            Assert.DoesNotContain(saved, listedAfter)
+            Assert.NotEqual(0, CInt(Query("SELECT Deleted FROM tblResponse WHERE ResponseID = @p0", saved).Rows(0)(0)))
+        End Sub
+
+        <Fact>
+        Public Sub CopyCheck_ANewCheckTakesTheLastChecksHeader()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim saved As Integer, header As Dictionary(Of Integer, String) = Nothing
+            QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK))
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim f = SaveOutstandingCheck(host, awb, saved)
+                                  ' On the new check's header tab, Copy takes the header of the type's last check.
+                                  Dim tabs = DialogDriver.Ctl(Of TabControl)(f, "tbcAssessment")
+                                  tabs.SelectedTab = tabs.TabPages("tabHeader")
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnCopy").PerformClick()
+                                  header = DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridHeader").DataSource, DataTable).Rows.Cast(Of DataRow).ToDictionary(Function(r) CInt(r("AssessmentHeaderID")), Function(r) r("Response").ToString)
+                                  For Each c In host.MdiChildren : c.Close() : Next
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            ' The AWB and the quantity received (the supplier and stock code lookups are not kept by the header save: see the report).
+            Assert.Equal(awb, header(3))
+            Assert.Equal(300D, CDec(header(4)))
+        End Sub
+
+        <Fact>
+        Public Sub CorrectiveAction_AFailedAnswerRaisesOne_SavedWithTheCheck()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim raised As Boolean
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d Is frmLogCorrectiveAction Then
+                                             raised = True
+                                             DialogDriver.Ctl(Of TextBox)(d, "txtReason").Text = "Two pallets crushed in transit."
+                                             DialogDriver.Ctl(Of TextBox)(d, "txtActionRequired").Text = "Claim against the carrier."
+                                             DialogDriver.Ctl(Of UltraComboEditor)(d, "cboLocation").Value = 1
+                                             DialogDriver.Ctl(Of RadioButton)(d, "radAssignUser").Checked = True
+                                             DialogDriver.Ctl(Of UltraComboEditor)(d, "cboAssignTo").Value = 2
+                                             DialogDriver.Ctl(Of UltraComboEditor)(d, "cboPriority").Value = 3
+                                             DialogDriver.Ctl(Of ToolStripButton)(d, "tbtnSaveClose").PerformClick()
+                                             Return True
+                                         End If
+                                         Return TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK)
+                                     End Function)
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim f = StartIntakeCheck(host, awb)
+                                  ' Packaging damaged: red, and its limit raises a corrective action.
+                                  Answer(f, 2, 0)
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnComplete").PerformClick()
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.True(raised)
+            ' Held with the check until it is saved, then saved against it (the check, or the failed answer: see the report).
+            Dim ca = Query("SELECT c.CorrectiveActionTypeID, c.CAReason, c.CATitle FROM tblCorrectiveAction c JOIN tblResponseHeader h ON h.Response = @p0 " &
+                           "LEFT JOIN tblResponseQuestion q ON q.ResponseID = h.ResponseID AND q.AssessmentQuestionID = 2 " &
+                           "WHERE (c.CASourceID = 1 AND c.SourceObjectID = h.ResponseID) OR (c.CASourceID = 2 AND c.SourceObjectID = q.ResponseQuestionID)", awb)
+            Assert.Equal(1, ca.Rows.Count)
+            Assert.Equal({"3", "Two pallets crushed in transit.", "Avocado arrival check"}, {ca.Rows(0)(0).ToString, ca.Rows(0)(1).ToString, ca.Rows(0)(2).ToString})
+        End Sub
+
+        <Fact>
+        Public Sub FindHeader_TheChosenRowFillsTheSupplierAndStockCode()
+            Dim choices As List(Of String) = Nothing, header As Dictionary(Of Integer, String) = Nothing
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmHeaderLookup Then Return False
+                                         Dim grid = DialogDriver.Ctl(Of UltraGrid)(d, "gridLookup")
+                                         choices = grid.Rows.Cast(Of UltraGridRow).Select(Function(r) r.Cells("Supplier").Text & "/" & r.Cells("StockCode").Text).ToList()
+                                         ' A double-click on Flamingo Farms Kenya's avocados (the grid's DoubleClickRow).
+                                         Dim row = grid.Rows.Cast(Of UltraGridRow).Single(Function(r) r.Cells("Supplier").Text = "Flamingo Farms Kenya" AndAlso r.Cells("StockCode").Text = "AVO-HASS-22")
+                                         Dim args = Activator.CreateInstance(GetType(DoubleClickRowEventArgs), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {row}, Nothing)
+                                         d.GetType.GetMethod("gridLookup_DoubleClickRow", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d, {grid, args})
+                                         Return True
+                                     End Function)
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  SystemGlobals.myForms.CustomAction = "AssessmentTypeID=1"
+                                  SystemGlobals.myForms.Show("Lanvalor.QC.Mobile.exe", "frmAssessment", True)
+                                  Dim f = host.MdiChildren.Single()
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnFind").PerformClick()
+                                  header = DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridHeader").DataSource, DataTable).Rows.Cast(Of DataRow).ToDictionary(Function(r) CInt(r("AssessmentHeaderID")), Function(r) r("Response").ToString)
+                                  For Each c In host.MdiChildren : c.Close() : Next
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Contains("Greenfield Growers/BEAN-FINE-250", choices)
+            Assert.Equal({"2", "1"}, {header(1), header(2)})
         End Sub
 
         <Fact>
@@ -199,18 +355,69 @@ Namespace QCMobile
                 Assert.True(WaitFor(Function() f.SamplesDataTable.Rows.Count = 3), "three readings arrived; seen: " & String.Join("; ", QcSession.Dialogs.Seen))
                 Dim flags = QcSession.Run(Function() f.SamplesDataTable.Rows.Cast(Of DataRow).Select(Function(r) Tuple.Create(CDbl(r("Sample_Numeric")), CInt(r("Recommended_QAFlagID")))).ToList())
                 Assert.Equal({Tuple.Create(6.8, 1), Tuple.Create(3.5, 2), Tuple.Create(9.6, 3)}, flags.Select(Function(t) Tuple.Create(Math.Round(t.Item1, 1), t.Item2)).ToArray())
+                ' Mono's net.tcp channel factory leaves a TransactionScope open on the thread that opens it (025 puts the
+                ' ambient transaction back): a connection opened on the UI thread afterwards, as a save does, must not enlist.
+                Assert.Null(QcSession.Run(Function() Type.GetType("System.Transactions.Transaction, System.Transactions, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089").GetProperty("Current").GetValue(Nothing)))
+                Assert.Equal(1, QcSession.Run(Function() Query("SELECT COUNT(*) FROM tblQAFlag WHERE QAFlagID = 1").Rows(0)(0)))
                 QcSession.Run(Sub() DialogDriver.Ctl(Of Button)(f, "btnEnterSummary").PerformClick())
                 Assert.Equal(DialogResult.OK, f.DialogResult)
                 Assert.Equal(Math.Round((6.8 + 3.5 + 9.6) / 3, 2), Math.Round(CDbl(f.ReturnValue), 2))
             Finally
-                ' Mono's WCF leaves an ambient transaction on the UI thread after the tester's callbacks (reported: a later
-                ' connection opened there tries to enlist in it); cleared so the next test's database work is not affected.
-                QcSession.Run(Sub()
-                                  f.Dispose()
-                                  Type.GetType("System.Transactions.Transaction, System.Transactions, Version=4.0.0.0, Culture=neutral, PublicKeyToken=b77a5c561934e089").GetProperty("Current").SetValue(Nothing, Nothing)
-                              End Sub)
+                QcSession.Run(Sub() f.Dispose())
                 Environment.SetEnvironmentVariable("FTA_READINGS", Nothing)
             End Try
+        End Sub
+
+        ''' <summary>
+        ''' Opens the intake check from its menu row ("Lanvalor.QC.Mobile.exe;frmAssessment;True;AssessmentTypeID=1") in the
+        ''' host, fills the header (Flamingo Farms Kenya, AVO-HASS-22, the AWB, 300 received), lists the checks and starts the first.
+        ''' </summary>
+        Friend Shared Function StartIntakeCheck(host As Form, awb As String, Optional ByRef listed As Integer = 0) As Form
+            SystemGlobals.myForms.CustomAction = "AssessmentTypeID=1"
+            SystemGlobals.myForms.Show("Lanvalor.QC.Mobile.exe", "frmAssessment", True)
+            Dim f = host.MdiChildren.Single()
+            For Each r As DataRow In DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridHeader").DataSource, DataTable).Rows
+                Select Case CInt(r("AssessmentHeaderID"))
+                    Case 1 : r("Response") = 2 : r("ResponseText") = "Flamingo Farms Kenya"
+                    Case 2 : r("Response") = 1 : r("ResponseText") = "AVO-HASS-22"
+                    Case 3 : r("Response") = awb : r("ResponseText") = awb
+                    Case 4 : r("Response") = "300" : r("ResponseText") = "300"
+                End Select
+            Next
+            DialogDriver.Ctl(Of Button)(f, "btnGetAssessments").PerformClick()
+            Dim checks = DialogDriver.Ctl(Of UltraComboEditor)(f, "cboAssessment")
+            listed = checks.Items.Count
+            checks.SelectedIndex = 0
+            DialogDriver.Ctl(Of Button)(f, "btnStartAssessment").PerformClick()
+            Return f
+        End Function
+
+        ''' <summary>
+        ''' Starts the intake check on the AWB, answers 20 fruit per box and saves it part-way (not completed), then starts a new
+        ''' check and shows the previous checks tab (F7), which lists the outstanding checks.
+        ''' </summary>
+        Friend Shared Function SaveOutstandingCheck(host As Form, awb As String, ByRef responseId As Integer) As Form
+            Dim f = StartIntakeCheck(host, awb)
+            DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment").DataSource, DataTable).Select("AssessmentQuestionID = 7")(0)("Response") = 20
+            DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+            responseId = CInt(Query("SELECT h.ResponseID FROM tblResponseHeader h WHERE h.Response = @p0", awb).Rows(0)(0))
+            DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnNew").PerformClick()
+            Dim tabs = DialogDriver.Ctl(Of TabControl)(f, "tbcAssessment")
+            tabs.SelectedTab = tabs.TabPages("tabPrevious")
+            DialogDriver.Ctl(Of Button)(f, "btnFillPreviousGrid").PerformClick()
+            Return f
+        End Function
+
+        ''' <summary>
+        ''' Answers a question as the grid does when a value is entered: the value, then the grid's AfterCellUpdate (the form's
+        ''' gridAssessment_AfterCellUpdate), which flags the answer against its limits and works out the check's flag and score.
+        ''' </summary>
+        Friend Shared Sub Answer(f As Form, questionId As Integer, value As Object)
+            Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
+            grid.PerformAction(UltraGridAction.ExitEditMode)
+            Dim cell = grid.Rows.Cast(Of UltraGridRow).Single(Function(r) CInt(r.Cells("AssessmentQuestionID").Value) = questionId).Cells("Response")
+            cell.Value = value
+            f.GetType.GetMethod("gridAssessment_AfterCellUpdate", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {grid, New CellEventArgs(cell)})
         End Sub
 
         ''' <summary>The samples dialog for the seeded firmness question (8, decimal, 3 samples minimum, average).</summary>

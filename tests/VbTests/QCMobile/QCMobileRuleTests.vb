@@ -1,4 +1,5 @@
 Imports System.Windows.Forms
+Imports Infragistics.Win.UltraWinGrid
 Imports Lanvalor.QC.Common
 Imports Lanvalor.QC.Mobile
 Imports VbTests.QCCommon
@@ -84,6 +85,33 @@ Namespace QCMobile
             Assert.NotEqual(DialogResult.OK, result.Item1)
             Assert.Equal(DialogResult.OK, result.Item2)
             Assert.Equal(Math.Round(19 / 3, 2), Math.Round(CDbl(result.Item3), 2))
+        End Sub
+
+        <Fact>
+        Public Sub QAFlag_AnswersWithinTheirLimitsAreGreen_FailedAnswersAreRed_TheirPointsMakeTheCheckRed()
+            ' The damaged packaging's corrective action is not logged here (Close); closing the check unsaved: "Save changes?" No.
+            QcSession.Dialogs.Answer(Function(d) (TypeOf d Is frmLogCorrectiveAction AndAlso DialogDriver.Reply(d, DialogResult.Cancel)) OrElse
+                                         (TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveChanges") AndAlso DialogDriver.Reply(d, DialogResult.No)))
+            Dim seen = QcSession.Run(Function()
+                                         Dim host As New Form With {.IsMdiContainer = True}
+                                         host.Show()
+                                         SystemGlobals.myForms.SetMDIForm(host)
+                                         Try
+                                             Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-00000001")
+                                             Dim flagOf = Function(q As Integer) DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment").DataSource, DataTable).Select("AssessmentQuestionID = " & q)(0)("Recommended_QAFlagID").ToString
+                                             ' Pallet label must start AVO, packaging must be intact (the green "pass" limits).
+                                             QCMobileJobTests.Answer(f, 1, "avo-0042") : QCMobileJobTests.Answer(f, 2, 1)
+                                             Dim good = {flagOf(1), flagOf(2), DialogDriver.Ctl(Of TextBox)(f, "txtQAScore").Text, CStr(DialogDriver.Ctl(Of RadioButton)(f, "radQAGreen").Checked)}
+                                             ' A label missing its "pass" limit is red (no points); damaged packaging is red and loses 50 points.
+                                             QCMobileJobTests.Answer(f, 1, "XYZ-0042") : QCMobileJobTests.Answer(f, 2, 0)
+                                             Return good.Concat({flagOf(1), flagOf(2), DialogDriver.Ctl(Of TextBox)(f, "txtQAScore").Text, CStr(DialogDriver.Ctl(Of RadioButton)(f, "radQARed").Checked)}).ToArray()
+                                         Finally
+                                             For Each c In host.MdiChildren : c.Close() : Next
+                                             host.Dispose()
+                                         End Try
+                                     End Function)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal({"1", "1", "100", "True", "3", "3", "50", "True"}, seen)
         End Sub
 
         <Fact>

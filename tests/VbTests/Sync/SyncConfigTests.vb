@@ -99,6 +99,68 @@ Namespace Sync
             End Using
         End Sub
 
+        ''' <summary>
+        ''' A sync before the device holds a shared key first asks for the sync user (frmLoginDetail) and runs the key
+        ''' exchange (011 SyncKeyExchangeAuthenticate → 029 authenticate), from the program's folder as the program runs.
+        ''' </summary>
+        Private Shared Function FirstSync(password As String, ParamArray answers As Func(Of Form, Boolean)()) As List(Of String)
+            SyncSession.Mobile("DELETE FROM SYNC_ClientKey")
+            SyncSession.Mobile("DELETE FROM SYNC_Log WHERE LogDescription LIKE 'AUTH: %'")
+            Dim f = OpenMain()
+            Dim oldDirectory = Environment.CurrentDirectory
+            Try
+                QcSession.Dialogs.Answer(Function(d)
+                                             If TypeOf d Is Lanvalor.Sync.Config.frmLoginDetail Then
+                                                 Ctl(Of TextBox)(d, "txtUserName").Text = QcSession.AdminUser
+                                                 Ctl(Of TextBox)(d, "txtPassword").Text = password
+                                                 Return DialogDriver.Reply(d, DialogResult.OK)
+                                             End If
+                                             Return answers.Any(Function(a) a(d))
+                                         End Function)
+                ' Mono starts a program named without its folder (as 011 names 029) only from the current folder and only
+                ' when the file may be executed: the program's install step on Linux (README)
+                Process.Start("chmod", "+x """ & IO.Path.Combine(SyncSession.TestFolder, "RentaRio.Lanvalor.QC.Sync.Authenticate.exe") & """").WaitForExit()
+                Environment.CurrentDirectory = SyncSession.TestFolder
+                QcSession.Run(Sub() Ctl(Of Button)(f, "btnSyncLight").PerformClick())
+                Assert.Empty(QcSession.Dialogs.Unexpected)
+                Return QcSession.Dialogs.Seen.ToList()
+            Finally
+                Environment.CurrentDirectory = oldDirectory
+                QcSession.Dialogs.Answer(Nothing)
+                QcSession.Run(Sub() f.Dispose())
+            End Try
+        End Function
+
+        <Fact>
+        Public Sub FirstSync_SignsInWithTheServersKey_AndSavesTheSharedKey()
+            Using SyncSession.UseMobile()
+                SyncSession.Reset()
+                Dim seen = FirstSync(QcSession.AdminPassword, AnswerOk("User was successfully authenticated"), AnswerOk("Sync Complete!"))
+
+                Assert.Contains(seen, Function(s) s.Contains("User was successfully authenticated"))
+                Assert.True(QcSession.Run(Function() SyncSession.SyncConfig.IsSyncAuthenticated(SyncSession.ServiceUrl)))
+                ' the key the device saved is the one the server handed to the device's public key
+                Dim publicKey = QcSession.Run(Function() SyncSession.SyncConfig.GetBase64PublicKey(SyncSession.ServiceUrl))
+                Dim serverKey = SyncSession.Central("SELECT SharedAesKey FROM SYNC_ServerKey WHERE ClientPublicKey = @p0", publicKey)
+                Assert.Equal(serverKey.Rows(0)(0), SyncSession.Mobile("SELECT SharedAesKey FROM SYNC_ClientKey WHERE ClientPublicKey = @p0", publicKey).Rows(0)(0))
+                Assert.Contains(seen, Function(s) s.Contains("Sync Complete!"))
+            End Using
+        End Sub
+
+        <Fact>
+        Public Sub FirstSync_WrongPassword_IsRefusedAndNothingSyncs()
+            Using SyncSession.UseMobile()
+                SyncSession.Reset()
+                Dim seen = FirstSync("not the password", AnswerOk("Unable to authenticate user for first sync"))
+
+                Assert.Equal(2, seen.Count)
+                Assert.False(QcSession.Run(Function() SyncSession.SyncConfig.IsSyncAuthenticated(SyncSession.ServiceUrl)))
+                Assert.Equal(0, CInt(SyncSession.Mobile("SELECT COUNT(*) FROM SYNC_ClientKey").Rows(0)(0)))
+                ' 029's answer, logged line by line when it is not a key
+                Assert.Equal(1, CInt(SyncSession.Mobile("SELECT COUNT(*) FROM SYNC_Log WHERE LogDescription = 'AUTH: FAIL'").Rows(0)(0)))
+            End Using
+        End Sub
+
         ''' <summary>QC Mobile opens Lanvalor.Sync.Config.frmSync by reflection: it syncs on activation and closes when done.</summary>
         <Fact>
         Public Sub SyncDialog_SyncsAndCloses()

@@ -136,6 +136,8 @@ Namespace Sync
                               SyncConfig.SaveConfigSetting("Sync_ClientType", "1")
                               SyncConfig.SaveConfigSetting("Sync_Progress", "-1")
                               SyncConfig.SaveConfigSetting("Sync_CommandPublicKey", DsaPublicKey)
+                              ' the password of the first-sync sign-in is encrypted to the stand-in's own RSA key
+                              SyncConfig.SaveConfigSetting("Sync_ServerPublicKey", RsaPublicKey)
                           End Sub)
         End Sub
 

@@ -28,8 +28,10 @@ Namespace TTCore
             UserGlobals.gUserGroupID = pGroupID
         End Sub
 
-        Private Shared Function Rights() As Boolean()
-            Return {HasPermission(ePermissionType.Add, False), HasPermission(ePermissionType.Edit, False), HasPermission(ePermissionType.Delete, False)}
+        ''' <summary>HasPermission for add, edit and delete: types 11-13, or the kiosk types 21-23.</summary>
+        Private Shared Function Rights(Optional ByVal pFirstType As Integer = ePermissionType.Add) As Boolean()
+            Return {HasPermission(CType(pFirstType, ePermissionType), False), HasPermission(CType(pFirstType + 1, ePermissionType), False),
+                    HasPermission(CType(pFirstType + 2, ePermissionType), False)}
         End Function
 
         <Fact>
@@ -61,7 +63,7 @@ Namespace TTCore
 
             LoadFormPermissions(eApplication.ttKioskAdmin, KioskID)
 
-            Assert.Equal({True, False, True}, Rights())
+            Assert.Equal({True, False, True}, Rights(21))
         End Sub
 
         <Fact>

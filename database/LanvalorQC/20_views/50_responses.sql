@@ -1,0 +1,12 @@
+-- Each check with the supplier and product (stock code) it was made on: its header answers to the supplier (system
+-- look-up 1) and stock code (2) look-ups, else the assessment's own stock code. The profile reports read it.
+CREATE OR REPLACE VIEW vwResponseSupplierProduct AS
+SELECT r.ResponseID, r.AssessmentTypeID, r.AssessmentID, r.UserID, r.StartDate, r.EndDate, r.Actual_QAFlagID, r.Actual_Score, r.Comments,
+       r.QuantityReceived, r.QuantityRejected,
+       (SELECT MIN(h.SourceID) FROM tblResponseHeader h JOIN tblAssessmentHeader ah ON ah.AssessmentHeaderID = h.AssessmentHeaderID
+         WHERE h.ResponseID = r.ResponseID AND ah.DataLookupID = 1) AS SupplierID,
+       COALESCE((SELECT MIN(h.SourceID) FROM tblResponseHeader h JOIN tblAssessmentHeader ah ON ah.AssessmentHeaderID = h.AssessmentHeaderID
+                  WHERE h.ResponseID = r.ResponseID AND ah.DataLookupID = 2),
+                (SELECT a.StockCodeID FROM tblAssessment a WHERE a.AssessmentID = r.AssessmentID)) AS StockCodeID
+  FROM tblResponse r
+ WHERE r.Deleted = 0 AND r.Hidden = 0 AND r.ResponseStatus = 1;
