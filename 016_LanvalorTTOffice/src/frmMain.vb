@@ -93,6 +93,10 @@ Public Class frmMain
         ' ""). Any other shape is logged and ignored.
         Dim dta() As String = Common.SystemGlobals.gStartupAction.Split(CChar(";"))
         If dta.Length = 3 Then
+          ' The rights of the menu row that holds this action, as a click on that row loads them.
+          Dim cmdMenu As New SqlCommand("SELECT MenuID FROM VW_Menu WHERE MenuAction = @Action", Common.SystemGlobals.PMdb.cnn)
+          cmdMenu.Parameters.AddWithValue("@Action", Common.SystemGlobals.gStartupAction)
+          UserGlobals.LoadFormPermissions(eApplication.PMOffice, CInt(SystemFunctions.NullToZero(cmdMenu.ExecuteScalar())))
           Common.SystemGlobals.Forms.Show(dta(1), CBool(dta(2)), dta(0), "")
         Else
           Common.SystemGlobals.ErrLog.WriteToErrLog(Nothing, "frmMain_Load", eErrorLevel.Warning, "Invalid startup action: " & Common.SystemGlobals.gStartupAction)

@@ -68,6 +68,8 @@ Namespace TTOffice
                        SystemGlobals.gStartupAction = ""
                        Assert.Contains("[" & SystemGlobals.PMdb.Server & "]", main.Text)
                        Assert.Same(main, SystemGlobals.Forms.GetLoadedForm("frmRegionAdmin").MdiParent)
+                       ' ... with the rights its menu row gives, as a click on the row loads them.
+                       Assert.True(UserGlobals.blnScreenAdd AndAlso UserGlobals.blnScreenEdit AndAlso UserGlobals.blnScreenDelete)
                        ' No licence row: no module is installed, so the menu shows no buttons.
                        Assert.Empty(Strip(main).Items.OfType(Of ToolStripDropDownButtonID))
 
