@@ -1,6 +1,8 @@
 -- Each check with the supplier and product (stock code) it was made on: its header answers to the supplier (system
 -- look-up 1) and stock code (2) look-ups, else the assessment's own stock code. The profile reports read it.
-CREATE OR REPLACE VIEW vwResponseSupplierProduct AS
+-- TEMPTABLE: merged into a procedure's query that joins a table on SupplierID/StockCodeID and groups by that table's
+-- columns, the view makes MariaDB 10.11 return no rows from the procedure's second call in a session onwards.
+CREATE OR REPLACE ALGORITHM=TEMPTABLE VIEW vwResponseSupplierProduct AS
 SELECT r.ResponseID, r.AssessmentTypeID, r.AssessmentID, r.UserID, r.StartDate, r.EndDate, r.Actual_QAFlagID, r.Actual_Score, r.Comments,
        r.QuantityReceived, r.QuantityRejected,
        (SELECT MIN(h.SourceID) FROM tblResponseHeader h JOIN tblAssessmentHeader ah ON ah.AssessmentHeaderID = h.AssessmentHeaderID

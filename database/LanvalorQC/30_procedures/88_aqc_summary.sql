@@ -43,7 +43,7 @@ BEGIN
          COALESCE(SUM(r.Actual_QAFlagID = 3), 0) AS NumRed, ROUND(100 * SUM(r.Actual_QAFlagID = 1) / NULLIF(COUNT(r.ResponseID), 0), 1) AS PercentGreen
     FROM TEMP_ResponseHeader t JOIN tblSupplier s ON s.SupplierID = t.AssessmentTargetTypeID JOIN tblLocation l ON l.LocationID = t.Header_SourceID
     LEFT JOIN tblAssessment a ON a.AssessmentID = AssessmentID
-    LEFT JOIN TEMP_Selected ts ON ts.UserID = UserID AND ts.TransactionID IS NULL AND ts.SelectedText = CAST(t.AssessmentHeaderID AS CHAR)
+    LEFT JOIN TEMP_Selected ts ON ts.UserID = UserID AND ts.TransactionID IS NULL AND ts.SelectedText = t.AssessmentHeaderID
     LEFT JOIN tblResponse r ON r.ResponseID = ts.SelectedID
    WHERE t.UserID = UserID
    GROUP BY t.AssessmentHeaderID, s.SupplierName, l.LocationName, a.AssessmentName ORDER BY t.AssessmentHeaderID;

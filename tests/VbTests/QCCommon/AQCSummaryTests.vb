@@ -53,7 +53,7 @@ Namespace QCCommon
             Return (listed, report)
         End Function
 
-        <Fact(Skip:="the screen's pair list comes back empty on a fresh database (cause not yet found); the query itself returns the pairs")>
+        <Fact>
         Public Sub AQCSummaryComparison_ComparesTheChosenPairs()
             Dim q = NewAQC({1, 3}, {1, 1, 2})
             QcSession.Dialogs.Answer(Nothing)
