@@ -131,7 +131,7 @@ CREATE TABLE tblAttachment (
   Attachment LONGBLOB NULL,
   AttachmentURL VARCHAR(1000) NULL,
   IsTemp BOOLEAN NOT NULL DEFAULT 0,
-  LanvalorStorageId VARCHAR(100) NULL,
+  LanvalorStorageId CHAR(36) NULL,
   CreatedByUserID INT NULL,
   DateCreated DATETIME(3) NOT NULL DEFAULT NOW(3),
   Deleted BOOLEAN NOT NULL DEFAULT 0,

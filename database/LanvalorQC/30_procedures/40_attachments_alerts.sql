@@ -22,7 +22,7 @@ END//
 -- A new attachment (no AttachmentID) or a changed one; returns its id.
 CREATE OR REPLACE PROCEDURE SAVE_Attachment(UserID INT, AttachmentID INT, AttachmentSourceID INT, SourceObjectID INT,
   AttachmentTitle VARCHAR(500), AttachmentFileName VARCHAR(500), Attachment LONGBLOB, AttachmentURL VARCHAR(1000), IsTemp BOOLEAN,
-  LanvalorStorageId VARCHAR(100))
+  LanvalorStorageId CHAR(36))
 BEGIN
   DECLARE id INT DEFAULT COALESCE(AttachmentID, 0);
   IF id = 0 THEN

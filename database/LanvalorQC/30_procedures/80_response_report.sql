@@ -65,17 +65,19 @@ BEGIN
     LEFT JOIN tblQAFlag f ON f.QAFlagID = ra.Action_QAFlagID LEFT JOIN tblUser u ON u.UserID = ra.UserID
    WHERE ts.UserID = UserID ORDER BY ra.ResponseID, ra.ActionDate;
 END//
--- Pictures attached to the checks (attachment source 1) and to their corrective actions (none for questions).
+-- Pictures attached to the checks (attachment source 1) and to their corrective actions (none for questions); a picture
+-- kept in Lanvalor Storage has only its LanvalorStorageId here, and QCReport fills its Attachment from there.
 CREATE OR REPLACE PROCEDURE RPT_Response_AttachmentImages(UserID INT)
 BEGIN
-  SELECT t.SourceObjectID AS ResponseID, t.AttachmentID, t.AttachmentTitle, t.AttachmentFileName, t.Attachment
+  SELECT t.SourceObjectID AS ResponseID, t.AttachmentID, t.AttachmentTitle, t.AttachmentFileName, t.Attachment,
+         t.LanvalorStorageId
     FROM TEMP_Selected ts JOIN tblAttachment t ON t.AttachmentSourceID = 1 AND t.SourceObjectID = ts.SelectedID AND t.Deleted = 0
    WHERE ts.UserID = UserID AND LOWER(t.AttachmentFileName) REGEXP '\\.(jpe?g|png|gif|bmp)$'
    ORDER BY t.SourceObjectID, t.AttachmentID;
 END//
 CREATE OR REPLACE PROCEDURE RPT_Response_ResponseQuestion_CAImages(UserID INT)
 BEGIN
-  SELECT c.SourceObjectID AS ResponseID, t.AttachmentID, t.AttachmentTitle, t.Attachment
+  SELECT c.SourceObjectID AS ResponseID, t.AttachmentID, t.AttachmentTitle, t.Attachment, t.LanvalorStorageId
     FROM TEMP_Selected ts JOIN tblCorrectiveAction c ON c.SourceObjectID = ts.SelectedID AND c.CASourceID IN (1, 2)
     JOIN tblAttachment t ON t.AttachmentSourceID = 2 AND t.SourceObjectID = c.CorrectiveActionID AND t.Deleted = 0
    WHERE ts.UserID = UserID AND LOWER(t.AttachmentFileName) REGEXP '\\.(jpe?g|png|gif|bmp)$';
