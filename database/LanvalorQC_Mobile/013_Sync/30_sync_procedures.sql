@@ -102,42 +102,4 @@ BEGIN
   SELECT s.SubscriptionID, s.GUID, s.UserID, s.AssessmentTypeID, s.StockCodeGroup, s.Updated FROM SYNC_Subscription s;
 END//
 
--- Offline specs: the list the server sends, the download list, the files on disk, the stock code groups kept offline.
-CREATE OR REPLACE PROCEDURE SYNC_Import_OfflineSpec(AssessmentGUID CHAR(36), AssessmentID INT, BusinessGroup VARCHAR(100),
-  LastUpdate DATETIME(3), SyncAnchor BIGINT, OUT InsertCount INT, OUT UpdateCount INT, OUT ReceivedAnchor BIGINT)
-BEGIN
-  SET InsertCount = 0, UpdateCount = 0, ReceivedAnchor = SyncAnchor;
-  IF EXISTS (SELECT 1 FROM SYNC_OfflineSpec o WHERE o.AssessmentGUID = AssessmentGUID) THEN
-    UPDATE SYNC_OfflineSpec o SET o.AssessmentID = AssessmentID, o.BusinessGroup = BusinessGroup, o.Status = 3, o.Updated = NOW(3)
-     WHERE o.AssessmentGUID = AssessmentGUID AND (o.LastUpdate IS NULL OR o.LastUpdate < LastUpdate);
-    SET UpdateCount = ROW_COUNT();
-  ELSE
-    INSERT INTO SYNC_OfflineSpec (AssessmentGUID, AssessmentID, BusinessGroup, Status) VALUES (AssessmentGUID, AssessmentID, BusinessGroup, 2);
-    SET InsertCount = 1;
-  END IF;
-END//
-CREATE OR REPLACE PROCEDURE SYNC_OfflineSpec_DownloadList(SpecStorageMode INT)
-BEGIN
-  SELECT o.AssessmentGUID, o.AssessmentID, o.SpecReportFile, o.Status, o.LastUpdate FROM SYNC_OfflineSpec o
-   WHERE SpecStorageMode > 0 AND o.Status IN (2, 3) ORDER BY o.AssessmentID;
-END//
-CREATE OR REPLACE PROCEDURE SYNC_OfflineSpec_FileDownloaded(AssessmentGUID CHAR(36), SpecReportFile VARCHAR(500), LastUpdate DATETIME(3))
-BEGIN
-  UPDATE SYNC_OfflineSpec o SET o.SpecReportFile = SpecReportFile, o.Status = 1, o.LastUpdate = COALESCE(LastUpdate, o.LastUpdate, NOW(3)),
-         o.Updated = NOW(3) WHERE o.AssessmentGUID = AssessmentGUID;
-  IF ROW_COUNT() = 0 THEN
-    INSERT IGNORE INTO SYNC_OfflineSpec (AssessmentGUID, SpecReportFile, Status, LastUpdate) VALUES (AssessmentGUID, SpecReportFile, 1, COALESCE(LastUpdate, NOW(3)));
-  END IF;
-END//
-CREATE OR REPLACE PROCEDURE SYNC_OfflineSpecStockCode_Save(StockCodeLevel INT, StockCodeGroup VARCHAR(100), StockCodeID INT, Selected BOOLEAN)
-BEGIN
-  INSERT INTO SYNC_OfflineSpecStockCode VALUES (StockCodeLevel, StockCodeGroup, StockCodeID, Selected)
-    ON DUPLICATE KEY UPDATE StockCodeID = VALUES(StockCodeID), Selected = VALUES(Selected);
-END//
--- The specs held offline with their business group (rows grouped by it, as frmDownloadSpecs packages them).
-CREATE OR REPLACE PROCEDURE SYNC_OfflineSpecStockCode_Status()
-BEGIN
-  SELECT o.AssessmentGUID, o.AssessmentID, o.BusinessGroup, o.SpecReportFile, o.Status, o.LastUpdate AS Updated
-    FROM SYNC_OfflineSpec o ORDER BY o.BusinessGroup, o.AssessmentID;
-END//
 DELIMITER ;
