@@ -121,7 +121,7 @@ Public Module SystemGlobals
         AssessmentQuestion = 2
         CorrectiveAction = 3
         AdHoc = 4
-        Response = AssessmentQuestion
+        Response = Assessment
     End Enum
 
     Public Enum eAttachmentSource
@@ -186,7 +186,7 @@ Public Module SystemGlobals
         [Date] = Enumerators.DataType.DateOnly
         DateTime = Enumerators.DataType.DateTime
         Time = Enumerators.DataType.TimeOnly
-        Numeric = Enumerators.DataType.NumericInteger
+        Numeric = Enumerators.DataType.LongText
         [Integer] = Enumerators.DataType.NumericInteger
         [Decimal] = Enumerators.DataType.NumericDecimal
         List = Enumerators.DataType.CustomLookup

@@ -41,7 +41,7 @@ Public Class clsAppUpdate
             If _localDir IsNot Nothing Then
                 Return _localDir
             End If
-            Dim workingDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86), "RentaRio Software Limited\Lanvalor\QC Mobile\Updates\")
+            Dim workingDir = Path.Combine(Environment.GetFolderPath(Environment.SpecialFolder.ProgramFilesX86), "RentaRio Software Limited", "Lanvalor", "QC Mobile", "Updates")
             _localDir = New DirectoryInfo(workingDir)
             Return _localDir
         End Get
@@ -105,7 +105,7 @@ Public Class clsAppUpdate
     End Sub
 
     Private Sub LoadApplicationVersion()
-        Dim workingInfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(My.Application.Info.DirectoryPath & "\" & ApplicationExe)
+        Dim workingInfo As FileVersionInfo = FileVersionInfo.GetVersionInfo(Path.Combine(My.Application.Info.DirectoryPath, ApplicationExe))
         _applicationVersion = workingInfo.FileVersion
     End Sub
 
@@ -168,7 +168,8 @@ Public Class clsAppUpdate
             SetLocalFile()
             If LocalFile.Length = 0 Then Exit Function
             If LocalDir.Name.EndsWith("Updates") Then CleanDirectory(LocalDir)
-            My.Computer.Network.DownloadFile(DownloadUrl, LocalFile, "", "", True, 30, True)
+            ' The timeout is in milliseconds (30 s). Mono's VB runtime cannot show the progress dialog (its form is never built).
+            My.Computer.Network.DownloadFile(DownloadUrl, LocalFile, "", "", Type.GetType("Mono.Runtime") Is Nothing, 30000, True)
             If File.Exists(LocalFile) Then
                 If LocalFile.EndsWith(".zip") Then
                     Dim workingZip As New C1ZipFile

@@ -196,7 +196,7 @@ Partial Public Class clsResponse
         Active = NewResponse
         Incomplete = NewResponse
         Approved = Complete
-        Published = Complete
+        Published = 2
     End Enum
 
     ''' <summary>

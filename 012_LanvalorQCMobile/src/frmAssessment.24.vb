@@ -106,6 +106,7 @@ Partial Public Class frmAssessment
             If supplierFilter.Key > 0 Then
                 rptContent.Add(eReportFilterID.SupplierCode, supplierFilter.Key, supplierFilter.Value)
             End If
+            spRptSupplierProfile.ReportFilterContent = rptContent
             spRptSupplierProfile.UserID = myUser.UserID
             spRptSupplierProfile.SupplierId = intSuppID
             spRptSupplierProfile.DateFrom = dtDFrom

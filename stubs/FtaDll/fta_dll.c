@@ -1,8 +1,9 @@
 /* Stand-in for FTA_DLL.dll, the native driver of the QUARIBEX FTA firmness tester that FtaWcf.Server (002)
    calls through DllImport (mapped to libFTA_DLL.so by FtaWcf.Server.exe.config under Mono).
    The tester's serial port is a text file named by the environment variable FTA_READINGS: FTAInit opens it
-   (no file, no connection), and each line in it is one fruit pressed, its maximum firmness. Lines added while
-   the server runs are read as they come. Only the exports that 002 calls are here. */
+   (no file, no connection), and each line added to it from then on is one fruit pressed, its maximum firmness,
+   read as it comes (lines already there were pressed before the tester was connected). Only the exports that 002
+   calls are here. */
 #define _GNU_SOURCE
 #include <stdio.h>
 #include <stdlib.h>
@@ -17,8 +18,8 @@ static float maxFirmness;
 void FTAInit(void)
 {
     const char *path = getenv("FTA_READINGS");
-    if (port == NULL && path != NULL && *path != '\0')
-        port = fopen(path, "r");
+    if (port == NULL && path != NULL && *path != '\0' && (port = fopen(path, "r")) != NULL)
+        fseek(port, 0, SEEK_END);
 }
 
 void FTAQuit(void)

@@ -116,10 +116,11 @@ namespace Infragistics.Win.UltraWinEditors
             EditorButtonClick?.Invoke(this, e);
         }
 
-        internal static Button MakeButton(EditorButton b, Action click)
+        /// <summary>An editor button: a bordered label, as Mono's Button shows no text at the height of a grid row.</summary>
+        internal static Label MakeButton(EditorButton b, Action click)
         {
-            var btn = new Button { Text = b.Text ?? "", Width = 22, Margin = Padding.Empty, Padding = Padding.Empty, FlatStyle = FlatStyle.Flat };
-            btn.FlatAppearance.BorderSize = 1;
+            var btn = new Label { Text = b.Text ?? "", Width = 22, Margin = Padding.Empty, Padding = Padding.Empty, BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle,
+                                  TextAlign = ContentAlignment.MiddleCenter, ImageAlign = ContentAlignment.MiddleCenter };
             var a = b.Appearance;
             if (a != null)
             {

@@ -78,6 +78,10 @@ Namespace My
                             blnDebug = True
                         Case "/SETUP"
                             setup = True
+                        Case "/HIDE"
+                            ' Started with Windows (chkStartup's entry): wait hidden in the tray, as after a user close.
+                            My.Forms.frmMain.FormState = frmMain.eFormState.Hidden
+                            AddHandler My.Forms.frmMain.Shown, Sub() My.Forms.frmMain.Visible = False
                     End Select
                 Next
 

@@ -21,12 +21,13 @@ Public Enum DataType
     ' The source ID column of a lookup, as in the HelpersAndExtensions DataType.
     SourceId = 0
     ' Names the callers use for the types above.
-    Text = ShortText
+    Text = SystemLookup
     [String] = ShortText
     TextBox = ShortText
     tiString = ShortText
     FreeText = LongText
     YesNoList = YesNo
+    ValueList = YesNo
     [Boolean] = YesNo
     CheckBox = YesNo
     dtBoolean = YesNo
@@ -52,6 +53,7 @@ Public Enum DataType
     SpinEditor = NumericInteger
     dtNumeric = NumericInteger
     tiInteger = NumericInteger
+    LookupInteger = NumericInteger
     DecimalNumeric = NumericDecimal
     [Decimal] = NumericDecimal
     DecimalNum = NumericDecimal
@@ -61,33 +63,31 @@ Public Enum DataType
     NumericDecimalUpDown = NumericDecimal
     dtDecimal = NumericDecimal
     tiDecimal = NumericDecimal
+    LookupString = NumericDecimal
     SimpleLookup = SystemLookup
     QuickList = SystemLookup
     Lookup = SystemLookup
     DropDown_Dynamic = SystemLookup
     SystemList_Combo = SystemLookup
     tiLookup = SystemLookup
+    LookupListInteger = SystemLookup
     List = CustomLookup
     MultiList = CustomLookup
     Combo = CustomLookup
     DropDown = CustomLookup
     DropDown_Static = CustomLookup
     UserList_Combo = CustomLookup
-    ValueList = CustomLookup
     dtList = CustomLookup
     dtMultiList = CustomLookup
     tiCustomLookup = CustomLookup
+    LookupListString = CustomLookup
     SampleSummaryLookup = SampleLookup
     None = SourceId
     Unknown_Blank = SourceId
     ' Types no question stores: they never match a stored DataTypeID.
     CurrentDate = 100
-    LookupInteger = 101
-    LookupListInteger = 102
-    LookupListString = 103
-    LookupString = 104
     MultiForm = 105
-    Supplier = 106
+    Supplier = SystemLookup        ' the supplier look-up (DataLookupID 1) of a check's header is a system look-up
     TaskResponse = 107
     sel = 108
     tiHeading = 109

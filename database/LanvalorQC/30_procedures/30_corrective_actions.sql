@@ -17,10 +17,13 @@ CREATE OR REPLACE PROCEDURE QRY_CorrectiveAction_IndividualList(CorrectiveAction
 BEGIN
   SELECT * FROM vwCorrectiveActionRow v WHERE v.CorrectiveActionID = CorrectiveActionID;
 END//
--- Corrective actions raised from a response (the response itself or one of its questions).
+-- Corrective actions raised from a response: the response itself (source 1, the response's ID) or one of its
+-- questions (source 2, the answer's ResponseQuestionID).
 CREATE OR REPLACE PROCEDURE QRY_CorrectiveAction_ResponseList(ResponseID INT)
 BEGIN
-  SELECT * FROM vwCorrectiveActionRow v WHERE v.CASourceID IN (1, 2) AND v.SourceObjectID = ResponseID;
+  SELECT * FROM vwCorrectiveActionRow v
+   WHERE (v.CASourceID = 1 AND v.SourceObjectID = ResponseID)
+      OR (v.CASourceID = 2 AND v.SourceObjectID IN (SELECT q.ResponseQuestionID FROM tblResponseQuestion q WHERE q.ResponseID = ResponseID));
 END//
 CREATE OR REPLACE PROCEDURE QRY_CorrectiveAction_GetCAStatusID(CorrectiveActionID INT)
 BEGIN

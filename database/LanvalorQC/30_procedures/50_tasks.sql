@@ -162,7 +162,9 @@ END//
 CREATE OR REPLACE PROCEDURE UP_Response_Delete(ResponseID INT, UserID INT)
 BEGIN
   UPDATE tblResponse r SET r.Deleted = 1 WHERE r.ResponseID = ResponseID;
-  UPDATE tblCorrectiveAction c SET c.Deleted = 1 WHERE c.CASourceID IN (1, 2) AND c.SourceObjectID = ResponseID AND c.CAStatusID = 1;
+  UPDATE tblCorrectiveAction c SET c.Deleted = 1 WHERE c.CAStatusID = 1
+     AND ((c.CASourceID = 1 AND c.SourceObjectID = ResponseID)
+       OR (c.CASourceID = 2 AND c.SourceObjectID IN (SELECT q.ResponseQuestionID FROM tblResponseQuestion q WHERE q.ResponseID = ResponseID)));
 END//
 CREATE OR REPLACE PROCEDURE QRY_Response_GetAssessmentTypeID(ResponseID INT)
 BEGIN

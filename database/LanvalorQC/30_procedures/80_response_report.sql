@@ -77,8 +77,9 @@ BEGIN
 END//
 CREATE OR REPLACE PROCEDURE RPT_Response_ResponseQuestion_CAImages(UserID INT)
 BEGIN
-  SELECT c.SourceObjectID AS ResponseID, t.AttachmentID, t.AttachmentTitle, t.Attachment, t.LanvalorStorageId
-    FROM TEMP_Selected ts JOIN tblCorrectiveAction c ON c.SourceObjectID = ts.SelectedID AND c.CASourceID IN (1, 2)
+  SELECT ts.SelectedID AS ResponseID, t.AttachmentID, t.AttachmentTitle, t.Attachment, t.LanvalorStorageId
+    FROM TEMP_Selected ts JOIN tblCorrectiveAction c ON (c.CASourceID = 1 AND c.SourceObjectID = ts.SelectedID)
+      OR (c.CASourceID = 2 AND c.SourceObjectID IN (SELECT q.ResponseQuestionID FROM tblResponseQuestion q WHERE q.ResponseID = ts.SelectedID))
     JOIN tblAttachment t ON t.AttachmentSourceID = 2 AND t.SourceObjectID = c.CorrectiveActionID AND t.Deleted = 0
    WHERE ts.UserID = UserID AND LOWER(t.AttachmentFileName) REGEXP '\\.(jpe?g|png|gif|bmp)$';
 END//

@@ -49,7 +49,7 @@ INSERT INTO tblConfig (OptionID, OptionName, OptionValue) VALUES
   (44, 'EnforcePasswordPolicy', '1'),
   (45, 'DecimalPlaces', '2'),
   (46, 'PasswordValidDays', '90'),
-  (47, 'LoginDisclaimerText', '0'),
+  (47, 'LoginDisclaimerText', 'For use by authorised staff only. Sign-ins are recorded.'),
   (48, 'RecentPasswords', '365'),
   (49, 'OfficeArchiveDays', '90'),
   (50, 'NumberOfRecentPasswords', '5'),

@@ -6,6 +6,8 @@ INSERT INTO tblMenu (MenuID, AppID, ParentID, ResourceID, MenuTitle, MenuAction,
   (301, 2, 300, NULL, 'Intake Check', 'Lanvalor.QC.Mobile.exe;frmAssessment;True;AssessmentTypeID=1', 1, 1),
   (302, 2, 300, 'MNU_BatchCheck', 'Batch Checks', 'Lanvalor.QC.Mobile.exe;frmBatchCheck;True', 2, NULL),
   (310, 2, 120, NULL, 'Trace AWB Report', 'Lanvalor.QC.Cust.Flamingo.dll;frmPrintTraceReport;False', 20, NULL);
+-- The inspector's rights to the checks (clsForms: a button needs type 0, a menu item type 1, titled by MenuID).
+INSERT INTO tblUserPermissions (UserID, PermissionType, PermissionTitle, PermissionAllow) VALUES (2, 0, '300', 1), (2, 1, '301', 1);
 
 INSERT IGNORE INTO tblSupplier (SupplierID, SupplierCode, SupplierName, Email) VALUES
   (1, 'SUP001', 'Greenfield Growers', 'quality@greenfield.example'),

@@ -42,13 +42,6 @@ BEGIN
   SELECT h.ResponseHeaderID, h.ResponseID, h.AssessmentHeaderID, h.Response, h.SourceID
     FROM tblResponseHeader h WHERE h.ResponseID = ResponseID AND 1 = 0;
 END//
-CREATE OR REPLACE PROCEDURE QRY_Guidance_List(GuidanceSource INT, AssessmentID INT)
-BEGIN
-  SELECT g.GuidanceID, g.GuidanceDesc, g.GuidanceString, g.GuidanceURL, g.ProcedureURL, g.SpecificationURL,
-         0 AS NumAttachments, 0 AS NumLinkedAttachments
-    FROM tblGuidance g
-   WHERE g.GuidanceSource = GuidanceSource AND (COALESCE(AssessmentID, 0) = 0 OR g.AssessmentID = AssessmentID);
-END//
 -- 011 SystemGlobals.QAFlagText / QAFlagColour: a QA flag's name and colours (an empty colour takes the default).
 CREATE OR REPLACE PROCEDURE QRY_QAFlag_GetQAFlag(QAFlagID INT)
 BEGIN
@@ -142,7 +135,7 @@ BEGIN
      AND NOT EXISTS (SELECT 1 FROM TEMP_ResponseHeader t
                       WHERE t.UserID = UserID
                         AND NOT EXISTS (SELECT 1 FROM tblResponseHeader h WHERE h.ResponseID = r.ResponseID AND h.AssessmentHeaderID = t.AssessmentHeaderID
-                                           AND (h.SourceID <=> t.Header_SourceID OR h.Response = t.Header_Text)))
+                                           AND (h.SourceID = t.Header_SourceID OR h.Response = t.Header_Text)))
    ORDER BY r.StartDate DESC;
 END//
 -- Completed checks of the same check on the same header within the repeat period (none kept: repeat checks are off).
@@ -150,20 +143,10 @@ CREATE OR REPLACE PROCEDURE QRY_TEMP_ResponseHeader_RepeatCheckReponse(UserID IN
 BEGIN
   SELECT r.ResponseID, r.StartDate FROM tblResponse r WHERE r.AssessmentID = AssessmentID AND 1 = 0;
 END//
--- clsResponse.GetAssessmentQuestions: the question rows of a check, in order, as the check screen lays them out.
-CREATE OR REPLACE PROCEDURE QRY_AssessmentQuestion_List(AssessmentID INT)
+-- The answer limits of a question (clsResponse.NumericWithinMinMax, asked as a typed number leaves its cell).
+CREATE OR REPLACE PROCEDURE QRY_AssessmentQuestion_MinMax(AssessmentQuestionID INT)
 BEGIN
-  SELECT 'QMS_AssessmentQuestion' AS DataSource, q.AssessmentQuestionID, q.QuestionOrder AS SortNumber, q.QuestionText AS Question,
-         q.ParentQuestionID, l.QuestionLevelName AS QuestionLevel, q.QuestionLevel AS QuestionLevelID, q.DataTypeID, q.DataLookupID,
-         q.CustomLookupID, CAST(NULL AS INT) AS DataLookupDataTypeID, CAST(NULL AS INT) AS Lookup_DataTypeID,
-         CASE WHEN q.DataTypeID IN (9, 10) THEN 1 ELSE 0 END AS IsCombo, q.GuidanceID, q.ShortGuidance,
-         CASE WHEN q.HasSamples THEN -1 ELSE 0 END AS HasSamples, q.ResponseRequired, q.ScoreCalculationID, q.Hide,
-         CAST(NULL AS CHAR(50)) AS Sys_Question, q.ResponseFormula, q.ScoreFormula, q.Sample_DataTypeID, q.CopyRepeatCheck,
-         q.InstrumentID, q.SampleSummaryID, CAST(NULL AS INT) AS LookupAssessmentQuestionID, CAST(NULL AS INT) AS LookupSampleSet,
-         q.Acceptable_Numeric_Min, q.Acceptable_Numeric_Max, 0 AS DisplayWarning
-    FROM tblAssessmentQuestion q LEFT JOIN tblQuestionLevel l ON l.QuestionLevelID = q.QuestionLevel
-   WHERE q.AssessmentID = AssessmentID
-   ORDER BY q.QuestionOrder, q.AssessmentQuestionID;
+  SELECT q.Acceptable_Numeric_Min, q.Acceptable_Numeric_Max FROM tblAssessmentQuestion q WHERE q.AssessmentQuestionID = AssessmentQuestionID;
 END//
 CREATE OR REPLACE PROCEDURE QRY_Assessment_GetAssessmentDisplay(AssessmentID INT)
 BEGIN
@@ -205,28 +188,6 @@ BEGIN
          CASE WHEN f.DataTypeID IN (9, 10) THEN 1 ELSE 0 END AS IsCombo, f.ResponseRequired
     FROM tblAssessmentFooter f WHERE f.AssessmentTypeID = AssessmentTypeID ORDER BY f.FooterOrder, f.AssessmentFooterID;
 END//
--- Saving a check (clsResponse.SaveResponse): insert or update, giving the ResponseID.
-CREATE OR REPLACE PROCEDURE SAVE_Response(ResponseID INT, AssessmentID INT, StartDate DATETIME(3), EndDate DATETIME(3), Comments LONGTEXT,
-    Recommended_Score DECIMAL(18,4), Recommended_QAFlagID INT, Actual_Score DECIMAL(18,4), Actual_QAFlagID INT, ResponseStatus INT,
-    QuantityReceived INT, QuantityChecked INT, QuantityAccepted INT, QuantityRejected INT, QuantityReplaced INT, UserID INT,
-    AssessmentTypeID INT, AQCResponseGUID CHAR(36), ParentResponseGUID CHAR(36), RecordStatus INT)
-BEGIN
-  DECLARE vID INT DEFAULT COALESCE(ResponseID, 0);
-  IF vID > 0 AND EXISTS (SELECT 1 FROM tblResponse r WHERE r.ResponseID = vID) THEN
-    UPDATE tblResponse r SET r.EndDate = EndDate, r.Comments = Comments, r.Recommended_Score = Recommended_Score,
-           r.Recommended_QAFlagID = Recommended_QAFlagID, r.Actual_Score = Actual_Score, r.Actual_QAFlagID = Actual_QAFlagID,
-           r.ResponseStatus = ResponseStatus, r.QuantityReceived = QuantityReceived, r.QuantityChecked = QuantityChecked,
-           r.QuantityAccepted = QuantityAccepted, r.QuantityRejected = QuantityRejected
-     WHERE r.ResponseID = vID;
-  ELSE
-    INSERT INTO tblResponse (ResponseGUID, AssessmentID, AssessmentTypeID, UserID, StartDate, EndDate, ResponseStatus, Comments,
-        QuantityReceived, QuantityChecked, QuantityAccepted, QuantityRejected, Recommended_Score, Recommended_QAFlagID, Actual_Score, Actual_QAFlagID)
-    VALUES (UUID(), AssessmentID, AssessmentTypeID, UserID, StartDate, EndDate, COALESCE(ResponseStatus, 0), Comments,
-        QuantityReceived, QuantityChecked, QuantityAccepted, QuantityRejected, Recommended_Score, Recommended_QAFlagID, Actual_Score, Actual_QAFlagID);
-    SET vID = LAST_INSERT_ID();
-  END IF;
-  SELECT r.ResponseID, r.ResponseGUID FROM tblResponse r WHERE r.ResponseID = vID;
-END//
 CREATE OR REPLACE PROCEDURE SAVE_ResponseHeader(ResponseHeaderID INT, ResponseID INT, UserID INT, AssessmentHeaderID INT,
     Header_Boolean BOOLEAN, Header_Date DATETIME(3), Header_Numeric DECIMAL(18,4), Header_SourceID INT, Header_Text VARCHAR(500))
 BEGIN
@@ -263,6 +224,24 @@ BEGIN
     VALUES (ResponseID, AssessmentQuestionID, COALESCE(Response_Text, CAST(Response_Numeric AS CHAR), CAST(Response_Boolean AS CHAR)),
         Response_SourceID, Response_Boolean, Response_Date, Response_Numeric, QuestionComment, Score, Recommended_QAFlagID);
     SET vID = LAST_INSERT_ID();
+  END IF;
+  SELECT vID;
+END//
+-- A sample of a saved answer (clsResponse.SaveResponseSamples, after its question is saved): the answer gives the
+-- check and the question; returns the sample's ID.
+CREATE OR REPLACE PROCEDURE SAVE_ResponseQuestionSample(UserID INT, ResponseSampleID INT, ResponseQuestionID INT, SampleNo INT,
+    Sample_Numeric DOUBLE, Sample_Boolean BOOLEAN, Recommended_QAFlagID INT)
+BEGIN
+  DECLARE vID INT DEFAULT COALESCE(ResponseSampleID, 0);
+  IF vID > 0 THEN
+    UPDATE tblResponseQuestionSample s SET s.SampleNo = SampleNo, s.Sample_Numeric = Sample_Numeric, s.Sample_Boolean = Sample_Boolean,
+           s.Recommended_QAFlagID = Recommended_QAFlagID WHERE s.ResponseSampleID = vID;
+  ELSE
+    INSERT INTO tblResponseQuestionSample (ResponseQuestionID, ResponseID, AssessmentQuestionID, SampleNo, Sample_Numeric, Sample_Boolean,
+        Recommended_QAFlagID)
+    SELECT q.ResponseQuestionID, q.ResponseID, q.AssessmentQuestionID, SampleNo, Sample_Numeric, Sample_Boolean, Recommended_QAFlagID
+      FROM tblResponseQuestion q WHERE q.ResponseQuestionID = ResponseQuestionID;
+    IF ROW_COUNT() > 0 THEN SET vID = LAST_INSERT_ID(); END IF;
   END IF;
   SELECT vID;
 END//

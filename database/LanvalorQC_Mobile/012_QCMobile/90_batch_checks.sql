@@ -77,7 +77,7 @@ BEGIN
   SELECT q.AssessmentQuestionID, q.Multi_SampleSummaryID FROM tblAssessmentQuestion q
    WHERE q.AssessmentID = AssessmentID AND q.Multi_SampleSummaryID IS NOT NULL;
 END//
--- clsResponse.GetAssessmentQuestions / GetAssessment_Multi: as 60_check_procedures.sql, but QuestionLevel is the
+-- clsResponse.GetAssessmentQuestions / GetAssessment_Multi: the questions of a check in order; QuestionLevel is the
 -- question's level number (both screens compare it with 2; the multi-check grid's column is an Integer one).
 CREATE OR REPLACE PROCEDURE QRY_AssessmentQuestion_List(AssessmentID INT)
 BEGIN
@@ -93,8 +93,8 @@ BEGIN
    WHERE q.AssessmentID = AssessmentID
    ORDER BY q.QuestionOrder, q.AssessmentQuestionID;
 END//
--- Saving a check (clsResponse.SaveResponse, SaveResponse_Multi): as 60_check_procedures.sql, and a child check of a
--- multi-check also keeps its parent's GUID.
+-- Saving a check (clsResponse.SaveResponse, SaveResponse_Multi): a new check or its changes; returns its ID and GUID.
+-- A child check of a multi-check also keeps its parent's GUID.
 CREATE OR REPLACE PROCEDURE SAVE_Response(ResponseID INT, AssessmentID INT, StartDate DATETIME(3), EndDate DATETIME(3), Comments LONGTEXT,
     Recommended_Score DECIMAL(18,4), Recommended_QAFlagID INT, Actual_Score DECIMAL(18,4), Actual_QAFlagID INT, ResponseStatus INT,
     QuantityReceived INT, QuantityChecked INT, QuantityAccepted INT, QuantityRejected INT, QuantityReplaced INT, UserID INT,
