@@ -13,8 +13,9 @@ INSERT INTO tblAssessmentHeader (AssessmentHeaderID, AssessmentTypeID, HeaderTex
   (2101, 21, 'Supplier', 9, 1, 1, 'SupplierID'), (2102, 21, 'Stock code', 9, 2, 2, 'StockCodeID'),
   (2103, 21, 'Product profile', 9, 22, 3, NULL);
 INSERT INTO tblAssessment (AssessmentID, AssessmentTypeID, AssessmentName, StockCodeID) VALUES (2101, 21, 'Product arrival check', NULL);
-INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionText, DataTypeID, QuestionOrder) VALUES
-  (2101, 2101, 'Packaging intact', 2, 1);
+-- Its question must be answered (ResponseRequired): a check left without it is refused.
+INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionText, DataTypeID, QuestionOrder, ResponseRequired) VALUES
+  (2101, 2101, 'Packaging intact', 2, 1, 1);
 
 -- Choosing a header look-up (the supplier, before its profile button is pressed) asks which other header look-ups it
 -- refreshes (011 clsResponse.GetAssessmentHeaderTriggers, frmAssessment.TriggerLookup), and a look-up with parameters
