@@ -194,10 +194,9 @@ Public Class clsQCActionSummaryReport
             ' Semicolon-separated names of the data columns after GroupByText (ordinal 0). These
             ' are passed as the chart series.
             Dim questionsToDisplay As String = String.Empty
-            For Each column As System.Data.DataColumn In dtb2.Columns
+            For Each column As System.Data.DataColumn In dtb2.Columns.Cast(Of System.Data.DataColumn).ToList
                 If column.ColumnName = "Column1" Or column.ColumnName = "Column2" Or column.ColumnName = "Column3" Or column.ColumnName = "Column4" Or column.ColumnName = "Column5" Or column.ColumnName = "Column6" Or column.ColumnName = "Column7" Then
                     dtb2.Columns.Remove(column.ColumnName)
-                    questionsToDisplay = String.Empty
                 ElseIf column.Ordinal > 0 Then
                     If Len(questionsToDisplay) > 0 Then
                         questionsToDisplay = $"{questionsToDisplay};{column.ColumnName}"

@@ -17,7 +17,7 @@ Namespace QCCommon
 
         ''' <summary>A new supplier and product (stock code) of their own, each with the given checks (flags) today.</summary>
         Friend Shared Function NewSupplierProduct(ParamArray flags As Integer()) As (SupplierID As Integer, StockCodeID As Integer, StockCode As String, Checks As List(Of Integer))
-            Dim n = CInt(QcSession.Scalar("SELECT GREATEST(COALESCE(MAX(StockCodeID), 0), 20000) + 1 FROM tblStockCode"))
+            Dim n = CInt(QcSession.Scalar("SELECT GREATEST(COALESCE(MAX(StockCodeID), 0), (SELECT COALESCE(MAX(SupplierID), 0) FROM tblSupplier), 20000) + 1 FROM tblStockCode"))
             Dim code = "SC" & n
             QcSession.Execute("INSERT INTO tblStockCode (StockCodeID, StockCode, StockCodeDescription) VALUES (@p0, @p1, @p2)", n, code, "Product " & code)
             QcSession.Execute("INSERT INTO tblSupplier (SupplierID, SupplierCode, SupplierName) VALUES (@p0, @p1, @p2)", n, "S" & n, "Grower " & n)
