@@ -32,7 +32,7 @@ BEGIN
   SELECT UserID, f.QAFlagID, f.QAFlag FROM tblQAFlag f WHERE COALESCE(QAFlagID, 0) = 0 OR f.QAFlagID = QAFlagID;
 END//
 CREATE OR REPLACE PROCEDURE RPT_ResponseSummary_FillSelected(AssessmentTypeID_LIST LONGTEXT, AssessmentID INT, DateFrom DATETIME(3),
-    DateTo DATETIME(3), AlertPeriod INT, UserID INT)
+    DateTo DATETIME(3), AlertPeriod INT, UserID INT, FilterApplied BOOLEAN, HideEmptyChecks BOOLEAN)
 BEGIN
   DELETE FROM TEMP_Selected WHERE TEMP_Selected.UserID = UserID AND TEMP_Selected.TransactionID IS NULL;
   INSERT INTO TEMP_Selected (UserID, SelectedID, SelectedText)
@@ -41,6 +41,8 @@ BEGIN
      AND (COALESCE(AssessmentTypeID_LIST, '') IN ('', '0') OR FIND_IN_SET(r.AssessmentTypeID, AssessmentTypeID_LIST) > 0)
      AND (COALESCE(AssessmentID, 0) = 0 OR r.AssessmentID = AssessmentID)
      AND r.Actual_QAFlagID IN (SELECT i.SelectedID FROM TEMP_SelectedItem i WHERE i.UserID = UserID AND i.TransactionID IS NULL)
+     AND (COALESCE(FilterApplied, 0) = 0 OR fnCheckPassesReportFilter(UserID, r.ResponseID))
+     AND (COALESCE(HideEmptyChecks, 0) = 0 OR EXISTS (SELECT 1 FROM tblResponseQuestion q WHERE q.ResponseID = r.ResponseID))
    ORDER BY r.EndDate;
 END//
 -- The subject and message a detailed alert takes from its checks (none configured: the report's own).

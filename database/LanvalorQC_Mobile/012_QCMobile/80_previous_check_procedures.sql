@@ -1,11 +1,5 @@
 -- QC Mobile (012) previous checks (frmAssessment tabPrevious): reloading one, copying and deleting it.
 DELIMITER //
--- clsResponse.GetParent: the parent check (ResponseID, GUID) of a child check of a multi-check. The checks here are
--- single checks, none has a parent: no row, so the check itself is loaded.
-CREATE OR REPLACE PROCEDURE QRY_Response_Parent_Lookup(UserID INT, ResponseID INT, GUID CHAR(36))
-BEGIN
-  SELECT r.ResponseID, r.ResponseGUID AS GUID FROM tblResponse r WHERE 1 = 0;
-END//
 -- clsResponse.GetAssessmentHeader (a saved check): its header answers, as typed values (Header_Text is the text shown).
 CREATE OR REPLACE PROCEDURE QRY_ResponseHeader_List(ResponseID INT)
 BEGIN
