@@ -68,14 +68,4 @@ BEGIN
    GROUP BY x.ReportByName, x.ReportByName2, x.GroupDate, x.GroupDetail
    ORDER BY x.ReportByName, x.GroupDate, x.GroupDetail;
 END//
--- The assessment a spec GUID names, and the spec report PDF kept for it with when it was made (clsQASSpecReport
--- GetSpecReport, when specs are kept in the database: SYNC_OfflineSpec holds the central copy of each spec).
-CREATE OR REPLACE PROCEDURE QRY_Assessment_GetAssessmentID(AssessmentGUID CHAR(36))
-BEGIN
-  SELECT o.AssessmentID FROM SYNC_OfflineSpec o WHERE o.AssessmentGUID = AssessmentGUID;
-END//
-CREATE OR REPLACE PROCEDURE QRY_QAS_Specification_GetImage(AssessmentGUID CHAR(36))
-BEGIN
-  SELECT o.AssessmentGUID, o.SpecReport AS SpecReportImage, o.Updated FROM SYNC_OfflineSpec o WHERE o.AssessmentGUID = AssessmentGUID;
-END//
 DELIMITER ;
