@@ -15,49 +15,6 @@ CREATE TABLE IF NOT EXISTS tblApplicationUpdate (
 
 -- Checks (assessments) as QC Mobile runs them: types, the checks of a type, their header, question and footer rows,
 -- sample limits and instruments; and the responses (checks carried out) with their answers and samples.
--- IF NOT EXISTS: the QC core schema (011) may define the same tables first.
-CREATE TABLE IF NOT EXISTS tblStockCode (
-  StockCodeID INT NOT NULL PRIMARY KEY,
-  StockCode VARCHAR(50) NOT NULL,
-  StockCodeDescription VARCHAR(200) NOT NULL,
-  Deleted BOOLEAN NOT NULL DEFAULT 0
-);
-CREATE TABLE IF NOT EXISTS tblAssessment (
-  AssessmentID INT NOT NULL PRIMARY KEY,
-  AssessmentTypeID INT NOT NULL,
-  AssessmentName VARCHAR(200) NOT NULL,
-  StockCodeID INT NULL,
-  GuidanceID INT NULL,
-  DisplayMode INT NOT NULL DEFAULT 0,       -- 011 WinGridSettings.eDisplayMode
-  Active BOOLEAN NOT NULL DEFAULT 1
-);
--- Question rows: DataTypeID as 026/011 Enumerators.DataType (1 short text ... 12 sample lookup).
-CREATE TABLE IF NOT EXISTS tblAssessmentQuestion (
-  AssessmentQuestionID INT NOT NULL PRIMARY KEY,
-  AssessmentID INT NOT NULL,
-  QuestionText VARCHAR(500) NOT NULL,
-  DataTypeID INT NOT NULL,
-  QuestionLevel INT NOT NULL DEFAULT 1,
-  QuestionOrder INT NOT NULL DEFAULT 0,
-  Acceptable_Numeric_Min DECIMAL(18,4) NULL,
-  Acceptable_Numeric_Max DECIMAL(18,4) NULL,
-  HasSamples BOOLEAN NOT NULL DEFAULT 0,
-  MinSampleCount INT NULL,
-  SampleSummaryID INT NULL,
-  Sample_DataTypeID INT NULL,
-  InstrumentID INT NULL,
-  ParentQuestionID INT NULL,
-  DataLookupID INT NULL,                    -- system lookup (9): 1 supplier, 2 stock code
-  CustomLookupID INT NULL,                  -- custom lookup (10): its items
-  ResponseRequired BOOLEAN NOT NULL DEFAULT 0,
-  ScoreCalculationID INT NULL,
-  ResponseFormula VARCHAR(500) NULL,        -- [Response(n)], [Score(n)], [Header(n)] tokens
-  ScoreFormula VARCHAR(500) NULL,
-  GuidanceID INT NULL,
-  ShortGuidance VARCHAR(500) NULL,
-  Hide BOOLEAN NOT NULL DEFAULT 0,
-  CopyRepeatCheck BOOLEAN NOT NULL DEFAULT 0
-);
 -- Per-sample limits of a question (frmSamplesDialog CheckRowConstraints): a sample within a constraint's limits takes
 -- its QAFlagID (the first such constraint in ConstraintOrder); one outside the green (QAFlagID 1) limits is red (3).
 CREATE TABLE IF NOT EXISTS tblAssessmentSampleConstraint (
@@ -106,17 +63,6 @@ CREATE TABLE IF NOT EXISTS tblAssessmentConstraint (
   CorrectiveActionTypeID INT NULL,
   Sys_Question VARCHAR(50) NULL
 );
--- The samples of a saved check's answers.
-CREATE TABLE IF NOT EXISTS tblResponseQuestionSample (
-  ResponseSampleID INT AUTO_INCREMENT PRIMARY KEY,
-  ResponseQuestionID INT NULL,
-  ResponseID INT NOT NULL,
-  AssessmentQuestionID INT NOT NULL,
-  SampleNo INT NULL,
-  Sample_Numeric DOUBLE NULL,
-  Sample_Boolean BOOLEAN NULL,
-  Recommended_QAFlagID INT NULL
-);
 CREATE TABLE IF NOT EXISTS tblSampleSummary (
   SampleSummaryID INT NOT NULL PRIMARY KEY,       -- 011 Enumerators.SampleSummaryType
   SampleSummaryName VARCHAR(100) NOT NULL
@@ -149,25 +95,6 @@ CREATE TABLE IF NOT EXISTS tblQuestionLevel (
   QuestionLevelID INT NOT NULL PRIMARY KEY,
   QuestionLevelName VARCHAR(100) NOT NULL
 );
--- Header rows of a check (supplier, stock code, AWB ...): DataLookupID 1 supplier, 2 stock code (frmAssessment lookups).
-CREATE TABLE IF NOT EXISTS tblAssessmentHeader (
-  AssessmentHeaderID INT NOT NULL PRIMARY KEY,
-  AssessmentTypeID INT NOT NULL,
-  HeaderText VARCHAR(200) NOT NULL,
-  DataTypeID INT NOT NULL,
-  DataLookupID INT NULL,
-  CustomLookupID INT NULL,
-  Lookup_DataTypeID INT NULL,
-  HeaderOrder INT NOT NULL DEFAULT 0,
-  ResponseRequired BOOLEAN NOT NULL DEFAULT 0,
-  ClearForNewCheck BOOLEAN NOT NULL DEFAULT 1,
-  AllowEdit BOOLEAN NOT NULL DEFAULT 1,
-  AllowCopy BOOLEAN NOT NULL DEFAULT 1,
-  AllowMultiSelect BOOLEAN NOT NULL DEFAULT 0,
-  VariableItem BOOLEAN NOT NULL DEFAULT 0,
-  IsMultiCheckUnique BOOLEAN NOT NULL DEFAULT 0,
-  SourceObjectColumn VARCHAR(100) NULL
-);
 -- System lookups a header or question row lists from (1 supplier, 2 stock code): SourceCommand names the procedure
 -- that gives the items (value, text); clsDataLookup.GetLookupCommand runs it with its parameters derived.
 CREATE TABLE IF NOT EXISTS tblDataLookup (
@@ -175,18 +102,7 @@ CREATE TABLE IF NOT EXISTS tblDataLookup (
   DataLookupName VARCHAR(100) NOT NULL,
   SourceCommand VARCHAR(200) NOT NULL
 );
--- The header answers of the check being entered, per user (clsResponse.SaveTempResponseHeader), which the list of
--- checks and the lookups read; and the header rows that look up a target record (none kept: no rows).
-CREATE TABLE IF NOT EXISTS TEMP_ResponseHeader (
-  TempResponseHeaderID INT AUTO_INCREMENT PRIMARY KEY,
-  UserID INT NOT NULL,
-  AssessmentHeaderID INT NOT NULL,
-  Header_SourceID INT NULL,
-  Header_Text VARCHAR(500) NULL,
-  AssessmentTargetTypeID INT NULL,
-  SourceObjectID INT NULL,
-  SourceObjectText VARCHAR(500) NULL
-);
+-- The header rows that look up a target record (none kept: no rows).
 CREATE TABLE IF NOT EXISTS tblAssessmentHeaderTarget (
   AssessmentHeaderTargetID INT AUTO_INCREMENT PRIMARY KEY,
   AssessmentHeaderID INT NOT NULL,
@@ -216,52 +132,6 @@ ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS CompleteActionType INT NO
 ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS CompleteAction VARCHAR(500) NULL;
 ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS QCActionActionType INT NOT NULL DEFAULT 0;
 ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS QCActionAction VARCHAR(500) NULL;
--- A check's answers: Response holds the answer as text, SourceID a lookup answer's ID; the typed columns hold the
--- answer by data type as clsResponse saves it.
-CREATE TABLE IF NOT EXISTS tblResponseHeader (
-  ResponseHeaderID INT AUTO_INCREMENT PRIMARY KEY,
-  ResponseID INT NOT NULL,
-  AssessmentHeaderID INT NOT NULL,
-  Response VARCHAR(500) NULL,
-  SourceID INT NULL,
-  Header_Boolean BOOLEAN NULL,
-  Header_Date DATETIME(3) NULL,
-  Header_Numeric DECIMAL(18,4) NULL
-);
-CREATE TABLE IF NOT EXISTS tblResponseQuestion (
-  ResponseQuestionID INT AUTO_INCREMENT PRIMARY KEY,
-  ResponseID INT NOT NULL,
-  AssessmentQuestionID INT NOT NULL,
-  Response VARCHAR(500) NULL,
-  SourceID INT NULL,
-  Response_Boolean BOOLEAN NULL,
-  Response_Date DATETIME(3) NULL,
-  Response_Numeric DECIMAL(18,4) NULL,
-  QuestionComment LONGTEXT NULL,
-  Score DECIMAL(18,4) NULL,
-  QAFlagID INT NULL
-);
--- Footer rows of a check type (none kept for the seeded check) and their answers.
-CREATE TABLE IF NOT EXISTS tblAssessmentFooter (
-  AssessmentFooterID INT NOT NULL PRIMARY KEY,
-  AssessmentTypeID INT NOT NULL,
-  FooterText VARCHAR(200) NOT NULL,
-  DataTypeID INT NOT NULL,
-  DataLookupID INT NULL,
-  CustomLookupID INT NULL,
-  FooterOrder INT NOT NULL DEFAULT 0,
-  ResponseRequired BOOLEAN NOT NULL DEFAULT 0
-);
-CREATE TABLE IF NOT EXISTS tblResponseFooter (
-  ResponseFooterID INT AUTO_INCREMENT PRIMARY KEY,
-  ResponseID INT NOT NULL,
-  AssessmentFooterID INT NOT NULL,
-  Response VARCHAR(500) NULL,
-  SourceID INT NULL,
-  Footer_Boolean BOOLEAN NULL,
-  Footer_Date DATETIME(3) NULL,
-  Footer_Numeric DECIMAL(18,4) NULL
-);
 -- The corrective action a check type raises by default when an answer takes a QA flag (frmAssessment
 -- DoesAssessmentTypeHaveDefaultCorrectiveAction, through 011 clsCorrectiveActionAdmin.GetAssessmentTypeCATypes).
 CREATE TABLE IF NOT EXISTS tblAssessmentTypeCAType (

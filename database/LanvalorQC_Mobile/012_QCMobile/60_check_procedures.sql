@@ -5,10 +5,6 @@ CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetAssessmentType(AssessmentTypeI
 BEGIN
   SELECT t.AssessmentTypeName FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
 END//
-CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetAssessmentFormat(AssessmentTypeID INT)
-BEGIN
-  SELECT t.AssessmentFormatID FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
-END//
 CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetShowAction(AssessmentTypeID INT)
 BEGIN
   SELECT t.ShowAction FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
@@ -47,14 +43,6 @@ CREATE OR REPLACE PROCEDURE QRY_QAFlag_GetQAFlag(QAFlagID INT)
 BEGIN
   SELECT f.QAFlag FROM tblQAFlag f WHERE f.QAFlagID = QAFlagID;
 END//
-CREATE OR REPLACE PROCEDURE QRY_QAFlag_GetQAFlagBackColour(QAFlagID INT)
-BEGIN
-  SELECT COALESCE(f.Colour, '') FROM tblQAFlag f WHERE f.QAFlagID = QAFlagID;
-END//
-CREATE OR REPLACE PROCEDURE QRY_QAFlag_GetQAFlagForeColour(QAFlagID INT)
-BEGIN
-  SELECT CASE WHEN f.Colour IS NULL THEN '' ELSE 'White' END FROM tblQAFlag f WHERE f.QAFlagID = QAFlagID;
-END//
 CREATE OR REPLACE PROCEDURE QRY_DataLookup_SourceCommand(DataLookupID INT)
 BEGIN
   SELECT l.SourceCommand FROM tblDataLookup l WHERE l.DataLookupID = DataLookupID;
@@ -67,16 +55,6 @@ END//
 CREATE OR REPLACE PROCEDURE QRY_DataLookup_StockCode()
 BEGIN
   SELECT c.StockCodeID, CONCAT(c.StockCode, ' ', c.StockCodeDescription) FROM tblStockCode c WHERE c.Deleted = 0 ORDER BY c.StockCode;
-END//
-CREATE OR REPLACE PROCEDURE DEL_TEMP_ResponseHeader(UserID INT)
-BEGIN
-  DELETE FROM TEMP_ResponseHeader WHERE TEMP_ResponseHeader.UserID = UserID;
-END//
-CREATE OR REPLACE PROCEDURE APP_TEMP_ResponseHeader(UserID INT, AssessmentHeaderID INT, Header_SourceID INT, Header_Text VARCHAR(500),
-    AssessmentTargetTypeID INT, SourceObjectID INT, SourceObjectText VARCHAR(500))
-BEGIN
-  INSERT INTO TEMP_ResponseHeader (UserID, AssessmentHeaderID, Header_SourceID, Header_Text, AssessmentTargetTypeID, SourceObjectID, SourceObjectText)
-  VALUES (UserID, AssessmentHeaderID, Header_SourceID, Header_Text, AssessmentTargetTypeID, SourceObjectID, SourceObjectText);
 END//
 CREATE OR REPLACE PROCEDURE QRY_AssessmentHeader_GetLookupTargetType(AssessmentHeaderID INT)
 BEGIN
@@ -92,11 +70,6 @@ BEGIN
      AND (a.StockCodeID IS NULL OR EXISTS (SELECT 1 FROM TEMP_ResponseHeader t JOIN tblAssessmentHeader h ON h.AssessmentHeaderID = t.AssessmentHeaderID
                                             WHERE t.UserID = UserID AND h.DataLookupID = 2 AND t.Header_SourceID = a.StockCodeID))
    ORDER BY a.AssessmentName;
-END//
-CREATE OR REPLACE PROCEDURE QRY_Assessment_ActiveCombo(UserID INT, AssessmentTypeID INT)
-BEGIN
-  SELECT a.AssessmentID, a.AssessmentName FROM tblAssessment a
-   WHERE a.AssessmentTypeID = AssessmentTypeID AND a.Active = 1 ORDER BY a.AssessmentName;
 END//
 -- clsAssessmentType (its settings row, one column per setting).
 CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetDetail(UserID INT, AssessmentTypeID INT)
