@@ -66,7 +66,7 @@ Namespace Dispatch
                        Dim f = OpenPallet(s, dispatchID)
                        Assert.StartsWith("40.0", Ctl(Of Label)(f, "lblOrderQuantity").Text)
                        ProcurementScreens.Click(f, "btnLogDispatch")
-                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0139"), ui.Messages)
+                       Assert.Contains("The quantity is more than the order line's quantity. Do you want to continue?", ui.Messages)
                    End Sub)
 
             Assert.Equal(0L, CLng(ProcurementFixture.Scalar("SELECT COUNT(*) FROM PM_DispatchItems WHERE DispatchID = @p0", dispatchID)))

@@ -111,6 +111,39 @@ Namespace TTOffice
         End Sub
 
         ''' <summary>
+        ''' Application settings (menu 1114's action Lanvalor.TT.Common;frmSettings;False, a dialog): Clear log deletes the
+        ''' error log and says so; View log then finds no log file and says that.
+        ''' </summary>
+        <Fact>
+        Public Sub TheErrorLogButtonsSayWhatTheyDid()
+            TTCore.TTDatabase.SignInAdmin()
+            SystemGlobals.ErrLog.WriteToErrLog(Nothing, "ShellJobTests", eErrorLevel.Low, "a line for Clear log")
+            Dim strKeep As String = File.ReadAllText(SystemGlobals.ErrLog.sErrorLog)
+            Try
+                Dim blnClicked As Boolean = False
+                Ui.Run(Sub(ui)
+                           ' The screen opens as a dialog; its buttons are clicked from its own message loop, where their message boxes get answered.
+                           ui.Answer = Function(f)
+                                           If f.GetType.Name <> "frmSettings" OrElse blnClicked Then Return f.GetType.Name = "frmSettings"
+                                           blnClicked = True
+                                           f.BeginInvoke(Sub()
+                                                             Ctl(Of Button)(f, "btnErrorLogClear").PerformClick()
+                                                             Ctl(Of Button)(f, "btnErrorLogView").PerformClick()
+                                                             f.Close()
+                                                         End Sub)
+                                           Return True
+                                       End Function
+                           UserGlobals.LoadFormPermissions(eApplication.PMOffice, 1114)
+                           SystemGlobals.Forms.Show("frmSettings", False, "Lanvalor.TT.Common", "")
+                           Assert.False(File.Exists(SystemGlobals.ErrLog.sErrorLog))
+                           Assert.Equal({"The error log has been cleared.", "There is no error log."}, ui.Messages)
+                       End Sub)
+            Finally
+                File.AppendAllText(SystemGlobals.ErrLog.sErrorLog, strKeep)
+            End Try
+        End Sub
+
+        ''' <summary>
         ''' The Reports button (caption M_027) gets a server-reports item; opening it lists the reports of the configured
         ''' folder (APP_Config ReportsDirectory) from the report server stand-in at APP_Config's ReportServiceURL.
         ''' </summary>

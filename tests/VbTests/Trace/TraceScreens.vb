@@ -50,7 +50,7 @@ Namespace Trace
 
         ''' <summary>
         ''' The trace screens' report buttons end in clsReports.ViewReport: frmReports previews the report, or (no printer
-        ''' installed) the screen says the report could not be loaded. Either way the embedded TraceReports.xml layout must
+        ''' installed) the screen says that a report needs a printer. Either way the embedded TraceReports.xml layout must
         ''' lay the procedure's rows out onto pages; returns the rows.
         ''' </summary>
         Public Function ReportRows(ByVal ui As Ui, ByVal reportName As String, ByVal procedure As String, ParamArray args() As Object) As DataTable
