@@ -3,7 +3,7 @@ Public Class frmFilterGrid
     ''' Source grid; it must be set before the form loads, because Load copies from it at once.
     ''' </summary>
     Public _flexFilter As C1.Win.C1FlexGrid.C1FlexGrid
-    Private NumericColumns() As Integer
+    Private NumericColumns() As Integer = {}
     Private TotalsStyle As C1.Win.C1FlexGrid.CellStyle
 
     Private Sub frmFilterGrid_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load

@@ -135,7 +135,12 @@ namespace C1.Win.C1FlexGrid
         public bool SetData(int r, int c, object value, bool coerce)
         {
             var rw = rows[r]; var column = cols[c];
-            if (coerce && r >= rows.Fixed && !rw.isSubtotal) value = Coerce(value, column.DataType);
+            if (coerce && r >= rows.Fixed && !rw.isSubtotal)
+            {
+                value = Coerce(value, column.DataType);
+                // a value that doesn't convert to the column's DataType is refused: the cell keeps what it had
+                if (value != null && !(value is DBNull) && column.DataType != null && !column.DataType.IsInstanceOfType(value)) return false;
+            }
             rw.GetCell(column, true).Data = value;
             if (rw.dataRow != null && !string.IsNullOrEmpty(column.Name) && rw.dataRow.Table.Columns.Contains(column.Name))
             {
@@ -804,7 +809,7 @@ namespace C1.Win.C1FlexGrid
         }
         void EditorLeave(object sender, EventArgs e) { FinishEditing(false); }
 
-        /// <summary>Ends editing: ValidateEdit may keep the editor open; otherwise the value is stored and AfterEdit raised.</summary>
+        /// <summary>Ends editing: ValidateEdit may keep the editor open; otherwise the value is stored and AfterEdit raised, unless the column's DataType refuses it.</summary>
         bool finishing;
         internal bool FinishEditing(bool cancel)
         {
@@ -828,8 +833,7 @@ namespace C1.Win.C1FlexGrid
                 object value = text;
                 var map = cols[c].DataMap;
                 if (map != null) foreach (DictionaryEntry d in map) if (Convert.ToString(d.Value) == text) { value = d.Key; break; }
-                SetData(r, c, value);
-                AfterEdit?.Invoke(this, new RowColEventArgs(r, c));
+                if (SetData(r, c, value)) AfterEdit?.Invoke(this, new RowColEventArgs(r, c));
             }
             Invalidate();
             return true;
@@ -1041,6 +1045,8 @@ namespace C1.Win.C1FlexGrid
             }
             if ((flags & PrintGridFlags.ShowPreviewDialog) != 0)
             {
+                // Mono's preview prints through the document's own controller, which its print dialog sets to the printer
+                doc.PrintController = new PreviewPrintController();
                 using (var pv = new PrintPreviewDialog { Document = doc, Width = 800, Height = 600 }) pv.ShowDialog(FindForm());
             }
             else doc.Print();

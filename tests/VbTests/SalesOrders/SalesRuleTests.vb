@@ -99,6 +99,23 @@ Namespace SalesOrders
         End Sub
 
         ' ---------------------------------------------------------------- customer stock
+        ''' <summary>QuantityAccepted is a Single column: text that is no number is refused there, so nothing is saved for the line.</summary>
+        <Fact>
+        Public Sub CustomerStock_AQuantityThatIsNoNumberIsRefused()
+            Dim d As New SalesData()
+            Dim item = d.Order(3, Date.Today, 100)
+            Dim lngLog As Long = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       Dim f = SalesJobTests.OpenCustomerStock(d, item)
+                       Dim flex = SalesData.Grid(f, "flexItems")
+                       Dim r = GridInput.FindRow(flex, "SalesItemID", item)
+                       GridInput.Type(flex, r, "QuantityAccepted", "xyz")
+                       Assert.Equal("", Convert.ToString(flex(r, "QuantityAccepted")))
+                   End Sub)
+            Assert.Equal(0L, CLng(ProcurementFixture.Scalar("SELECT COUNT(*) FROM PM_CustomerStock WHERE SalesItemID = @p0", item)))
+            Assert.DoesNotContain("AfterEdit", ProcurementFixture.ErrorsSince(lngLog))
+        End Sub
+
         <Fact>
         Public Sub CustomerStock_AChangedStatusKeepsThePreviousOneInTheLinesHistory()
             Dim d As New SalesData()

@@ -1,10 +1,14 @@
+Imports System.Drawing
+Imports System.Windows.Forms
+Imports Lanvalor.TT.Common
+Imports VbTests.Procurement
 Imports Xunit
 
 Namespace TTOffice
 
     ''' <summary>
     ''' The admin screens of T&amp;T Office, each opened by its menu row's action: a row is added, edited and
-    ''' soft-deleted through the screen's grid.
+    ''' soft-deleted through the screen's grid. Also the grid's own jobs there: a refused edit and the grid menu.
     ''' </summary>
     Public Class AdminJobTests
 
@@ -52,6 +56,110 @@ Namespace TTOffice
         Public Sub UserGroups()
             AddEditDelete(1112, ";frmUserGroupsAdmin;True", "flexUserGroups", "PM_UserGroup", "UserGroupID", "GroupName", NewName("G"), "GroupName", NewName("H"),
                           pSetup:=Sub(f, grid) TypeAt(grid, grid.Rows.Count - 1, "GroupTypeID", "Team"))
+        End Sub
+
+        ''' <summary>
+        ''' HarvestLeadTime is an Integer column of the Regions grid: text that is no whole number is refused there, so the
+        ''' cell keeps its value and nothing reaches PM_Region; a number typed after it is saved.
+        ''' </summary>
+        <Fact>
+        Public Sub Regions_ALeadTimeThatIsNoNumberIsRefused()
+            TTCore.TTDatabase.Open()
+            Dim strName As String = NewName("R")
+            TTCore.TTDatabase.Scalar("INSERT INTO PM_Region (RegionName, RegionLevel, HarvestLeadTime) VALUES ('" & strName & "', 1, 5)")
+            Dim id As Integer = CInt(TTCore.TTDatabase.Scalar("SELECT RegionID FROM PM_Region WHERE RegionName = '" & strName & "'"))
+            Dim lngLog As Long = ProcurementFixture.ErrorLogLength()
+            Try
+                Ui.Run(Sub(ui)
+                           Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Open(1105, ";frmRegionAdmin;True"), "flexRegions")
+                           Dim r As Integer = FindRow(grid, "RegionID", id)
+                           TypeAt(grid, r, "HarvestLeadTime", "abc")
+                           Assert.Equal(5, CInt(grid(r, Col(grid, "HarvestLeadTime"))))
+                           Assert.Equal(5, CInt(TTCore.TTDatabase.Scalar("SELECT HarvestLeadTime FROM PM_Region WHERE RegionID = " & id)))
+                           TypeAt(grid, r, "HarvestLeadTime", "7")
+                           Assert.Equal(7, CInt(TTCore.TTDatabase.Scalar("SELECT HarvestLeadTime FROM PM_Region WHERE RegionID = " & id)))
+                           Assert.Empty(ui.Messages)
+                           CloseAll()
+                       End Sub)
+                Assert.DoesNotContain("frmRegionAdmin", ProcurementFixture.ErrorsSince(lngLog))
+            Finally
+                Remove("PM_Region", "RegionID", id)
+            End Try
+        End Sub
+
+        ''' <summary>A grid menu item (013 GridFunctions) as the menu runs it: the click on the grid makes it the current grid.</summary>
+        Private Shared Sub GridMenu(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal pItem As EventHandler)
+            GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
+            pItem(grid, EventArgs.Empty)
+        End Sub
+
+        Private Shared Function Buttons(ByVal c As Control) As IEnumerable(Of Button)
+            Return c.Controls.OfType(Of Button).Concat(c.Controls.Cast(Of Control).SelectMany(Function(x) Buttons(x)))
+        End Function
+
+        ''' <summary>
+        ''' The grid menu's Print on the Regions grid: OK in the printer dialog, then the preview shows the page (white on
+        ''' the grey preview area) with the grid's cells drawn on it.
+        ''' </summary>
+        <Fact>
+        Public Sub GridMenu_PrintShowsThePageInThePreview()
+            Dim shot As Bitmap = Nothing
+            Ui.Run(Sub(ui)
+                       ui.Answer = Function(dlg)
+                                       If TypeOf dlg Is PrintPreviewDialog Then
+                                           Dim ppc As PrintPreviewControl = CType(dlg, PrintPreviewDialog).PrintPreviewControl
+                                           shot = New Bitmap(ppc.Width, ppc.Height)
+                                           ppc.DrawToBitmap(shot, New Rectangle(0, 0, ppc.Width, ppc.Height))
+                                           dlg.Close()
+                                           Return True
+                                       End If
+                                       ' the printer dialog
+                                       Dim ok As Button = Buttons(dlg).FirstOrDefault(Function(b) b.Text = "OK")
+                                       If ok Is Nothing Then Return False
+                                       ok.PerformClick()
+                                       Return True
+                                   End Function
+                       Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Open(1105, ";frmRegionAdmin;True"), "flexRegions")
+                       GridMenu(grid, AddressOf GridFunctions.PrintGrid)
+                       CloseAll()
+                   End Sub)
+            Assert.NotNull(shot)
+            Dim white As Integer = 0, ink As Integer = 0
+            For x As Integer = 0 To shot.Width - 1
+                For y As Integer = 0 To shot.Height - 1
+                    Dim p As Color = shot.GetPixel(x, y)
+                    If p.R = 255 AndAlso p.G = 255 AndAlso p.B = 255 Then
+                        white += 1
+                    ElseIf p.R < 100 AndAlso p.G < 100 AndAlso p.B < 100 Then
+                        ink += 1
+                    End If
+                Next
+            Next
+            Assert.True(white > shot.Width * shot.Height \ 20, "no page in the preview")
+            Assert.True(ink > 0, "nothing drawn on the page")
+        End Sub
+
+        ''' <summary>
+        ''' The grid menu's Filter on the Harvest reasons grid (a name and a tick box, no number column) with "Total rows"
+        ''' ticked and a search typed: frmFilterGrid copies, totals and filters without an error.
+        ''' </summary>
+        <Fact>
+        Public Sub GridMenu_FilterWithTotalsOnAGridWithNoNumberColumn()
+            TTCore.TTDatabase.Open()
+            Dim lngLog As Long = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       ui.Answer = Function(dlg)
+                                       If dlg.GetType.Name <> "frmFilterGrid" Then Return False
+                                       Ctl(Of CheckBox)(dlg, "chkTotalRows").Checked = True
+                                       Ctl(Of TextBox)(dlg, "txtSearch").Text = "a"
+                                       dlg.Close()
+                                       Return True
+                                   End Function
+                       Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Open(1107, ";frmHarvestReasonAdmin;True"), "flexReasons")
+                       GridMenu(grid, AddressOf GridFunctions.FilterGrid)
+                       CloseAll()
+                   End Sub)
+            Assert.DoesNotContain("frmFilterGrid", ProcurementFixture.ErrorsSince(lngLog))
         End Sub
 
         ''' <summary>A raw-material stock code (type 1) of the test's own; returns its ID and display text.</summary>
