@@ -140,8 +140,8 @@ StartCollection:
             TotalOnTop = 0
 
             With flex
-                ' Keeps the totals row out of the filtering, so it always stays visible.
-                If chkTotalRows.Checked Then TotalOnTop = 1
+                ' Keeps the totals row (there is one only when a column holds numbers) out of the filtering, so it always stays visible.
+                If chkTotalRows.Checked AndAlso NumericColumns.Length > 0 Then TotalOnTop = 1
 
                 .Redraw = False
                 If .Rows.Count > 1 Then

@@ -141,25 +141,37 @@ Namespace TTOffice
 
         ''' <summary>
         ''' The grid menu's Filter on the Harvest reasons grid (a name and a tick box, no number column) with "Total rows"
-        ''' ticked and a search typed: frmFilterGrid copies, totals and filters without an error.
+        ''' ticked and a search for text in no row: frmFilterGrid copies, totals and filters without an error, and shows no row.
         ''' </summary>
         <Fact>
         Public Sub GridMenu_FilterWithTotalsOnAGridWithNoNumberColumn()
             TTCore.TTDatabase.Open()
+            Dim strReason As String = NewName("Frost")
+            TTCore.TTDatabase.Scalar("INSERT INTO PM_FieldHarvestReason (HarvestReason) VALUES ('" & strReason & "')")
+            Dim id As Integer = CInt(TTCore.TTDatabase.Scalar("SELECT FieldHarvestReasonID FROM PM_FieldHarvestReason WHERE HarvestReason = '" & strReason & "'"))
             Dim lngLog As Long = ProcurementFixture.ErrorLogLength()
-            Ui.Run(Sub(ui)
-                       ui.Answer = Function(dlg)
-                                       If dlg.GetType.Name <> "frmFilterGrid" Then Return False
-                                       Ctl(Of CheckBox)(dlg, "chkTotalRows").Checked = True
-                                       Ctl(Of TextBox)(dlg, "txtSearch").Text = "a"
-                                       dlg.Close()
-                                       Return True
-                                   End Function
-                       Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Open(1107, ";frmHarvestReasonAdmin;True"), "flexReasons")
-                       GridMenu(grid, AddressOf GridFunctions.FilterGrid)
-                       CloseAll()
-                   End Sub)
+            Dim intShown As Integer = -1
+            Try
+                Ui.Run(Sub(ui)
+                           ui.Answer = Function(dlg)
+                                           If dlg.GetType.Name <> "frmFilterGrid" Then Return False
+                                           Ctl(Of CheckBox)(dlg, "chkTotalRows").Checked = True
+                                           Ctl(Of TextBox)(dlg, "txtSearch").Text = NewName("none")
+                                           Dim flex = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(dlg, "flex")
+                                           intShown = Enumerable.Range(flex.Rows.Fixed, flex.Rows.Count - flex.Rows.Fixed).Count(Function(r) flex.Rows(r).Visible)
+                                           dlg.Close()
+                                           Return True
+                                       End Function
+                           Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Open(1107, ";frmHarvestReasonAdmin;True"), "flexReasons")
+                           GridMenu(grid, AddressOf GridFunctions.FilterGrid)
+                           CloseAll()
+                       End Sub)
+            Finally
+                Remove("PM_FieldHarvestReason", "FieldHarvestReasonID", id)
+            End Try
             Assert.DoesNotContain("frmFilterGrid", ProcurementFixture.ErrorsSince(lngLog))
+            ' With no number column there is no totals row, so the search found nothing to show.
+            Assert.Equal(0, intShown)
         End Sub
 
         ''' <summary>A raw-material stock code (type 1) of the test's own; returns its ID and display text.</summary>
