@@ -3,7 +3,7 @@ Public Class frmFilterGrid
     ''' Source grid; it must be set before the form loads, because Load copies from it at once.
     ''' </summary>
     Public _flexFilter As C1.Win.C1FlexGrid.C1FlexGrid
-    Private NumericColumns() As Integer
+    Private NumericColumns() As Integer = {}
     Private TotalsStyle As C1.Win.C1FlexGrid.CellStyle
 
     Private Sub frmFilterGrid_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
@@ -140,8 +140,8 @@ StartCollection:
             TotalOnTop = 0
 
             With flex
-                ' Keeps the totals row out of the filtering, so it always stays visible.
-                If chkTotalRows.Checked Then TotalOnTop = 1
+                ' Keeps the totals row (there is one only when a column holds numbers) out of the filtering, so it always stays visible.
+                If chkTotalRows.Checked AndAlso NumericColumns.Length > 0 Then TotalOnTop = 1
 
                 .Redraw = False
                 If .Rows.Count > 1 Then
