@@ -957,10 +957,12 @@ namespace C1.Win.C1FlexGrid
             foreach (var grp in groups)
             {
                 var sub = rows.list.FirstOrDefault(r => r.isSubtotal && r.level == level && r.subFirst == grp[0] && r.subGroup == groupTo);
-                if (sub == null)
+                // A subtotal row made before SubtotalPosition changed moves to the group's side the position now names.
+                bool move = sub != null && (SubtotalPosition == SubtotalPositionEnum.BelowData) != (sub.index > grp[grp.Count - 1].index);
+                if (move) { rows.list.Remove(sub); rows.Renumber(); }
+                if (sub == null || move)
                 {
-                    sub = new Row(this) { isSubtotal = true, isNode = true, level = level, subFirst = grp[0], subGroup = groupTo };
-                    sub.Style = styles["Subtotal" + Math.Min(5, Math.Max(0, level))];
+                    if (!move) sub = new Row(this) { isSubtotal = true, isNode = true, level = level, subFirst = grp[0], subGroup = groupTo, Style = styles["Subtotal" + Math.Min(5, Math.Max(0, level))] };
                     int at;
                     if (SubtotalPosition == SubtotalPositionEnum.BelowData)
                     {
