@@ -125,6 +125,7 @@ namespace C1.Win.C1FlexGrid
 
         public object GetData(int r, int c)
         {
+            if (r < 0 || r >= rows.Count || c < 0 || c >= cols.Count) return null;
             var cell = rows[r].GetCell(cols[c], false);
             return cell == null ? null : cell.Data;
         }

@@ -194,6 +194,17 @@ Namespace SalesOrders
                    End Sub)
         End Sub
 
+        <Fact>
+        Public Sub ForecastvActual_FillGridWithNoCustomerTickedKeepsTheHeadingsAndShowsNoError()
+            ProcurementFixture.SignIn()
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmForecastvActual")
+                       SalesData.Click(f, "btnFillGrid")
+                       Assert.Equal(3, SalesData.Grid(f, "flexForecast").Rows.Count)
+                       Assert.Empty(ui.Messages)
+                   End Sub)
+        End Sub
+
         ' ---------------------------------------------------------------- dispatches and printing
         <Fact>
         Public Sub ViewDispatch_ListsAHeadCustomersConfirmedOrdersButNotItsForecasts()
