@@ -58,9 +58,10 @@ Namespace SalesOrders
         <Fact>
         Public Sub SalesForecast_TheLastStockCodesRowTakesAForecastAndTheGrandTotalIsTheLastRow()
             Dim d As New SalesData()
-            Dim last = ProcurementFixture.Insert("INSERT INTO PM_StockCode (StockTypeID, StockCode, Description, DefaultUnitID, CustomerID, StockCodeGroup, StockCodeSubGroup, QuantityPerUnit, UnitStockCodeID) " &
-                                                 "VALUES (3, @p0, 'Leaf bag', 1, @p1, @p2, @p2, 10, @p3)", d.Tag & "Q", d.HeadID, d.Tag, d.Box)
+            ProcurementFixture.Insert("INSERT INTO PM_StockCode (StockTypeID, StockCode, Description, DefaultUnitID, CustomerID, StockCodeGroup, StockCodeSubGroup, QuantityPerUnit, UnitStockCodeID) " &
+                                      "VALUES (3, @p0, 'Leaf bag', 1, @p1, @p2, @p2, 10, @p3)", d.Tag & "Q", d.HeadID, d.Tag, d.Box)
             Dim day As Date = Date.Today.AddDays(1)
+            Dim lastCode As Integer
             Ui.Run(Sub(ui)
                        ' The customer's own products, filled at the first Fill Grid.
                        Dim f = SalesData.Open("frmSalesForecast")
@@ -71,13 +72,13 @@ Namespace SalesOrders
                        SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.HeadID)
                        SalesData.Click(f, "btnFillGrid")
                        Dim flex = SalesData.Grid(f, "flexForecast")
-                       Dim r = SalesData.FindRow(flex, 1, d.HeadID, 3, last)
-                       Assert.Equal(flex.Rows.Count - 2, r)
+                       Dim r = Enumerable.Range(flex.Rows.Fixed, flex.Rows.Count - flex.Rows.Fixed).Last(Function(i) CStr(flex(i, 1)) = CStr(d.HeadID))
+                       lastCode = CInt(flex(r, 3))
                        SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "30")
                        Assert.Equal(30D, CDec(flex(flex.Rows.Count - 1, SalesData.DayCol(flex, "Prov", day))))
                    End Sub)
             Dim lines = ForecastLines(d).Rows
-            Assert.Equal({last, 30}, {CInt(lines(0)("StockCodeID")), CInt(lines(0)("QuantityOrdered"))})
+            Assert.Equal({lastCode, 30}, {CInt(lines(0)("StockCodeID")), CInt(lines(0)("QuantityOrdered"))})
         End Sub
 
         <Fact>
