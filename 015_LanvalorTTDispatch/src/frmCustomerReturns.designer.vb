@@ -251,7 +251,7 @@ Partial Class frmCustomerReturns
         '
         'lnkCustomer
         '
-        Me.lnkCustomer.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) Or System.Windows.Forms.AnchorStyles.Left) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.lnkCustomer.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.lnkCustomer.AutoSize = True
         Me.lnkCustomer.Font = New System.Drawing.Font("Verdana", 15.75!)
         Me.lnkCustomer.ImeMode = System.Windows.Forms.ImeMode.NoControl
@@ -277,7 +277,7 @@ Partial Class frmCustomerReturns
         '
         'lnkOrder
         '
-        Me.lnkOrder.Anchor = CType((((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) Or System.Windows.Forms.AnchorStyles.Left) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
+        Me.lnkOrder.Anchor = CType(((System.Windows.Forms.AnchorStyles.Top Or System.Windows.Forms.AnchorStyles.Bottom) Or System.Windows.Forms.AnchorStyles.Right), System.Windows.Forms.AnchorStyles)
         Me.lnkOrder.AutoSize = True
         Me.lnkOrder.Font = New System.Drawing.Font("Verdana", 15.75!)
         Me.lnkOrder.ImeMode = System.Windows.Forms.ImeMode.NoControl

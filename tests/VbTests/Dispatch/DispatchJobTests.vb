@@ -312,9 +312,7 @@ Namespace Dispatch
                                    End Function
                        Dim f = Open("frmCustomerReturns")
                        ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboCustomer"), s.DepotID)
-                       Dim lnk = Ctl(Of LinkLabel)(f, "lnkOrder")
-                       GetType(LinkLabel).GetMethod("OnLinkClicked", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lnk, {New LinkLabelLinkClickedEventArgs(lnk.Links(0))})
-                       Ui.Pump()
+                       ClickLink(Ctl(Of LinkLabel)(f, "lnkOrder"))
                        Assert.Equal(s.SalesOrderID, ProcurementScreens.Combo(f, "cboOrder").ID)
                        Assert.Equal(s.SalesItemID, ProcurementScreens.Combo(f, "cboStockCode").ID)
                    End Sub)

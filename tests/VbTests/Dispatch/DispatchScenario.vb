@@ -102,6 +102,25 @@ Namespace Dispatch
             GetType(C1.Win.C1FlexGrid.C1FlexGrid).GetMethod("FinishEditing", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {False})
         End Sub
 
+        ''' <summary>Clicks a link label on its link text where the label draws it, as a user does.</summary>
+        Public Sub ClickLink(ByVal lnk As LinkLabel)
+            Using bmp As New Drawing.Bitmap(lnk.Width, lnk.Height)
+                lnk.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, lnk.Width, lnk.Height))
+                For x As Integer = 0 To bmp.Width - 1
+                    For y As Integer = 0 To bmp.Height - 1
+                        If bmp.GetPixel(x, y).ToArgb() = lnk.LinkColor.ToArgb() Then
+                            For Each m In {"OnMouseDown", "OnMouseUp"}
+                                GetType(LinkLabel).GetMethod(m, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(lnk, {New MouseEventArgs(MouseButtons.Left, 1, x, y, 0)})
+                            Next
+                            Ui.Pump()
+                            Return
+                        End If
+                    Next
+                Next
+            End Using
+            Throw New InvalidOperationException(lnk.Name & " shows no link text")
+        End Sub
+
         ''' <summary>The first data row whose column holds the value (-1 when none).</summary>
         Public Function FindRow(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal col As Integer, ByVal value As Object) As Integer
             For r As Integer = grid.Rows.Fixed To grid.Rows.Count - 1
