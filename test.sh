@@ -4,6 +4,8 @@
 set -uo pipefail
 cd "$(dirname "$0")"
 export MONO_IOMAP=all
+# Mono takes the formatting culture (dates, numbers) from LANG, as Windows takes it from the regional settings: a UK machine.
+export LANG=en_GB.UTF-8
 if ! dotnet build Lanvalor.sln -nologo -v q -clp:ErrorsOnly; then
   echo "build failed"; echo "0 passed, 1 failed"; exit 1
 fi

@@ -135,6 +135,28 @@ Namespace TTOffice
             End Try
         End Sub
 
+        ' ------------------------------------------------------------------ dates
+        <Fact>
+        Public Sub CustomerPrices_DatesShowAndTypeDayFirstAsOnAUKMachine()
+            TTCore.TTDatabase.Open()
+            Dim intYear As Integer = Date.Today.Year
+            Dim intCustomer = ProcurementFixture.Insert("INSERT INTO PM_Customer (CustomerName) VALUES (@p0)", NewName("C"))
+            Dim intStock = ProcurementFixture.Insert("INSERT INTO PM_StockCode (StockTypeID, StockCode, Description) VALUES (1, @p0, 'Price test')", NewName("S"))
+            Dim intPrice = ProcurementFixture.Insert("INSERT INTO PM_CustomerPrice (CustomerID, StockCodeID, DateFrom, DateTo, UnitCost) VALUES (@p0, @p1, @p2, @p3, 1)",
+                                                     intCustomer, intStock, New Date(intYear, 1, 1), New Date(intYear, 12, 31))
+            Ui.Run(Sub(ui)
+                       Dim f As Form = Open(11101, ";frmCustomerPrices;True")
+                       ProcurementScreens.SelectByID(Ctl(Of RentaRio.FlatComboBox)(f, "cboCustomer"), intCustomer)
+                       Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexRaw")
+                       Dim r As Integer = FindRow(grid, "CustomerPriceID", intPrice)
+                       Assert.Equal("31/12/" & intYear, grid.GetDataDisplay(r, Col(grid, "DateTo")))
+                       ' Day 1 of a 25th month is no date.
+                       TypeAt(grid, r, "DateFrom", "1.25")
+                       CloseAll()
+                   End Sub)
+            Assert.Equal(New Date(intYear, 1, 1), CDate(ProcurementFixture.Scalar("SELECT DateFrom FROM PM_CustomerPrice WHERE CustomerPriceID = @p0", intPrice)))
+        End Sub
+
     End Class
 
 End Namespace
