@@ -176,7 +176,9 @@ namespace C1.C1Report
                 ps.Landscape = Layout.Landscape;
                 if (Layout.PaperSize == PaperKind.Custom || Layout.PaperSize == PaperKind.A4 || Layout.PaperSize == PaperKind.Letter)
                 {
-                    float w = (float)(Layout.PaperWidth / 14.4), h = (float)(Layout.PaperHeight / 14.4);
+                    // Mono's print preview lays every page out upright whatever Landscape says: a landscape page is paper of its turned size.
+                    ps.Landscape = false;
+                    float w = (float)(Layout.PageWidth / 14.4), h = (float)(Layout.PageHeight / 14.4);
                     ps.PaperSize = new PaperSize(Layout.PaperSize.ToString(), (int)Math.Round(w), (int)Math.Round(h)) { RawKind = (int)Layout.PaperSize };
                 }
                 ps.Margins = new Margins((int)(Layout.MarginLeft / 14.4), (int)(Layout.MarginRight / 14.4), (int)(Layout.MarginTop / 14.4), (int)(Layout.MarginBottom / 14.4));

@@ -143,6 +143,15 @@ Namespace Trace
                        Dim rows = ReportRows(ui, "rptTraceOrder", "RPT_Trace_Order", "@UserID", UserGlobals.gUserID)
                        Assert.Equal("Sales order " & s.OrderNo, CStr(rows.Rows(0)("TraceTitle")))
                        Assert.Equal(4, rows.Rows.Count)
+                       ' The preview's page (laid out as the preview control does) holds the last column, Weight.
+                       Dim frm = SystemGlobals.Forms.GetLoadedForm("frmReports")
+                       Dim rpt = CType(frm.GetType().GetProperty("Report", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Public Or Reflection.BindingFlags.Instance).GetValue(frm), C1.C1Report.C1Report)
+                       Dim preview As New Drawing.Printing.PreviewPrintController
+                       Dim doc = Ctl(Of PrintPreviewControl)(frm, "PrintPreview").Document
+                       doc.PrintController = preview
+                       doc.Print()
+                       Dim fld = rpt.Fields("fldNetWeight")
+                       Assert.True(preview.GetPreviewPageInfo()(0).PhysicalSize.Width * 14.4 >= rpt.Layout.MarginLeft + fld.Left + fld.Width)
                    End Sub)
             Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
         End Sub
