@@ -56,6 +56,32 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub SalesForecast_TheLastStockCodesRowTakesAForecastAndTheGrandTotalIsTheLastRow()
+            Dim d As New SalesData()
+            ProcurementFixture.Insert("INSERT INTO PM_StockCode (StockTypeID, StockCode, Description, DefaultUnitID, CustomerID, StockCodeGroup, StockCodeSubGroup, QuantityPerUnit, UnitStockCodeID) " &
+                                      "VALUES (3, @p0, 'Leaf bag', 1, @p1, @p2, @p2, 10, @p3)", d.Tag & "Q", d.HeadID, d.Tag, d.Box)
+            Dim day As Date = Date.Today.AddDays(1)
+            Dim lastCode As Integer
+            Ui.Run(Sub(ui)
+                       ' The customer's own products, filled at the first Fill Grid.
+                       Dim f = SalesData.Open("frmSalesForecast")
+                       SalesData.Ctl(Of DateTimePicker)(f, "dtpFrom").Value = Date.Today
+                       SalesData.Ctl(Of DateTimePicker)(f, "dtpTo").Value = Date.Today.AddDays(3)
+                       SalesData.Ctl(Of CheckBox)(f, "chkShowFinal").Checked = True
+                       SalesData.Ctl(Of CheckBox)(f, "chkCustomerSpecific").Checked = True
+                       SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.HeadID)
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexForecast")
+                       Dim r = Enumerable.Range(flex.Rows.Fixed, flex.Rows.Count - flex.Rows.Fixed).Last(Function(i) CStr(flex(i, 1)) = CStr(d.HeadID))
+                       lastCode = CInt(flex(r, 3))
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "30")
+                       Assert.Equal(30D, CDec(flex(flex.Rows.Count - 1, SalesData.DayCol(flex, "Prov", day))))
+                   End Sub)
+            Dim lines = ForecastLines(d).Rows
+            Assert.Equal({lastCode, 30}, {CInt(lines(0)("StockCodeID")), CInt(lines(0)("QuantityOrdered"))})
+        End Sub
+
+        <Fact>
         Public Sub SalesForecast_DeleteKeyRemovesTheSelectedDaysForecastLine()
             Dim d As New SalesData()
             Dim day As Date = Date.Today.AddDays(2)
@@ -183,6 +209,17 @@ Namespace SalesOrders
                        Assert.Equal(New Date(Date.Today.Year, Date.Today.Month, 1), CDate(flex(1, 6)))
                        ' The month's block: accepted value, confirmed, dispatched, accepted, rejected.
                        Assert.Equal({160D, 100D, 100D, 80D, 20D}, {CDec(flex(r, 11)), CDec(flex(r, 13)), CDec(flex(r, 14)), CDec(flex(r, 15)), CDec(flex(r, 16))})
+                   End Sub)
+        End Sub
+
+        <Fact>
+        Public Sub ForecastvActual_FillGridWithNoCustomerTickedKeepsTheHeadingsAndShowsNoError()
+            ProcurementFixture.SignIn()
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmForecastvActual")
+                       SalesData.Click(f, "btnFillGrid")
+                       Assert.Equal(3, SalesData.Grid(f, "flexForecast").Rows.Count)
+                       Assert.Empty(ui.Messages)
                    End Sub)
         End Sub
 
