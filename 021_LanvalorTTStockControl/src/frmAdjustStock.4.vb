@@ -141,7 +141,8 @@ Partial Public Class frmAdjustStock
                 slList.AddFieldValue("SourceLocationID", nSourceLocationID, False)
                 slList.AddFieldValue("DestinationLocationID", cboNewLocation.ID, False)
                 slList.AddFieldValue("QuantityTransferred", myStockBatch.PrimaryItem.Quantity, False)
-                slList.AddFieldValue("UnitsTransferred", myStockBatch.PackItem.Quantity, False)
+                ' A pallet made without a pack unit (production out's "no unit", a non-stock unit) has no PackItem.
+                If myStockBatch.PackItem IsNot Nothing Then slList.AddFieldValue("UnitsTransferred", myStockBatch.PackItem.Quantity, False)
                 slList.AddFieldValue("Comments", txtTransferReason.Text, False)
                 ' In a whole-pallet transfer no new batch exists, so the split ID repeats the
                 ' batch's own ID.

@@ -376,7 +376,7 @@ CREATE TABLE PM_SupplierCertificate (
   CertificationNo VARCHAR(100) NULL,
   StartDate DATETIME(3) NULL,
   EndDate DATETIME(3) NULL,
-  CropCode VARCHAR(20) NULL,
+  CropCode INT NULL,
   StatusID INT NULL,
   Notes LONGTEXT NULL,
   RecordStatus INT NOT NULL DEFAULT 0,
@@ -441,7 +441,7 @@ CREATE TABLE PM_StockCode (
 CREATE TABLE PM_StockCodeCrops (
   StockCodeCropID INT AUTO_INCREMENT PRIMARY KEY,
   StockCodeID INT NULL,
-  CropCode VARCHAR(20) NULL,
+  CropCode INT NULL,
   VarietyID INT NULL,
   DefaultCrop BOOLEAN NOT NULL DEFAULT 0,
   QAGreenGuidance VARCHAR(500) NULL,
@@ -496,14 +496,14 @@ CREATE TABLE PM_SupplierPrice (
 
 -- ---------- CropWalker (DMS) data that the VW_CW_* views show ----------
 CREATE TABLE CW_Crop (
-  CropCode VARCHAR(20) PRIMARY KEY,
+  CropCode INT PRIMARY KEY,
   Crop VARCHAR(100) NOT NULL,
   Hide BOOLEAN NOT NULL DEFAULT 0
 );
 
 CREATE TABLE CW_Variety (
   VarietyID INT AUTO_INCREMENT PRIMARY KEY,
-  CropCode VARCHAR(20) NOT NULL,
+  CropCode INT NOT NULL,
   Variety VARCHAR(100) NOT NULL,
   Hide BOOLEAN NOT NULL DEFAULT 0
 );

@@ -121,8 +121,8 @@ INSERT INTO APP_Config (OptionID, OptionName, OptionValue) VALUES
   (85, 'ProductionOutputQuantityType', NULL);
 
 -- CropWalker sample data (VW_CW_*).
-INSERT INTO CW_Crop (CropCode, Crop) VALUES ('LET', 'Lettuce'), ('BRO', 'Broccoli'), ('STR', 'Strawberry');
-INSERT INTO CW_Variety (VarietyID, CropCode, Variety) VALUES (1, 'LET', 'Iceberg'), (2, 'LET', 'Little Gem'), (3, 'BRO', 'Parthenon'), (4, 'STR', 'Elsanta');
+INSERT INTO CW_Crop (CropCode, Crop) VALUES (1, 'Lettuce'), (2, 'Broccoli'), (3, 'Strawberry');
+INSERT INTO CW_Variety (VarietyID, CropCode, Variety) VALUES (1, 1, 'Iceberg'), (2, 1, 'Little Gem'), (3, 2, 'Parthenon'), (4, 3, 'Elsanta');
 INSERT INTO CW_Farmer (PMFarmerID, FarmerName, FarmerCode) VALUES (1, 'Hill Farms Ltd', 'HILL'), (2, 'Vale Growers', NULL);
 INSERT INTO CW_Farm (PMFarmID, PMFarmerID, FarmName) VALUES (1, 1, 'Hill Farm'), (2, 1, 'Top Farm'), (3, 2, 'Vale Farm');
 

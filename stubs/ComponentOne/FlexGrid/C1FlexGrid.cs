@@ -136,12 +136,15 @@ namespace C1.Win.C1FlexGrid
         {
             var rw = rows[r]; var column = cols[c];
             if (coerce && r >= rows.Fixed && !rw.isSubtotal) value = Coerce(value, column.DataType);
-            rw.GetCell(column, true).Data = value;
+            var cell = rw.GetCell(column, true);
+            // An empty cell given no value stays unchanged: no CellChanged.
+            bool unchanged = (cell.Data == null || cell.Data is DBNull) && (value == null || value is DBNull);
+            cell.Data = value;
             if (rw.dataRow != null && !string.IsNullOrEmpty(column.Name) && rw.dataRow.Table.Columns.Contains(column.Name))
             {
                 try { rw.dataRow[column.Name] = value ?? DBNull.Value; } catch (Exception) { }
             }
-            if (!inSetData)
+            if (!inSetData && !unchanged)
             {
                 inSetData = true;
                 try { CellChanged?.Invoke(this, new RowColEventArgs(r, c)); } finally { inSetData = false; }

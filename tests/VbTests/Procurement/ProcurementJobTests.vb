@@ -248,7 +248,16 @@ Namespace Procurement
 
         <Fact>
         Public Sub FindDrilling_DoubleClickHandsBackTheDrillingOfAnAllocation()
-            Dim s As New ProcurementScenario()
+            FindDrilling(New ProcurementScenario())
+        End Sub
+
+        ''' <summary>CropWalker's fields may come without a UCN.</summary>
+        <Fact>
+        Public Sub FindDrilling_DoubleClickHandsBackADrillingOfAFieldWithNoUcn()
+            FindDrilling(New ProcurementScenario(withUcn:=False))
+        End Sub
+
+        Private Sub FindDrilling(ByVal s As ProcurementScenario)
             s.AddAllocation()
             Dim logStart = ProcurementFixture.ErrorLogLength()
             Ui.Run(Sub(ui)

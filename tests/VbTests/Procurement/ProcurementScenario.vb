@@ -16,7 +16,7 @@ Namespace Procurement
         Public CroppingGuid As String
         Public ConsignmentNo, StockCode As String
 
-        Public Sub New(Optional ByVal withAssessment As Boolean = True)
+        Public Sub New(Optional ByVal withAssessment As Boolean = True, Optional ByVal withUcn As Boolean = True)
             Tag = rnd.Next(100000, 999999).ToString()
             CropCode = 900000 + rnd.Next(1, 99999)
             DmsUserID = 900000 + rnd.Next(1, 99999)
@@ -24,8 +24,9 @@ Namespace Procurement
             ProcurementFixture.Exec("INSERT INTO DMSData.dbo.PM_Users (UserID, UserName, LastUpdate) VALUES (@p0, @p1, @p2)", DmsUserID, "cw" & Tag, Date.Today.AddDays(-20))
             FarmerID = ProcurementFixture.Insert("INSERT INTO CW_Farmer (FarmerName, FarmerCode, UserID) VALUES (@p0, @p1, @p2)", "Farmer " & Tag, "F" & Tag, DmsUserID)
             FarmID = ProcurementFixture.Insert("INSERT INTO CW_Farm (PMFarmerID, FarmName) VALUES (@p0, @p1)", FarmerID, "Farm " & Tag)
-            Ucn = rnd.Next(1000, 99999)
-            FieldID = ProcurementFixture.Insert("INSERT INTO CW_Field (PMFieldGUID, PMFarmerID, PMFarmID, FieldName, UCN) VALUES (@p0, @p1, @p2, @p3, @p4)", Guid.NewGuid().ToString(), FarmerID, FarmID, "Field " & Tag, Ucn)
+            Ucn = If(withUcn, rnd.Next(1000, 99999), 0)
+            FieldID = ProcurementFixture.Insert("INSERT INTO CW_Field (PMFieldGUID, PMFarmerID, PMFarmID, FieldName" & If(withUcn, ", UCN) VALUES (@p0, @p1, @p2, @p3, @p4)", ") VALUES (@p0, @p1, @p2, @p3)"),
+                                                Guid.NewGuid().ToString(), FarmerID, FarmID, "Field " & Tag, Ucn)
             CroppingGuid = Guid.NewGuid().ToString()
             CroppingID = ProcurementFixture.Insert("INSERT INTO CW_FieldCropping (PMFieldCroppingGUID, PMFieldID, CropCode, Variety, Split, CropBlock, DrillDate, EHD, Unconfirmed) " &
                                                    "VALUES (@p0, @p1, @p2, @p3, 'A', 'B1', @p4, @p5, 0)", CroppingGuid, FieldID, CropCode.ToString(), "Variety " & Tag, Date.Today.AddDays(-60), Date.Today.AddDays(5))

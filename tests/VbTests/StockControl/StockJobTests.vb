@@ -28,6 +28,26 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub CurrentStock_ListsEveryBatchWhenItsProduceHasNoUseBy()
+            Dim d As New StockData()
+            ' A code with no default use-by: the batches production out books of it hold no use-by date.
+            Dim code = ProcurementFixture.Insert("INSERT INTO PM_StockCode (StockTypeID, StockCode, Description, DefaultUnitID) VALUES (1, @p0, 'Leeks', 1)", d.Tag & "N")
+            Dim bcs = {"PRO" & d.Tag & "1", "PRO" & d.Tag & "2"}
+            For Each bc In bcs
+                Dim po = ProcurementFixture.Insert("INSERT INTO PM_ProductionJobOutput (Barcode, LocationID, OutputType, StockCodeID, ItemCount, NetWeight, DateOut) VALUES (@p0, @p1, 1, @p2, 30, 30, NOW())", bc, d.LocationA, code)
+                Assert.True(New Lanvalor.TT.StockControl.clsStockBatch().CreateBatchProduction(po))
+            Next
+            Ui.Run(Sub(ui)
+                       Dim f = StockData.Open("frmCurrentStock")
+                       StockData.SelectID(StockData.Ctl(Of ComboBox)(f, "cboLocation"), d.LocationA)
+                       Dim flex = StockData.Grid(f, "flexStock")
+                       For Each bc In bcs
+                           Assert.True(d.ItemRow(flex, bc, code) > 0, bc & " is listed")
+                       Next
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub AdjustStock_NewTotalWritesTheDifferenceAsAnAdjustment()
             Dim d As New StockData()
             Dim bc = d.Batch("INT", d.LocationA, 100, 250)
@@ -67,6 +87,28 @@ Namespace StockControl
             Assert.Equal(60D, CDec(t.Rows(0)("QuantityTransferred")))
             Assert.Equal(10D, CDec(t.Rows(0)("UnitsTransferred")))
             Assert.Equal(60D, d.Quantity(bc, d.Produce))
+        End Sub
+
+        <Fact>
+        Public Sub TransferStock_WholePalletWithNoPackUnitRecordsTheTransfer()
+            Dim d As New StockData()
+            Dim bc = "PRO" & d.Tag
+            ' Production out with "no unit" chosen writes no UnitStockCodeID: the pallet gets no pack item.
+            Dim po = ProcurementFixture.Insert("INSERT INTO PM_ProductionJobOutput (Barcode, LocationID, OutputType, StockCodeID, PalletStockCodeID, ItemCount, NetWeight, DateOut) VALUES (@p0, @p1, 1, @p2, @p3, 40, 96, NOW())",
+                                               bc, d.LocationA, d.Produce, d.Pallet)
+            Assert.True(New Lanvalor.TT.StockControl.clsStockBatch().CreateBatchProduction(po))
+            Ui.Run(Sub(ui)
+                       Dim f = StockData.Open("frmAdjustStock")
+                       StockData.Ctl(Of TextBox)(f, "txtBarcode").Text = bc
+                       StockData.Click(f, "btnGo")
+                       StockData.SelectID(StockData.Ctl(Of ComboBox)(f, "cboNewLocation"), d.LocationB)
+                       StockData.Ctl(Of TextBox)(f, "txtTransferReason").Text = "cold store"
+                       StockData.Click(f, "btnTransfer")
+                   End Sub)
+            Assert.Equal(d.LocationB, CInt(d.Field(bc, "LocationID")))
+            Dim t = ProcurementFixture.Table("SELECT * FROM PM_StockBatchTransfer WHERE StockBatchID = @p0", d.BatchID(bc))
+            Assert.Equal(1, t.Rows.Count)
+            Assert.Equal(40D, CDec(t.Rows(0)("QuantityTransferred")))
         End Sub
 
         <Fact>

@@ -102,6 +102,28 @@ Namespace SupplyForecast
         End Sub
 
         <Fact>
+        Public Sub HarvestAssessment_ListsTheStockCodesOfASeededCrop()
+            Using s As New SupplyScreens
+                ' The sample's Lettuce crop, which the sample's stock code LET is cut from.
+                Dim strCrop As String = CStr(SupplyScreens.Scalar("SELECT CropCode FROM CW_Crop WHERE Crop = 'Lettuce'"))
+                Dim intFarmer As Integer, gField As Guid, gCrop As Guid
+                Dim intSupplier As Integer = s.Grower(s.Region(), intFarmer)
+                Dim intField As Integer = s.Field(intFarmer, gField)
+                s.Cropping(intField, strCrop, Today.AddDays(-50), Today.AddDays(20), 2, gCrop)
+
+                Dim frm As Form = s.ShowScreen("frmHarvestAssessment", 5102)
+                Try
+                    SupplyScreens.Choose(SupplyScreens.Ctl(Of FlatComboBox)(frm, "cboSupplier"), intSupplier)
+                    SupplyScreens.Choose(SupplyScreens.Ctl(Of FlatComboBox)(frm, "cboField"), intField)
+                    Dim cbo As FlatComboBox = SupplyScreens.Ctl(Of FlatComboBox)(frm, "cboStockCode")
+                    Assert.Contains("LET - Iceberg lettuce", cbo.Items.Cast(Of FlatComboBoxItem)().Select(Function(i) i.Text))
+                Finally
+                    SupplyScreens.CloseScreen(frm)
+                End Try
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub SupplySetup_SaveWritesTheValuesToTheCheckedWeeks()
             Using s As New SupplyScreens
                 Dim intStock As Integer = s.StockCode()

@@ -22,7 +22,7 @@ Namespace Trace
 
         Public Sub New()
             Tag = rnd.Next(100000, 999999).ToString()
-            Dim crop As String = "K" & Tag
+            Dim crop As Integer = 800000 + rnd.Next(1, 99999)
             ProcurementFixture.Exec("INSERT INTO CW_Crop (CropCode, Crop, Hide) VALUES (@p0, @p1, 0)", crop, "Crop " & Tag)
             FarmerID = ProcurementFixture.Insert("INSERT INTO CW_Farmer (FarmerName) VALUES (@p0)", "Farmer " & Tag)
             FarmID = ProcurementFixture.Insert("INSERT INTO CW_Farm (PMFarmerID, FarmName) VALUES (@p0, @p1)", FarmerID, "Farm " & Tag)
