@@ -272,6 +272,7 @@ Namespace Procurement
                        Assert.Equal(s.FieldID, f.FieldID)
                        Assert.Equal(s.SupplierID, f.SupplierID)
                        Assert.Equal(s.Ucn, f.UCN)
+                       SystemGlobals.Forms.Remove(f)
                    End Sub)
             Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
         End Sub
