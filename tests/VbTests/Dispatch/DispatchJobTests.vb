@@ -48,6 +48,21 @@ Namespace Dispatch
         End Sub
 
         <Fact>
+        Public Sub PalletTab_UnbarcodedShowsTheSalesLineAndStockPickers()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            SystemGlobals.mySettings.OptionValue("DispatchBarcoded") = False
+            Ui.Run(Sub(ui)
+                       Dim f = OpenDispatch(s, dispatchID)
+                       Ctl(Of TabControl)(f, "tbcDispatch").SelectedIndex = 1
+                       ' The barcode box and the stock pickers share one place: only the pickers show.
+                       Assert.False(Ctl(Of GroupBox)(f, "grpBarcode").Visible)
+                       Assert.True(ProcurementScreens.Combo(f, "cboStockCode").Visible)
+                       Assert.Equal(s.SalesItemID, ProcurementScreens.Combo(f, "cboStockCode").ID)
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub LoadPallet_PartOfTheBatchGoesOnTheLorryAgainstTheOrderLine()
             Dim s As New DispatchScenario()
             Dim dispatchID = s.AddDispatch()
