@@ -142,12 +142,15 @@ namespace C1.Win.C1FlexGrid
                 // a value that doesn't convert to the column's DataType is refused: the cell keeps what it had
                 if (value != null && !(value is DBNull) && column.DataType != null && !column.DataType.IsInstanceOfType(value)) return false;
             }
-            rw.GetCell(column, true).Data = value;
+            var cell = rw.GetCell(column, true);
+            // An empty cell given no value stays unchanged: no CellChanged.
+            bool unchanged = (cell.Data == null || cell.Data is DBNull) && (value == null || value is DBNull);
+            cell.Data = value;
             if (rw.dataRow != null && !string.IsNullOrEmpty(column.Name) && rw.dataRow.Table.Columns.Contains(column.Name))
             {
                 try { rw.dataRow[column.Name] = value ?? DBNull.Value; } catch (Exception) { }
             }
-            if (!inSetData)
+            if (!inSetData && !unchanged)
             {
                 inSetData = true;
                 try { CellChanged?.Invoke(this, new RowColEventArgs(r, c)); } finally { inSetData = false; }
