@@ -257,6 +257,8 @@ Public Class clsReport
                     SourceForm = pSourceForm
                     ' The calling form is hidden and kept in SourceForm while the viewer is shown.
                     pSourceForm.Hide()
+                    ' Hiding a modal form ends its dialog; Mono then leaves the windows the dialog disabled disabled.
+                    If pSourceForm.Modal AndAlso SystemGlobals.myForms.AppMDIForm IsNot Nothing Then SystemGlobals.myForms.AppMDIForm.Enabled = True
                 End If
 
                 Dim FrmNew = New frmViewReport With {.MdiParent = SystemGlobals.myForms.AppMDIForm, .MyReport = Me}

@@ -97,6 +97,8 @@ Public Class clsSpellChecker
                     Dim mnu As New ContextMenuStrip
 
                     PopulateContextMenuStrip(mnu)
+                    ' Mono's text box has a shortcut menu of its own (ContextMenu), shown in place of a ContextMenuStrip.
+                    CurrentTextBox.ContextMenu = Nothing
                     CurrentTextBox.ContextMenuStrip = mnu
                 End If
             End If

@@ -174,7 +174,7 @@ Public Class frmLogin
                                 ElseIf intPwdExpiryResult = 1 Then
                                     'Password has expired.
                                     MessageBox.Show(SystemGlobals.myResources.LookupResource("MSG_UserPasswordExpired"), SystemGlobals.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-                                    Dim frm As New frmPassword
+                                    Using frm As New frmPassword
                                     frm.Password = txtPassword.Text
                                     frm.intCallingForm = 1
                                     If frm.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
@@ -196,6 +196,7 @@ Public Class frmLogin
                                             Exit Sub
                                         End If
                                     End If
+                                    End Using
                                 Else
                                     'Account is disabled.
                                     If MessageBox.Show(SystemGlobals.myResources.LookupResource("MSG_UserDisabled"), SystemGlobals.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Error) = Windows.Forms.DialogResult.Yes Then

@@ -140,7 +140,7 @@ DELIMITER //
 -- View responses (frmViewResponses, frmResponseAction): the assessment types to report on and the checks of a type.
 CREATE OR REPLACE PROCEDURE QRY_AssessmentType_ReportCombo(UserID INT)
 BEGIN
-  SELECT a.AssessmentTypeID, a.AssessmentTypeName FROM tblAssessmentType a WHERE a.Deleted = 0 ORDER BY a.AssessmentTypeName;
+  SELECT a.AssessmentTypeID, a.AssessmentTypeName AS AssessmentType FROM tblAssessmentType a WHERE a.Deleted = 0 ORDER BY a.AssessmentTypeName;
 END//
 -- Checks of a type started between the dates (ShowOutstanding: only unfinished ones), newest first, with their result
 -- flags (the override is the flag a QC override set) and attachment count.

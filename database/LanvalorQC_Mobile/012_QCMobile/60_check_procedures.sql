@@ -97,7 +97,7 @@ BEGIN
 END//
 CREATE OR REPLACE PROCEDURE QRY_AssessmentType_Combo(UserID INT)
 BEGIN
-  SELECT t.AssessmentTypeID, t.AssessmentTypeName FROM tblAssessmentType t WHERE t.Deleted = 0 ORDER BY t.AssessmentTypeName;
+  SELECT t.AssessmentTypeID, t.AssessmentTypeName AS AssessmentType FROM tblAssessmentType t WHERE t.Deleted = 0 ORDER BY t.AssessmentTypeName;
 END//
 -- Starting a check: the user's checks of the same check, not completed, whose header answers are those entered
 -- (TEMP_ResponseHeader), newest first; the screen offers to carry on with the first.
