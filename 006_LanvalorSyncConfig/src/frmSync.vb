@@ -39,6 +39,8 @@ Public Class frmSync
 
     Private Sub frmSync_Load(sender As Object, e As System.EventArgs) Handles Me.Load
         Try
+            ' Opened from QC Mobile, whose start-up does not set the sync module's config and log as Sync Config's does.
+            InitialiseModule()
             FormatControls(Me)
             With Me
                 Dim sFontsize As String

@@ -2,11 +2,14 @@
 # Starts QC Mobile (bin/Lanvalor.QC.Mobile.exe) against the SQL Server stand-in on this machine:
 #   012_LanvalorQCMobile/src/start-qcmobile.sh [/setup] [/debug]
 # Starts the database (stubs/SqlServer/start-db.sh) if it is not running, then the program under Xvfb when no
-# DISPLAY is set. Its connection settings (127.0.0.1, database LanvalorQC_Mobile, SQL login ProduceManager) are
+# DISPLAY is set, with a window manager (Debian's openbox) when none runs on the display: only a
+# window manager activates windows (frmSync, the Sync button's window, starts its sync when activated). Its
+# connection settings (127.0.0.1, database LanvalorQC_Mobile, SQL login ProduceManager) are
 # in Lanvalor.QC.Mobile.exe.config as user-scoped defaults, which Mono does not read; so on the first start they
 # are also written where the program's own MigratableSettings looks for a previous installation's user.config,
 # and the program copies them into its user settings. /setup opens the server dialog to change them.
 set -euo pipefail
+if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a -s "-screen 0 1280x1024x24" "$0" "$@"; fi
 repo="$(cd "$(dirname "${BASH_SOURCE[0]}")/../.." && pwd)"
 "$repo/stubs/SqlServer/start-db.sh" start
 legacy="$HOME/.local/share/RentaRio_Software_Limi/Lanvalor.QC.Mobile.exe_standin/1.0.0.0"
@@ -26,5 +29,7 @@ PY
 fi
 cd "$repo/bin"
 export MONO_IOMAP=all
-if [ -z "${DISPLAY:-}" ]; then exec xvfb-run -a -s "-screen 0 1280x1024x24" mono Lanvalor.QC.Mobile.exe "$@"; fi
+if ! xprop -root _NET_SUPPORTING_WM_CHECK 2>/dev/null | grep -q 'window id'; then
+  openbox >/dev/null 2>&1 &
+fi
 exec mono Lanvalor.QC.Mobile.exe "$@"
