@@ -46,6 +46,48 @@ Namespace QCMobile
             GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(button, {EventArgs.Empty})
         End Sub
 
+        ''' <summary>
+        ''' A double-click on a grid cell as the mouse gives it: each press and release goes to the window under the pointer,
+        ''' the grid, or the cell's editor that the first click opened there; a second press on the same window is the
+        ''' double-click message the display driver makes of it. The grid is shown on its tab first, as a user does.
+        ''' </summary>
+        Private Shared Sub DoubleClick(grid As UltraGrid, cell As UltraGridCell)
+            Dim page = grid.Parent
+            While page IsNot Nothing AndAlso TypeOf page IsNot TabPage : page = page.Parent : End While
+            If page IsNot Nothing Then DirectCast(page.Parent, TabControl).SelectedTab = DirectCast(page, TabPage)
+            Application.DoEvents()
+            Dim view As DataGridView = grid, at As Drawing.Point = Nothing
+            For r = 0 To view.RowCount - 1
+                Dim box = view.GetCellDisplayRectangle(view.Columns(cell.Column.Key).Index, r, False)
+                Dim middle As New Drawing.Point(box.X + box.Width \ 2, box.Y + box.Height \ 2)
+                Dim hit = TryCast(grid.DisplayLayout.UIElement.ElementFromPoint(middle).GetContext(GetType(UltraGridCell)), UltraGridCell)
+                If box.Width > 0 AndAlso hit IsNot Nothing AndAlso hit.Row Is cell.Row AndAlso hit.Column Is cell.Column Then at = middle : Exit For
+            Next
+            Assert.False(at.IsEmpty, "cell " & cell.Column.Key & " of " & grid.Name & " is not shown")
+            Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            Dim first As Control = Nothing
+            For i = 1 To 2
+                Dim target As Control = grid
+                Do
+                    Dim child = target.GetChildAtPoint(target.PointToClient(grid.PointToScreen(at)))
+                    If child Is Nothing OrElse Not child.Visible Then Exit Do
+                    target = child
+                Loop
+                Dim p = target.PointToClient(grid.PointToScreen(at))
+                Dim lParam = New IntPtr((p.Y << 16) Or (p.X And &HFFFF))
+                Dim press = If(i = 2 AndAlso target Is first, &H203, &H201)   ' WM_LBUTTONDBLCLK, WM_LBUTTONDOWN
+                For Each msg In {press, &H202}                               ' then WM_LBUTTONUP
+                    wndProc.Invoke(target, {Message.Create(target.Handle, msg, New IntPtr(If(msg = &H202, 0, 1)), lParam)})
+                Next
+                first = target
+                Application.DoEvents()
+            Next
+        End Sub
+
+        Private Shared Function RowOf(grid As UltraGrid, key As String, id As Integer) As UltraGridRow
+            Return grid.Rows.Cast(Of UltraGridRow).Single(Function(r) CInt(r.Cells(key).Value) = id)
+        End Function
+
         Private Shared Function QuestionRow(f As Form, questionId As Integer) As DataRow
             Return DirectCast(DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment").DataSource, DataTable).Select("AssessmentQuestionID = " & questionId)(0)
         End Function
@@ -103,6 +145,86 @@ Namespace QCMobile
             Assert.Equal({"1:AVO-7781:1", "2:Yes:1", "7:12:3", "8:6.4:"}, answers.Rows.Cast(Of DataRow).Select(Function(r) r(0).ToString & ":" & If(IsNumeric(r(1)), CDec(r(1)).ToString("0.##", Globalization.CultureInfo.InvariantCulture), r(1).ToString) & ":" & r(2).ToString).ToArray())
             Dim samples = Query("SELECT Sample_Numeric FROM tblResponseQuestionSample WHERE ResponseID = @p0 AND AssessmentQuestionID = 8 ORDER BY ResponseSampleID", responseId)
             Assert.Equal({6.2, 5.9, 7.1}, samples.Rows.Cast(Of DataRow).Select(Function(r) Math.Round(CDbl(r(0)), 1)).ToArray())
+        End Sub
+
+        ''' <summary>
+        ''' A double-click on an answer opens the dialog the answer takes: the header's quantity received (a number) the
+        ''' number pad, whose number becomes the answer; the firmness question (with samples) its samples.
+        ''' </summary>
+        <Fact>
+        Public Sub DoubleClickOnAnAnswer_OpensItsNumberPadOrSamples()
+            Dim opened As New List(Of String)
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d Is frmNumberPad Then
+                                             opened.Add("number pad")
+                                             DirectCast(d, frmNumberPad).txtValue.Text = "250"
+                                             DialogDriver.Ctl(Of Button)(d, "btn_Enter").PerformClick()
+                                             Return True
+                                         End If
+                                         If TypeOf d Is frmSamplesDialog Then opened.Add("samples") : Return DialogDriver.Reply(d, DialogResult.Cancel)
+                                         Return False
+                                     End Function)
+            Dim quantity = QcSession.Run(Function()
+                                             Dim host As New Form With {.IsMdiContainer = True, .Size = New Drawing.Size(1100, 850)}
+                                             host.Show()
+                                             SystemGlobals.myForms.SetMDIForm(host)
+                                             Try
+                                                 SystemGlobals.myForms.CustomAction = "AssessmentTypeID=1"
+                                                 SystemGlobals.myForms.Show("Lanvalor.QC.Mobile.exe", "frmAssessment", True)
+                                                 Dim header = DialogDriver.Ctl(Of UltraGrid)(host.MdiChildren.Single(), "gridHeader")
+                                                 DoubleClick(header, RowOf(header, "AssessmentHeaderID", 4).Cells("Response"))
+                                                 Dim entered = CStr(RowOf(header, "AssessmentHeaderID", 4).Cells("Response").Value)
+                                                 Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-" & New Random().Next(10000000, 99999999).ToString)
+                                                 Dim questions = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
+                                                 DoubleClick(questions, RowOf(questions, "AssessmentQuestionID", 8).Cells("Response"))
+                                                 Return entered
+                                             Finally
+                                                 host.Dispose()
+                                             End Try
+                                         End Function)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal({"number pad", "samples"}, opened)
+            Assert.Equal("250", quantity)
+        End Sub
+
+        ''' <summary>
+        ''' With the comments tab shown (the main window's option "Show separate comments section"), a double-click on a text
+        ''' answer of the check's footer opens the text dialog, whose text becomes the answer.
+        ''' </summary>
+        <Fact>
+        Public Sub DoubleClickOnAFooterAnswer_OpensTheTextDialog()
+            Query("INSERT IGNORE INTO tblAssessmentFooter (AssessmentFooterID, AssessmentTypeID, FooterText, DataTypeID, FooterOrder) VALUES (9901, 1, 'Inspector remarks', 1, 99)")
+            Dim separate = QcSession.Run(Function() SystemGlobals.QMSSettings("SeparateCommentSection"))
+            QcSession.Run(Sub() SystemGlobals.QMSSettings("SeparateCommentSection") = True)
+            Try
+                Dim opened As Boolean
+                QcSession.Dialogs.Answer(Function(d)
+                                             If TypeOf d IsNot frmTextDialog Then Return False
+                                             opened = True
+                                             DirectCast(d, frmTextDialog).txt.Text = "Pallet 3 wet"
+                                             DialogDriver.Ctl(Of Button)(d, "btnOK").PerformClick()
+                                             Return True
+                                         End Function)
+                Dim answer = QcSession.Run(Function()
+                                               Dim host As New Form With {.IsMdiContainer = True, .Size = New Drawing.Size(1100, 850)}
+                                               host.Show()
+                                               SystemGlobals.myForms.SetMDIForm(host)
+                                               Try
+                                                   Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-" & New Random().Next(10000000, 99999999).ToString)
+                                                   Dim footer = DialogDriver.Ctl(Of UltraGrid)(f, "gridFooter")
+                                                   DoubleClick(footer, RowOf(footer, "AssessmentFooterID", 9901).Cells("Response"))
+                                                   Return CStr(RowOf(footer, "AssessmentFooterID", 9901).Cells("Response").Value)
+                                               Finally
+                                                   host.Dispose()
+                                               End Try
+                                           End Function)
+                Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+                Assert.True(opened, "text dialog; seen: " & String.Join("; ", QcSession.Dialogs.Seen))
+                Assert.Equal("Pallet 3 wet", answer)
+            Finally
+                QcSession.Run(Sub() SystemGlobals.QMSSettings("SeparateCommentSection") = separate)
+                Query("DELETE FROM tblAssessmentFooter WHERE AssessmentFooterID = 9901")
+            End Try
         End Sub
 
         <Fact>
