@@ -83,7 +83,7 @@ CREATE OR REPLACE PROCEDURE QRY_AssessmentQuestion_List(AssessmentID INT)
 BEGIN
   SELECT 'QMS_AssessmentQuestion' AS DataSource, q.AssessmentQuestionID, q.QuestionOrder AS SortNumber, q.QuestionText AS Question,
          q.ParentQuestionID, q.QuestionLevel, q.QuestionLevel AS QuestionLevelID, q.DataTypeID, q.DataLookupID,
-         q.CustomLookupID, CAST(NULL AS INT) AS DataLookupDataTypeID, CAST(NULL AS INT) AS Lookup_DataTypeID,
+         q.CustomLookupID, CAST(NULL AS INT) AS DataLookupDataTypeID,
          CASE WHEN q.DataTypeID IN (9, 10) THEN 1 ELSE 0 END AS IsCombo, q.GuidanceID, q.ShortGuidance,
          CASE WHEN q.HasSamples THEN -1 ELSE 0 END AS HasSamples, q.ResponseRequired, q.ScoreCalculationID, q.Hide,
          CAST(NULL AS CHAR(50)) AS Sys_Question, q.ResponseFormula, q.ScoreFormula, q.Sample_DataTypeID, q.CopyRepeatCheck,

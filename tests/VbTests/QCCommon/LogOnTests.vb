@@ -63,9 +63,11 @@ Namespace QCCommon
             ResetUser("qcuser")
             QcSession.Execute("UPDATE tblUser SET PasswordChanged = DATE_SUB(NOW(3), INTERVAL 95 DAY) WHERE UserName = 'qcuser'")
             Const NewPassword As String = "Inspect#0r2027"
+            Dim passwordDialog As Form = Nothing
             QcSession.Dialogs.Answer(Function(f)
                                          If TypeOf f Is frmLogin Then Return FillAndLogIn(f, "qcuser", QcSession.AdminPassword)
                                          If TypeOf f Is frmPassword Then
+                                             passwordDialog = f
                                              DialogDriver.Ctl(Of TextBox)(f, "txtPassword").Text = NewPassword
                                              DialogDriver.Ctl(Of TextBox)(f, "txtConfirm").Text = NewPassword
                                              DialogDriver.Ctl(Of Button)(f, "btnOK").PerformClick()
@@ -82,6 +84,8 @@ Namespace QCCommon
             Dim changed = SystemGlobals.myResources.LookupResource("MSG_UserPWChanged")
             Assert.Contains(QcSession.Dialogs.Seen, Function(s) s.EndsWith(expired))
             Assert.Contains(QcSession.Dialogs.Seen, Function(s) s.EndsWith(changed))
+            ' Disposed by the sign-in, not left to a finalizer (under Mono one that ends the process).
+            Assert.True(passwordDialog.IsDisposed, "password dialog not disposed")
             Assert.Equal(1, QcSession.Run(Function() SystemGlobals.myUser.ValidateUser("qcuser", NewPassword)))
             Assert.Equal(0, QcSession.Run(Function() SystemGlobals.myUser.CheckPasswordExpiryDate("qcuser")))
             Assert.Equal(3, CInt(QcSession.Scalar("SELECT HashType FROM tblUser WHERE UserName = 'qcuser'")))

@@ -41,5 +41,53 @@ Namespace QCCommon
             Assert.Contains("Corrective Action Manager", items)
             Assert.NotNull(opened)
         End Sub
+
+        ''' <summary>The menu items (QRY_Menu's rows) that clsForms builds into a tool strip on an MDI main window.</summary>
+        Private Shared Function MenuItemsOn(host As Form) As List(Of ToolStripMenuItem)
+            Dim strip As New ToolStrip
+            host.Controls.Add(strip)
+            SystemGlobals.myForms.SetMDIForm(host)
+            SystemGlobals.myForms.BuildToolStrip(strip)
+            Return strip.Items.OfType(Of ToolStripDropDownItem).SelectMany(Function(b) b.DropDownItems.OfType(Of ToolStripMenuItem)()).ToList()
+        End Function
+
+        ''' <summary>Quality Control > Diagnostics opens the logs as a screen of the main window, which stays usable.</summary>
+        <Fact>
+        Public Sub DiagnosticsMenuItem_OpensTheLogsInTheMainWindow()
+            QcSession.Dialogs.Answer(Nothing)
+            Dim shown = QcSession.Run(Function()
+                                          Dim host As New Form With {.IsMdiContainer = True}
+                                          host.Show()
+                                          Try
+                                              MenuItemsOn(host).First(Function(i) CStr(i.Tag).Contains(";frmDiagnostics;")).PerformClick()
+                                              Dim f = host.MdiChildren.OfType(Of frmDiagnostics)().SingleOrDefault()
+                                              Return {CStr(f IsNot Nothing AndAlso f.Visible AndAlso f.Enabled), CStr(host.Enabled)}
+                                          Finally
+                                              SystemGlobals.myForms.CloseAll()
+                                              SystemGlobals.myForms.AppToolStrip = Nothing
+                                              host.Dispose()
+                                          End Try
+                                      End Function)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal({"True", "True"}, shown)
+        End Sub
+
+        ''' <summary>The guidance pane shows what its caller gives it (a check's guidance): the menu offers no item that opens it
+        ''' with nothing.</summary>
+        <Fact>
+        Public Sub NoMenuItemOpensAnEmptyGuidancePane()
+            Dim tags = QcSession.Run(Function()
+                                         Dim host As New Form With {.IsMdiContainer = True}
+                                         host.Show()
+                                         Try
+                                             Return MenuItemsOn(host).Select(Function(i) CStr(i.Tag)).ToList()
+                                         Finally
+                                             SystemGlobals.myForms.AppToolStrip = Nothing
+                                             host.Dispose()
+                                         End Try
+                                     End Function)
+            Assert.Contains(tags, Function(t) t.Contains(";frmViewHotsheet;"))
+            Assert.DoesNotContain(tags, Function(t) t.Contains(";frmViewGuidance;"))
+        End Sub
     End Class
 End Namespace

@@ -107,5 +107,53 @@ Namespace QCCommon
             Assert.Contains(main.AsEnumerable(), Function(r) CInt(r("CorrectiveActionID")) = id AndAlso CStr(r("AssignedTo")) = "QC Inspector")
             Assert.Contains(trail.AsEnumerable(), Function(r) CInt(r("CorrectiveActionID")) = id AndAlso CStr(r("Action")) = "Created")
         End Sub
+
+        ''' <summary>A report screen of the Reports menu (opened as its menu row opens it, as a dialog) previews its report in
+        ''' the main window, which is usable again once the preview shows.</summary>
+        <Fact>
+        Public Sub ReportMenuScreen_PreviewLeavesTheMainWindowUsable()
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmPrintHotsheet Then Return False
+                                         DialogDriver.Ctl(Of Button)(d, "btnPreview").PerformClick()
+                                         Return True
+                                     End Function)
+            Dim seen = QcSession.Run(Function()
+                                         Dim host As New Form With {.IsMdiContainer = True}
+                                         host.Show()
+                                         SystemGlobals.myForms.SetMDIForm(host)
+                                         Try
+                                             SystemGlobals.myForms.Show("Lanvalor.QC.Common.dll", "frmPrintHotsheet", False)
+                                             Return {CStr(host.MdiChildren.OfType(Of frmViewReport)().Count()), CStr(host.Enabled)}
+                                         Finally
+                                             For Each f In Application.OpenForms.OfType(Of frmPrintHotsheet)().ToList()
+                                                 f.Dispose()
+                                             Next
+                                             host.Dispose()
+                                         End Try
+                                     End Function)
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Assert.Equal({"1", "True"}, seen)
+        End Sub
+
+        ''' <summary>A report screen's captions: its labels and filter read as words, and its check-type list names the types.</summary>
+        <Fact>
+        Public Sub ReportScreen_CaptionsAndCheckTypeNames()
+            QcSession.Dialogs.Answer(Nothing)
+            Dim shown = QcSession.Run(Function()
+                                          Dim f As New frmPrintSupplierProfile
+                                          f.Show()
+                                          Try
+                                              Dim types = DialogDriver.Ctl(Of CheckedListBox)(DialogDriver.Ctl(Of ctlAssessmentTypeSelect)(f, "uxAssessmentTypes"), "lstAssessmentType")
+                                              Dim filter = DialogDriver.Ctl(Of Label)(DialogDriver.Ctl(Of ctlReportFilter)(f, "uxReportFilter"), "lblFilterDescription")
+                                              Return New List(Of String) From {DialogDriver.Ctl(Of Label)(f, "lblAssessmentType").Text, filter.Text, String.Join(",", types.Items.Cast(Of Object).Select(Function(i) types.GetItemText(i)))}
+                                          Finally
+                                              f.Close()
+                                          End Try
+                                      End Function)
+            Assert.Equal("Assessment types", shown(0))
+            Assert.Equal("No filter applied", shown(1))
+            Assert.Contains("Intake Check", shown(2).Split(","c))
+            Assert.DoesNotContain("DataRowView", shown(2))
+        End Sub
     End Class
 End Namespace

@@ -248,11 +248,27 @@ Namespace QCMobile
             Return box
         End Function
 
-        ''' <summary>A right-click on the given character of a text box; returns the shortcut menu it then has.</summary>
+        ''' <summary>
+        ''' A right-click on the given character of a text box as the mouse gives it (button down, then up, which asks for the
+        ''' shortcut menu); returns the menu strip it opened, or Nothing. Mono's text box has a shortcut menu of its own (Undo,
+        ''' Cut, Copy, Paste), which holds the mouse until it is closed: when that one opens instead, it is closed again.
+        ''' </summary>
         Private Shared Function RightClick(box As TextBox, charIndex As Integer) As ContextMenuStrip
             Dim at = box.GetPositionFromCharIndex(charIndex)
-            GetType(Control).GetMethod("OnMouseDown", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(box, {New MouseEventArgs(MouseButtons.Right, 1, at.X + 1, at.Y + 3, 0)})
-            Return box.ContextMenuStrip
+            Dim lParam = New IntPtr(((at.Y + 3) << 16) Or ((at.X + 1) And &HFFFF))
+            Dim own = TryCast(GetType(Control).GetField("context_menu", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)?.GetValue(box), ContextMenu)
+            Dim close As EventHandler = Sub(s, e) box.BeginInvoke(Sub() own.GetType().GetMethod("Hide", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(own, Nothing))
+            If own IsNot Nothing Then AddHandler own.Popup, close
+            Try
+                Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                For Each msg In {&H204, &H205}   ' WM_RBUTTONDOWN, WM_RBUTTONUP
+                    wndProc.Invoke(box, {Message.Create(box.Handle, msg, New IntPtr(If(msg = &H204, 2, 0)), lParam)})
+                Next
+                Application.DoEvents()
+            Finally
+                If own IsNot Nothing Then RemoveHandler own.Popup, close
+            End Try
+            Return If(box.ContextMenuStrip IsNot Nothing AndAlso box.ContextMenuStrip.Visible, box.ContextMenuStrip, Nothing)
         End Function
 
     End Class
