@@ -56,7 +56,7 @@ Namespace QCCommon
         Public Sub DiagnosticsMenuItem_OpensTheLogsInTheMainWindow()
             QcSession.Dialogs.Answer(Nothing)
             Dim shown = QcSession.Run(Function()
-                                          Dim host As New Form With {.IsMdiContainer = True}
+                                          Dim host As New Form With {.IsMdiContainer = True}, mdi = SystemGlobals.myForms.AppMDIForm
                                           host.Show()
                                           Try
                                               MenuItemsOn(host).First(Function(i) CStr(i.Tag).Contains(";frmDiagnostics;")).PerformClick()
@@ -65,6 +65,7 @@ Namespace QCCommon
                                           Finally
                                               SystemGlobals.myForms.CloseAll()
                                               SystemGlobals.myForms.AppToolStrip = Nothing
+                                              SystemGlobals.myForms.AppMDIForm = mdi
                                               host.Dispose()
                                           End Try
                                       End Function)
@@ -77,12 +78,13 @@ Namespace QCCommon
         <Fact>
         Public Sub NoMenuItemOpensAnEmptyGuidancePane()
             Dim tags = QcSession.Run(Function()
-                                         Dim host As New Form With {.IsMdiContainer = True}
+                                         Dim host As New Form With {.IsMdiContainer = True}, mdi = SystemGlobals.myForms.AppMDIForm
                                          host.Show()
                                          Try
                                              Return MenuItemsOn(host).Select(Function(i) CStr(i.Tag)).ToList()
                                          Finally
                                              SystemGlobals.myForms.AppToolStrip = Nothing
+                                             SystemGlobals.myForms.AppMDIForm = mdi
                                              host.Dispose()
                                          End Try
                                      End Function)

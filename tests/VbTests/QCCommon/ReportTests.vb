@@ -118,7 +118,7 @@ Namespace QCCommon
                                          Return True
                                      End Function)
             Dim seen = QcSession.Run(Function()
-                                         Dim host As New Form With {.IsMdiContainer = True}
+                                         Dim host As New Form With {.IsMdiContainer = True}, mdi = SystemGlobals.myForms.AppMDIForm
                                          host.Show()
                                          SystemGlobals.myForms.SetMDIForm(host)
                                          Try
@@ -128,6 +128,7 @@ Namespace QCCommon
                                              For Each f In Application.OpenForms.OfType(Of frmPrintHotsheet)().ToList()
                                                  f.Dispose()
                                              Next
+                                             SystemGlobals.myForms.AppMDIForm = mdi
                                              host.Dispose()
                                          End Try
                                      End Function)
