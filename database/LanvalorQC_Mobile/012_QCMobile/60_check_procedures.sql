@@ -97,7 +97,7 @@ BEGIN
 END//
 CREATE OR REPLACE PROCEDURE QRY_AssessmentType_Combo(UserID INT)
 BEGIN
-  SELECT t.AssessmentTypeID, t.AssessmentTypeName FROM tblAssessmentType t WHERE t.Deleted = 0 ORDER BY t.AssessmentTypeName;
+  SELECT t.AssessmentTypeID, t.AssessmentTypeName AS AssessmentType FROM tblAssessmentType t WHERE t.Deleted = 0 ORDER BY t.AssessmentTypeName;
 END//
 -- Starting a check: the user's checks of the same check, not completed, whose header answers are those entered
 -- (TEMP_ResponseHeader), newest first; the screen offers to carry on with the first.
@@ -154,12 +154,6 @@ END//
 CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetValidateAttachment(AssessmentTypeID INT)
 BEGIN
   SELECT 0 FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
-END//
-CREATE OR REPLACE PROCEDURE QRY_AssessmentFooter_List(AssessmentTypeID INT, AssessmentID INT)
-BEGIN
-  SELECT f.AssessmentFooterID, f.FooterText, f.DataTypeID, f.DataLookupID, f.CustomLookupID, CAST(NULL AS INT) AS Lookup_DataTypeID,
-         CASE WHEN f.DataTypeID IN (9, 10) THEN 1 ELSE 0 END AS IsCombo, f.ResponseRequired
-    FROM tblAssessmentFooter f WHERE f.AssessmentTypeID = AssessmentTypeID ORDER BY f.FooterOrder, f.AssessmentFooterID;
 END//
 CREATE OR REPLACE PROCEDURE SAVE_ResponseHeader(ResponseHeaderID INT, ResponseID INT, UserID INT, AssessmentHeaderID INT,
     Header_Boolean BOOLEAN, Header_Date DATETIME(3), Header_Numeric DECIMAL(18,4), Header_SourceID INT, Header_Text VARCHAR(500))
