@@ -10,13 +10,15 @@ Public Class clsUserAdmin
   End Enum
 
   ''' <summary>
-  ''' Permission types of the rows in the user's permission table (PermissionType).
+  ''' Permission types of the rows in the user's permission table (PermissionType). clsForms asks 0 for a toolbar
+  ''' button and 1 for a menu item, which HasPermission denies without a row; a screen's add, edit and delete rights
+  ''' (titled by MenuID, as for the menu item) lie apart from those.
   ''' </summary>
   Public Enum ePermissionType
     MENU_ACCESS = RentaRio.Lanvalor.QC.HelpersAndExtensions.Enumerators.UserPermissionType.MenuPermissions
-    MENU_ADD = 1
-    MENU_EDIT = 2
-    MENU_DELETE = 3
+    MENU_ADD = 11
+    MENU_EDIT = 12
+    MENU_DELETE = 13
     SYSTEM_OPTION_ACCESS = 4
   End Enum
 

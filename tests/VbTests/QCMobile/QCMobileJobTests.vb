@@ -40,6 +40,32 @@ Namespace QCMobile
         End Sub
 
         <Fact>
+        Public Sub SignedInAsTheInspector_OnlyTheChecksItIsGrantedAreEnabled()
+            QcSession.Dialogs.Answer(Function(d) False)
+            Dim enabled As Dictionary(Of String, Boolean) = Nothing
+            QcSession.Run(Sub()
+                              ' As frmLogin signs qcuser in (user level; rights to Checks and Intake Check only).
+                              SystemGlobals.myUser = New clsUser
+                              Assert.Equal(1, SystemGlobals.myUser.ValidateUser("qcuser", QcSession.AdminPassword))
+                              SystemGlobals.myUser.SignIn(Nothing, True)
+                              SystemGlobals.myUser.LoggedIn = True
+                              Dim f As New frmMain
+                              Try
+                                  f.Show()
+                                  enabled = MenuItems(DialogDriver.Ctl(Of ToolStrip)(f, "tsMain").Items).Where(Function(i) TypeOf i Is ToolStripDropDownItem).
+                                      GroupBy(Function(i) i.Text).ToDictionary(Function(g) g.Key, Function(g) g.First().Enabled)
+                              Finally
+                                  f.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.True(enabled("Checks"))
+            Assert.True(enabled("Intake Check"))
+            Assert.False(enabled("Batch Checks"))
+            Assert.False(enabled("Trace AWB Report"))
+        End Sub
+
+        <Fact>
         Public Sub TraceReport_AwbOfTheWeekListsItsSupplierAndPreviewsItsChecks()
             Dim preview As Form = Nothing
             Dim rows As DataTable = Nothing
