@@ -47,6 +47,9 @@ INSERT INTO tblHeaderLookup (HeaderLookupID, AssessmentTypeID, HeaderLookupName,
 
 INSERT INTO tblAssessment (AssessmentID, AssessmentTypeID, AssessmentName, StockCodeID) VALUES
   (1, 1, 'Avocado arrival check', 1);
+-- The check's footer (gridFooter, under the comments): the trailer's temperature, its seals, the driver's name.
+INSERT INTO tblAssessmentFooter (AssessmentFooterID, AssessmentTypeID, FooterText, DataTypeID, FooterOrder) VALUES
+  (1, 1, 'Trailer temperature (C)', 8, 1), (2, 1, 'Trailer seals intact', 2, 2), (3, 1, 'Driver name', 1, 3);
 
 -- One question of each data type: 1 short text, 2 yes/no, 3 date, 4 date and time, 5 time, 6 long text,
 -- 7 whole number, 8 decimal (firmness, with samples read by the FTA tester), 9 system lookup, 10 custom lookup.
@@ -89,3 +92,5 @@ INSERT INTO tblResponseHeader (ResponseID, AssessmentHeaderID, Response, SourceI
   (1001, 1, 'Flamingo Farms Kenya', 2), (1001, 2, 'AVO-HASS-22', 1), (1001, 3, '176-12345675', NULL), (1001, 4, '240', NULL);
 INSERT INTO tblResponseQuestion (ResponseID, AssessmentQuestionID, Response, Score, QAFlagID) VALUES
   (1001, 7, '21', 10, 1), (1001, 8, '6.4', 10, 1);
+INSERT INTO tblResponseFooter (ResponseID, AssessmentFooterID, Response, SourceID, Footer_Boolean, Footer_Date, Footer_Numeric) VALUES
+  (1001, 1, NULL, NULL, NULL, NULL, 4.5), (1001, 2, NULL, NULL, 1, NULL, NULL), (1001, 3, 'J. Mwangi', NULL, NULL, NULL, NULL);

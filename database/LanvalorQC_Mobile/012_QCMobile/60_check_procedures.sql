@@ -155,12 +155,6 @@ CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetValidateAttachment(AssessmentT
 BEGIN
   SELECT 0 FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
 END//
-CREATE OR REPLACE PROCEDURE QRY_AssessmentFooter_List(AssessmentTypeID INT, AssessmentID INT)
-BEGIN
-  SELECT f.AssessmentFooterID, f.FooterText, f.DataTypeID, f.DataLookupID, f.CustomLookupID, CAST(NULL AS INT) AS Lookup_DataTypeID,
-         CASE WHEN f.DataTypeID IN (9, 10) THEN 1 ELSE 0 END AS IsCombo, f.ResponseRequired
-    FROM tblAssessmentFooter f WHERE f.AssessmentTypeID = AssessmentTypeID ORDER BY f.FooterOrder, f.AssessmentFooterID;
-END//
 CREATE OR REPLACE PROCEDURE SAVE_ResponseHeader(ResponseHeaderID INT, ResponseID INT, UserID INT, AssessmentHeaderID INT,
     Header_Boolean BOOLEAN, Header_Date DATETIME(3), Header_Numeric DECIMAL(18,4), Header_SourceID INT, Header_Text VARCHAR(500))
 BEGIN

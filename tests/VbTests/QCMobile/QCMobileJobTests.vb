@@ -66,6 +66,32 @@ Namespace QCMobile
         End Sub
 
         <Fact>
+        Public Sub QCOverrides_TheChosenCheckShowsItsFooterAnswers()
+            QcSession.Dialogs.Answer(Function(d) False)
+            Dim footer As List(Of String) = Nothing, sealsList As Boolean
+            QcSession.Run(Sub()
+                              Dim f As New frmResponseAction
+                              Try
+                                  f.Show()
+                                  DialogDriver.Ctl(Of UltraComboEditor)(f, "cboAssessmentType").Value = 1
+                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridResponses")
+                                  Dim row = grid.Rows.Cast(Of UltraGridRow).First(Function(r) CInt(r.Cells("ResponseID").Value) = 1001)
+                                  grid.ActiveRow = row
+                                  row.Selected = True
+                                  Dim rows = DialogDriver.Ctl(Of UltraGrid)(f, "gridFooter").Rows.Cast(Of UltraGridRow).ToList()
+                                  footer = rows.Select(Function(r) r.Cells("FooterText").Text & "=" & r.Cells("Response").Value.ToString).ToList()
+                                  ' The yes/no row gets its Yes/No list once the footer's columns are laid out.
+                                  sealsList = rows(1).Cells("Response").ValueList IsNot Nothing
+                              Finally
+                                  f.Close()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal({"Trailer temperature (C)=4.5", "Trailer seals intact=1", "Driver name=J. Mwangi"}, footer.Select(Function(t) t.Replace("4.5000", "4.5")).ToArray())
+            Assert.True(sealsList)
+        End Sub
+
+        <Fact>
         Public Sub TraceReport_AwbOfTheWeekListsItsSupplierAndPreviewsItsChecks()
             Dim preview As Form = Nothing
             Dim rows As DataTable = Nothing
