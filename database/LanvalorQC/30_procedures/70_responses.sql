@@ -130,7 +130,7 @@ END//
 CREATE OR REPLACE PROCEDURE QRY_ResponseQuestion_PreviousList(AssessmentTypeID INT, DateFrom DATETIME(3), DateTo DATETIME(3), UserID INT)
 BEGIN
   SELECT r.ResponseID, r.EndDate, u.FullName AS `User`, a.AssessmentName, q.QuestionText AS Question,
-         COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), IF(rq.Response_Boolean, 'Yes', 'No')) AS Response,
+         COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), CASE rq.Response_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) AS Response,
          rq.QuestionComment AS Comments, rq.QAFlagID AS Question_QAFlagID, qf.QAFlag AS Question_QAFlag,
          r.Actual_QAFlagID, af.QAFlag AS Overall_QAFlag
     FROM tblResponse r JOIN tblResponseQuestion rq ON rq.ResponseID = r.ResponseID

@@ -34,7 +34,7 @@ BEGIN
    ORDER BY ah.HeaderOrder, h.AssessmentHeaderID;
   -- Its answers flagged amber (2) or red (3).
   SELECT q.QuestionText AS Question,
-         COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), IF(rq.Response_Boolean, 'Yes', 'No')) AS Response_Text,
+         COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), CASE rq.Response_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) AS Response_Text,
          rq.QAFlagID, rq.QuestionComment AS QuestionComments
     FROM tblResponseQuestion rq JOIN tblAssessmentQuestion q ON q.AssessmentQuestionID = rq.AssessmentQuestionID
    WHERE rq.ResponseID = ResponseID AND rq.QAFlagID IN (2, 3)

@@ -28,7 +28,7 @@ END//
 CREATE OR REPLACE PROCEDURE RPT_Response_ResponseQuestion(UserID INT, ShowCA BOOLEAN, ShowGuidance BOOLEAN)
 BEGIN
   SELECT rq.ResponseID, q.QuestionText,
-         COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), IF(rq.Response_Boolean, 'Yes', 'No')) AS ResponseText,
+         COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), CASE rq.Response_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) AS ResponseText,
          rq.QAFlagID, f.QAFlag, rq.Score, rq.QuestionComment AS Comments, IF(ShowGuidance, q.ShortGuidance, NULL) AS Guidance
     FROM TEMP_Selected ts JOIN tblResponseQuestion rq ON rq.ResponseID = ts.SelectedID
     JOIN tblAssessmentQuestion q ON q.AssessmentQuestionID = rq.AssessmentQuestionID LEFT JOIN tblQAFlag f ON f.QAFlagID = rq.QAFlagID
@@ -38,7 +38,7 @@ END//
 CREATE OR REPLACE PROCEDURE RPT_Response_ResponseQuestion_ShelfLife(UserID INT, ShowCA BOOLEAN)
 BEGIN
   SELECT s.ResponseID, s.SampleNo, q.QuestionOrder AS QuestionNo, q.QuestionText AS Question,
-         COALESCE(CAST(s.Sample_Numeric AS CHAR), IF(s.Sample_Boolean, 'Yes', 'No')) AS Response_Text, s.Recommended_QAFlagID,
+         COALESCE(CAST(s.Sample_Numeric AS CHAR), CASE s.Sample_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) AS Response_Text, s.Recommended_QAFlagID,
          CAST(NULL AS CHAR(500)) AS QuestionComments, (q.Sample_DataTypeID IN (7, 8) OR q.DataTypeID IN (7, 8)) AS ChartQuestion,
          s.Sample_Numeric AS Response_Numeric
     FROM TEMP_Selected ts JOIN tblResponseQuestionSample s ON s.ResponseID = ts.SelectedID

@@ -31,7 +31,7 @@ END//
 CREATE OR REPLACE PROCEDURE RPT_SampleReport(DateFrom DATETIME(3), DateTo DATETIME(3), UserID INT, AssessmentTypeID INT)
 BEGIN
   SELECT q.QuestionText AS Question, r.ResponseID, r.EndDate, a.AssessmentName, s.SampleNo,
-         COALESCE(CAST(s.Sample_Numeric AS CHAR), IF(s.Sample_Boolean, 'Yes', 'No')) AS SampleValue, f.QAFlag
+         COALESCE(CAST(s.Sample_Numeric AS CHAR), CASE s.Sample_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) AS SampleValue, f.QAFlag
     FROM TEMP_SelectedItem ti JOIN tblResponse r ON r.ResponseID = ti.SelectedID
     JOIN tblResponseQuestionSample s ON s.ResponseID = r.ResponseID
     JOIN TEMP_Selected ts ON ts.UserID = UserID AND ts.SelectedID = s.AssessmentQuestionID

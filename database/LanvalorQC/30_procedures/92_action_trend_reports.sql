@@ -226,9 +226,9 @@ END//
 CREATE OR REPLACE PROCEDURE RPT_Comparison_ResponseQuestion(UserID INT)
 BEGIN
   SELECT q.QuestionText,
-         MAX(IF(t.SelectedText = '1', CONVERT(COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), IF(rq.Response_Boolean, 'Yes', 'No')) USING utf8mb4), NULL)) AS Check1,
-         MAX(IF(t.SelectedText = '2', CONVERT(COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), IF(rq.Response_Boolean, 'Yes', 'No')) USING utf8mb4), NULL)) AS Check2,
-         MAX(IF(t.SelectedText = '3', CONVERT(COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), IF(rq.Response_Boolean, 'Yes', 'No')) USING utf8mb4), NULL)) AS Check3,
+         MAX(IF(t.SelectedText = '1', CONVERT(COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), CASE rq.Response_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) USING utf8mb4), NULL)) AS Check1,
+         MAX(IF(t.SelectedText = '2', CONVERT(COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), CASE rq.Response_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) USING utf8mb4), NULL)) AS Check2,
+         MAX(IF(t.SelectedText = '3', CONVERT(COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), CASE rq.Response_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) USING utf8mb4), NULL)) AS Check3,
          MAX(IF(t.SelectedText = '1', f.QAFlag, NULL)) AS Flag1, MAX(IF(t.SelectedText = '2', f.QAFlag, NULL)) AS Flag2,
          MAX(IF(t.SelectedText = '3', f.QAFlag, NULL)) AS Flag3
     FROM TEMP_Selected t JOIN tblResponseQuestion rq ON rq.ResponseID = t.SelectedID

@@ -44,7 +44,7 @@ BEGIN
   SELECT x.ResponseID, x.SelectedValue, q.AssessmentQuestionID, CAST(q.QuestionOrder AS CHAR) AS QuestionNumber, q.QuestionText AS Question,
          LPAD(q.QuestionOrder, 6, '0') AS QuestionLevelSort,
          EXISTS (SELECT 1 FROM tblAssessmentQuestion s WHERE s.ParentQuestionID = q.AssessmentQuestionID) AS IsSectionHeaderRow,
-         COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), IF(rq.Response_Boolean, 'Yes', 'No')) AS Response_Text,
+         COALESCE(rq.Response, CAST(CAST(rq.Response_Numeric AS DOUBLE) AS CHAR), CASE rq.Response_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END) AS Response_Text,
          rq.QAFlagID AS Recommended_QAFlagID, CAST(ROUND(r.Actual_Score) AS INT) AS Actual_Score, ovf.QAFlag AS OverallFlag,
          qf.Colour AS QAFlagBackColour, ovf.Colour AS OverallBackColour, 2 AS RecordStatus
     FROM (SELECT ts.TempSelectedID, p.ResponseID, CAST(NULL AS INT) AS SelectedValue, 0 AS IsChild

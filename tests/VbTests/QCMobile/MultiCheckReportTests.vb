@@ -100,6 +100,21 @@ Namespace QCMobile
             Assert.Equal({"Firm|Soft"}, shown.Subs("MultiCheck_ResponseReport_SubQuestions").AsEnumerable().Select(Function(q) q("ResponseCheck1") & "|" & q("ResponseCheck2")).ToArray())
         End Sub
 
+        ''' <summary>A yes/no question answered Yes on one child check and left unanswered on the other: the report shows
+        ''' Yes and nothing, not No.</summary>
+        <Fact>
+        Public Sub MultiCheckReport_AnUnansweredYesNoQuestionShowsNoAnswer()
+            Dim m = NewMultiCheck()
+            Query("INSERT IGNORE INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionText, DataTypeID, QuestionOrder) VALUES (9602, 9601, 'Trays labelled', 2, 2)")
+            Query("INSERT INTO tblResponseQuestion (ResponseID, AssessmentQuestionID, Response, Response_Boolean) VALUES (@p0, 9602, NULL, 1), (@p1, 9602, NULL, NULL)", m.Child1, m.Child2)
+            QcSession.Dialogs.Answer(Nothing)
+            Dim shown = ViewReport(m.Parent)
+
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Dim labelled = shown.Subs("MultiCheck_ResponseReport_SubQuestions").AsEnumerable().Single(Function(q) q("Question").ToString = "Trays labelled")
+            Assert.Equal("Yes|", labelled("ResponseCheck1").ToString & "|" & labelled("ResponseCheck2").ToString)
+        End Sub
+
     End Class
 
 End Namespace
