@@ -29,9 +29,11 @@ INSERT INTO tblSampleSummary (SampleSummaryID, SampleSummaryName) VALUES
   (1, 'Count'), (2, 'Minimum'), (3, 'Maximum'), (4, 'Average'), (5, 'Total'), (6, 'Count of red'), (7, 'Percent red'),
   (8, 'Average ignoring min and max'), (9, 'Percent amber'), (10, 'Count of amber'), (11, 'Average score');
 
--- InstrumentID 2 is the FTA firmness tester (025 InstrumentHandlerResolver), giving decimal readings.
+-- InstrumentID 2 is the FTA firmness tester (025 InstrumentHandlerResolver), giving decimal readings. Its reading
+-- button (clsInstrument: "assembly;type;shared function" run by RunModuleCode) reads the tester's last maximum firmness
+-- through the driver call of 002's FtaOperations.
 INSERT INTO tblInstrument (InstrumentID, InstrumentName, DataTypeID, ReturnType, CommandText) VALUES
-  (2, 'QUARIBEX FTA firmness tester', 8, 1, NULL);
+  (2, 'QUARIBEX FTA firmness tester', 8, 1, 'FtaWcf.Server.exe;FtaOperations;FTAReadMaxFirmness');
 
 INSERT INTO tblQuantityStandard (QuantityFrom, QuantityTo, MinQtyChecked, MinQtyChecked_Reject) VALUES
   (1, 100, 5, 10), (101, 1000, 10, 20), (1001, 1000000, 20, 40);

@@ -106,6 +106,34 @@ Namespace QCMobile
         End Sub
 
         <Fact>
+        Public Sub ReadingButton_ClickedWhileTheAnswerIsEdited_AsksTheTestersDriverForTheReading()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim lastError = CInt(Query("SELECT COALESCE(MAX(ErrorLogID), 0) FROM tblErrorLog").Rows(0)(0))
+            QcSession.Dialogs.Answer(Function(d) False)
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
+                                  ' The firmness answer clicked into (edit mode, nothing typed), then its reading button (R).
+                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
+                                  grid.ActiveCell = grid.Rows.Cast(Of UltraGridRow).Single(Function(r) CInt(r.Cells("AssessmentQuestionID").Value) = 8).Cells("Response")
+                                  grid.PerformAction(UltraGridAction.EnterEditMode)
+                                  ClickCellButton(f, "R")
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            ' The instrument's reading runs the FTA driver's call (002 FtaOperations.FTAReadMaxFirmness, beside the program:
+            ' RunModuleCode looks for it by name), no "Invalid action".
+            Dim logged = Query("SELECT ErrorSource, ErrorDescription FROM tblErrorLog WHERE ErrorLogID > @p0", lastError).Rows.Cast(Of DataRow).Select(Function(r) r(0) & ": " & r(1)).ToList()
+            Assert.DoesNotContain(logged, Function(e) e.StartsWith("clsInstrument") OrElse e.StartsWith("frmAssessment"))
+            Assert.Contains(logged, Function(e) e.StartsWith("SystemGlobals RunModuleCode") AndAlso e.Contains("FtaWcf.Server.exe"))
+        End Sub
+
+        <Fact>
         Public Sub MandatoryAnswerLeftEmpty_CompleteIsRefused_TheCheckIsNotSaved()
             ' Packaging intact made mandatory for this test.
             Query("UPDATE tblAssessmentQuestion SET ResponseRequired = 1 WHERE AssessmentQuestionID = 2")
