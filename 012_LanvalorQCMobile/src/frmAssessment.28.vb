@@ -289,7 +289,11 @@ Partial Public Class frmAssessment
                 ' type. From the previous tab, it is the selected row.
                 _response.ResponseID = _response.GetLastResponseID(_response.AssessmentTypeID)
             Else
-                _response.ResponseID = CInt(gridPrevious.ActiveRow.GetCellValue("ResponseID")) ' if you want to copy from a previous response selected in the previous responses grid
+                Dim sourceId As Integer = CInt(gridPrevious.ActiveRow.GetCellValue("ResponseID"))
+                ' A check viewed from this tab is put aside first, so the copy is a new check (not the viewed one's
+                ' status, start time and answers under a new ID).
+                If _response.ResponseID > 0 Then NewAssessment()
+                _response.ResponseID = sourceId ' if you want to copy from a previous response selected in the previous responses grid
             End If
 
             _isBinding = True

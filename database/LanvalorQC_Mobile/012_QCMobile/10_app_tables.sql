@@ -132,6 +132,9 @@ ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS CompleteActionType INT NO
 ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS CompleteAction VARCHAR(500) NULL;
 ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS QCActionActionType INT NOT NULL DEFAULT 0;
 ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS QCActionAction VARCHAR(500) NULL;
+-- A check type whose checks may take the result of an AQC check (type 16) of the same supplier and stock code
+-- (clsAssessmentType.CanLinkAQC).
+ALTER TABLE tblAssessmentType ADD COLUMN IF NOT EXISTS CanLinkAQC BOOLEAN NOT NULL DEFAULT 0;
 -- The corrective action a check type raises by default when an answer takes a QA flag (frmAssessment
 -- DoesAssessmentTypeHaveDefaultCorrectiveAction, through 011 clsCorrectiveActionAdmin.GetAssessmentTypeCATypes).
 CREATE TABLE IF NOT EXISTS tblAssessmentTypeCAType (

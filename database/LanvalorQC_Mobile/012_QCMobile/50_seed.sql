@@ -19,6 +19,8 @@ INSERT INTO tblStockCode (StockCodeID, StockCode, StockCodeDescription) VALUES
 -- No customer-specific procedures for the previous checks (option 4 PreviousAssessmentCommand) and the list of checks
 -- (option 31 MobileAssessmentCommand): "0".
 UPDATE tblConfig SET OptionValue = '0' WHERE OptionID IN (4, 31) AND OptionValue IS NULL;
+-- Decimal answers are kept to 2 places (option 198 ufsParamRoundQuestionResponse; unset it reads 0: whole numbers).
+UPDATE tblConfig SET OptionValue = '2' WHERE OptionID = 198 AND OptionValue IS NULL;
 
 INSERT INTO tblDataLookup (DataLookupID, DataLookupName, SourceCommand) VALUES
   (1, 'Supplier', 'QRY_DataLookup_Supplier'), (2, 'Stock code', 'QRY_DataLookup_StockCode');
@@ -96,3 +98,19 @@ INSERT INTO tblResponseQuestion (ResponseID, AssessmentQuestionID, Response, Sco
   (1001, 7, '21', 10, 1), (1001, 8, '6.4', 10, 1);
 INSERT INTO tblResponseFooter (ResponseID, AssessmentFooterID, Response, SourceID, Footer_Boolean, Footer_Date, Footer_Numeric) VALUES
   (1001, 1, NULL, NULL, NULL, NULL, 4.5), (1001, 2, NULL, NULL, 1, NULL, NULL), (1001, 3, 'J. Mwangi', NULL, NULL, NULL, NULL);
+
+-- An AQC check (type 16, which the AQC summary comparison reports on) of the avocados at origin, with its supplier and
+-- stock code header, and one green AQC check from Greenfield Growers. The intake check type links to AQC checks: an
+-- intake check of Greenfield Growers' avocados offers that AQC check's result (frmPreviousChecks).
+INSERT INTO tblAssessmentHeader (AssessmentHeaderID, AssessmentTypeID, HeaderText, DataTypeID, DataLookupID, HeaderOrder, SourceObjectColumn) VALUES
+  (1601, 16, 'Supplier', 9, 1, 1, 'SupplierID'), (1602, 16, 'Stock code', 9, 2, 2, 'StockCodeID');
+INSERT INTO tblAssessment (AssessmentID, AssessmentTypeID, AssessmentName, StockCodeID) VALUES (1601, 16, 'Avocado AQC at origin', 1);
+INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionText, DataTypeID, QuestionOrder) VALUES
+  (1601, 1601, 'Fruit firmness at packing (kgf)', 8, 1);
+INSERT INTO tblResponse (ResponseID, ResponseGUID, AssessmentID, AssessmentTypeID, UserID, StartDate, EndDate, ResponseStatus,
+    QuantityReceived, QuantityChecked, Actual_Score, Actual_QAFlagID) VALUES
+  (1601, UUID(), 1601, 16, 2, NOW(3) - INTERVAL 2 DAY, NOW(3) - INTERVAL 2 DAY + INTERVAL 15 MINUTE, 1, 480, 20, 100, 1);
+INSERT INTO tblResponseHeader (ResponseID, AssessmentHeaderID, Response, SourceID) VALUES
+  (1601, 1601, 'Greenfield Growers', 1), (1601, 1602, 'AVO-HASS-22 Avocado Hass size 22', 1);
+INSERT INTO tblResponseQuestion (ResponseID, AssessmentQuestionID, Response, Response_Numeric, Score, QAFlagID) VALUES (1601, 1601, '6.8', 6.8, 0, 1);
+UPDATE tblAssessmentType SET CanLinkAQC = 1 WHERE AssessmentTypeID = 1;

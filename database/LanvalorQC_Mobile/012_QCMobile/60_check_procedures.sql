@@ -74,8 +74,28 @@ END//
 -- clsAssessmentType (its settings row, one column per setting).
 CREATE OR REPLACE PROCEDURE QRY_AssessmentType_GetDetail(UserID INT, AssessmentTypeID INT)
 BEGIN
-  SELECT t.AssessmentTypeID, t.AssessmentTypeName, t.AssessmentFormatID AS AssessmentFormat, CAST(0 AS INT) AS CanLinkAQC
+  SELECT t.AssessmentTypeID, t.AssessmentTypeName, t.AssessmentFormatID AS AssessmentFormat, CAST(t.CanLinkAQC AS INT) AS CanLinkAQC
     FROM tblAssessmentType t WHERE t.AssessmentTypeID = AssessmentTypeID;
+END//
+-- The completed AQC checks (type 16) of the supplier and stock code in the user's header (TEMP_ResponseHeader, header
+-- lookups 1 and 2), newest first, offered when a check of a type that links to them starts (frmPreviousChecks: the
+-- first row's GUID and flag are taken; Lookup_ columns are hidden).
+CREATE OR REPLACE PROCEDURE QRY_TEMP_ResponseHeader_PreviousAQCResponse(UserID INT, AssessmentID INT)
+BEGIN
+  SELECT r.EndDate AS CheckDate, a.AssessmentName AS `Check`, sup.Response AS Supplier, stk.Response AS StockCode,
+         u.FullName AS CheckedBy, f.QAFlag AS Result, r.ResponseGUID AS GUID, r.Actual_QAFlagID AS Lookup_QAFlagID
+    FROM tblResponse r JOIN tblAssessment a ON a.AssessmentID = r.AssessmentID
+    JOIN (SELECT h.ResponseID, h.SourceID, h.Response FROM tblResponseHeader h JOIN tblAssessmentHeader ah ON ah.AssessmentHeaderID = h.AssessmentHeaderID
+           WHERE ah.DataLookupID = 1) sup ON sup.ResponseID = r.ResponseID
+    JOIN (SELECT h.ResponseID, h.SourceID, h.Response FROM tblResponseHeader h JOIN tblAssessmentHeader ah ON ah.AssessmentHeaderID = h.AssessmentHeaderID
+           WHERE ah.DataLookupID = 2) stk ON stk.ResponseID = r.ResponseID
+    LEFT JOIN tblUser u ON u.UserID = r.UserID LEFT JOIN tblQAFlag f ON f.QAFlagID = r.Actual_QAFlagID
+   WHERE r.AssessmentTypeID = 16 AND r.ResponseStatus = 1 AND r.Deleted = 0
+     AND sup.SourceID = (SELECT t.Header_SourceID FROM TEMP_ResponseHeader t JOIN tblAssessmentHeader h ON h.AssessmentHeaderID = t.AssessmentHeaderID
+                          WHERE t.UserID = UserID AND h.DataLookupID = 1 LIMIT 1)
+     AND stk.SourceID = (SELECT t.Header_SourceID FROM TEMP_ResponseHeader t JOIN tblAssessmentHeader h ON h.AssessmentHeaderID = t.AssessmentHeaderID
+                          WHERE t.UserID = UserID AND h.DataLookupID = 2 LIMIT 1)
+   ORDER BY r.EndDate DESC;
 END//
 -- The checks of the type carried out between the dates (previous checks tab), newest first; with ShowOutstanding only
 -- those not completed, with AssessmentID only that check.

@@ -265,6 +265,44 @@ Namespace QCMobile
         End Sub
 
         <Fact>
+        Public Sub CopyCheck_FromThePreviousTabAfterViewingACompletedCheck_IsANewCheck()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim saved As Integer
+            ' A new check saved before its check is chosen is refused (MSG_SelectComboItem).
+            QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso {"MSG_SaveComplete", "MSG_SelectComboItem"}.Any(Function(k) DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource(k)) AndAlso DialogDriver.Reply(d, DialogResult.OK))
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim f = SaveOutstandingCheck(host, awb, saved)
+                                  ' The check was completed three hours ago.
+                                  Query("UPDATE tblResponse SET ResponseStatus = 1, StartDate = NOW(3) - INTERVAL 3 HOUR, EndDate = NOW(3) - INTERVAL 2 HOUR WHERE ResponseID = @p0", saved)
+                                  DialogDriver.Ctl(Of CheckBox)(f, "chkShowOutstandingOnly").Checked = False
+                                  DialogDriver.Ctl(Of Button)(f, "btnFillPreviousGrid").PerformClick()
+                                  ' Viewed (a double-click on its row), then copied from the previous tab, and saved.
+                                  Dim previous = DialogDriver.Ctl(Of UltraGrid)(f, "gridPrevious")
+                                  Dim row = previous.Rows.Cast(Of UltraGridRow).Single(Function(r) CInt(r.Cells("ResponseID").Value) = saved)
+                                  Dim args = Activator.CreateInstance(GetType(DoubleClickRowEventArgs), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {row}, Nothing)
+                                  f.GetType.GetMethod("gridPrevious_DoubleClickRow", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(f, {previous, args})
+                                  Dim tabs = DialogDriver.Ctl(Of TabControl)(f, "tbcAssessment")
+                                  tabs.SelectedTab = tabs.TabPages("tabPrevious")
+                                  previous.ActiveRow = previous.Rows.Cast(Of UltraGridRow).Single(Function(r) CInt(r.Cells("ResponseID").Value) = saved)
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnCopy").PerformClick()
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+                                  For Each c In host.MdiChildren : c.Close() : Next
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            ' Whatever the copy saved on the AWB is a new check: not completed, not started when the viewed one was.
+            Dim copies = Query("SELECT r.ResponseStatus, r.StartDate > NOW(3) - INTERVAL 1 HOUR FROM tblResponse r JOIN tblResponseHeader h ON h.ResponseID = r.ResponseID " &
+                               "WHERE h.Response = @p0 AND r.ResponseID <> @p1", awb, saved)
+            Assert.All(copies.Rows.Cast(Of DataRow), Sub(r) Assert.Equal("0|1", CInt(r(0)) & "|" & CInt(r(1))))
+        End Sub
+
+        <Fact>
         Public Sub CorrectiveAction_AFailedAnswerRaisesOne_SavedWithTheCheck()
             Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
             Dim raised As Boolean
@@ -336,6 +374,120 @@ Namespace QCMobile
             Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
             Assert.Contains("Greenfield Growers/BEAN-FINE-250", choices)
             Assert.Equal({"2", "1"}, {header(1), header(2)})
+        End Sub
+
+        <Fact>
+        Public Sub FindHeader_TheChosenSupplierAndStockCodeAreSavedWithTheirText()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim shown As Dictionary(Of Integer, String) = Nothing
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d Is frmHeaderLookup Then
+                                             ' A double-click on Flamingo Farms Kenya's avocados (the grid's DoubleClickRow).
+                                             Dim grid = DialogDriver.Ctl(Of UltraGrid)(d, "gridLookup")
+                                             Dim row = grid.Rows.Cast(Of UltraGridRow).Single(Function(r) r.Cells("Supplier").Text = "Flamingo Farms Kenya" AndAlso r.Cells("StockCode").Text = "AVO-HASS-22")
+                                             Dim args = Activator.CreateInstance(GetType(DoubleClickRowEventArgs), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {row}, Nothing)
+                                             d.GetType.GetMethod("gridLookup_DoubleClickRow", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d, {grid, args})
+                                             Return True
+                                         End If
+                                         Return TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK)
+                                     End Function)
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  SystemGlobals.myForms.CustomAction = "AssessmentTypeID=1"
+                                  SystemGlobals.myForms.Show("Lanvalor.QC.Mobile.exe", "frmAssessment", True)
+                                  Dim f = host.MdiChildren.Single()
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnFind").PerformClick()
+                                  Dim header = DialogDriver.Ctl(Of UltraGrid)(f, "gridHeader")
+                                  shown = header.Rows.Cast(Of UltraGridRow).ToDictionary(Function(r) CInt(r.Cells("AssessmentHeaderID").Value), Function(r) r.Cells("Response").Text)
+                                  For Each r As UltraGridRow In header.Rows
+                                      If CInt(r.Cells("AssessmentHeaderID").Value) = 3 Then r.Cells("Response").Value = awb
+                                      If CInt(r.Cells("AssessmentHeaderID").Value) = 4 Then r.Cells("Response").Value = "300"
+                                  Next
+                                  DialogDriver.Ctl(Of Button)(f, "btnGetAssessments").PerformClick()
+                                  DialogDriver.Ctl(Of UltraComboEditor)(f, "cboAssessment").SelectedIndex = 0
+                                  DialogDriver.Ctl(Of Button)(f, "btnStartAssessment").PerformClick()
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+                                  For Each c In host.MdiChildren : c.Close() : Next
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Dim saved = Query("SELECT h.AssessmentHeaderID, h.SourceID, h.Response FROM tblResponseHeader h JOIN tblResponseHeader a ON a.ResponseID = h.ResponseID AND a.Response = @p0 " &
+                              "WHERE h.AssessmentHeaderID IN (1, 2) ORDER BY h.AssessmentHeaderID", awb)
+            ' What the header showed for the chosen supplier and stock code is what the check keeps with their IDs.
+            Assert.Equal({"1:2:" & shown(1), "2:1:" & shown(2)}, saved.Rows.Cast(Of DataRow).Select(Function(r) r(0) & ":" & r(1) & ":" & r(2).ToString).ToArray())
+            Assert.Equal("Flamingo Farms Kenya", shown(1))
+        End Sub
+
+        <Fact>
+        Public Sub AQCSummaryComparison_OpensOnTheAQCCheckAndListsItsSupplierAndSite()
+            Dim checks As List(Of String) = Nothing, listed As String = Nothing
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmPrintAQCSummaryComparison Then Return False
+                                         checks = DialogDriver.Ctl(Of UltraComboEditor)(d, "cboProduct").Items.Cast(Of Infragistics.Win.ValueListItem).Select(Function(i) i.DisplayText).ToList()
+                                         Dim table = DirectCast(DialogDriver.Ctl(Of UltraGrid)(d, "gridSupplierLocations").DataSource, DataTable)
+                                         listed = String.Join(",", table.AsEnumerable().Select(Function(r) r("SupplierName") & "=" & r("NumChecks")))
+                                         d.Close()
+                                         Return True
+                                     End Function)
+            ' The report's menu row: "Lanvalor.QC.Common.dll;frmPrintAQCSummaryComparison;False".
+            QcSession.Run(Sub() SystemGlobals.myForms.Show("Lanvalor.QC.Common.dll", "frmPrintAQCSummaryComparison", False))
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal({"Avocado AQC at origin"}, checks)
+            Assert.Equal("Greenfield Growers=1", listed)
+        End Sub
+
+        <Fact>
+        Public Sub IntakeCheck_AnAQCCheckOfTheSupplierAndStockIsOffered_DeclinedTheCheckStarts()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim offered As String = Nothing, questions As Integer
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d Is frmHeaderLookup Then
+                                             Dim grid = DialogDriver.Ctl(Of UltraGrid)(d, "gridLookup")
+                                             Dim row = grid.Rows.Cast(Of UltraGridRow).Single(Function(r) r.Cells("Supplier").Text = "Greenfield Growers" AndAlso r.Cells("StockCode").Text = "AVO-HASS-22")
+                                             Dim args = Activator.CreateInstance(GetType(DoubleClickRowEventArgs), Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic, Nothing, {row}, Nothing)
+                                             d.GetType.GetMethod("gridLookup_DoubleClickRow", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(d, {grid, args})
+                                             Return True
+                                         End If
+                                         If TypeOf d Is frmPreviousChecks Then
+                                             Dim row = DialogDriver.Ctl(Of UltraGrid)(d, "gridPrevious").Rows.Cast(Of UltraGridRow).First()
+                                             offered = row.Cells("Check").Text & "|" & row.Cells("Supplier").Text & "|" & row.Cells("Result").Text
+                                             DialogDriver.Ctl(Of Button)(d, "btnCancel").PerformClick()
+                                             Return True
+                                         End If
+                                         Return False
+                                     End Function)
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  SystemGlobals.myForms.CustomAction = "AssessmentTypeID=1"
+                                  SystemGlobals.myForms.Show("Lanvalor.QC.Mobile.exe", "frmAssessment", True)
+                                  Dim f = host.MdiChildren.Single()
+                                  ' Greenfield Growers' avocados (found: tbtnFind), whose AQC check at origin was green.
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnFind").PerformClick()
+                                  For Each r As UltraGridRow In DialogDriver.Ctl(Of UltraGrid)(f, "gridHeader").Rows
+                                      If CInt(r.Cells("AssessmentHeaderID").Value) = 3 Then r.Cells("Response").Value = awb
+                                      If CInt(r.Cells("AssessmentHeaderID").Value) = 4 Then r.Cells("Response").Value = "300"
+                                  Next
+                                  DialogDriver.Ctl(Of Button)(f, "btnGetAssessments").PerformClick()
+                                  DialogDriver.Ctl(Of UltraComboEditor)(f, "cboAssessment").SelectedIndex = 0
+                                  DialogDriver.Ctl(Of Button)(f, "btnStartAssessment").PerformClick()
+                                  questions = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment").Rows.Count
+                                  For Each c In host.MdiChildren : c.Close() : Next
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal("Avocado AQC at origin|Greenfield Growers|Green", offered)
+            ' Declined: the check's questions are laid out as for any check.
+            Assert.Equal(10, questions)
         End Sub
 
         <Fact>
