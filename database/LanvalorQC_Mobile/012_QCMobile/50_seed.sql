@@ -104,7 +104,7 @@ INSERT INTO tblResponseFooter (ResponseID, AssessmentFooterID, Response, SourceI
 -- intake check of Greenfield Growers' avocados offers that AQC check's result (frmPreviousChecks).
 INSERT INTO tblAssessmentHeader (AssessmentHeaderID, AssessmentTypeID, HeaderText, DataTypeID, DataLookupID, HeaderOrder, SourceObjectColumn) VALUES
   (1601, 16, 'Supplier', 9, 1, 1, 'SupplierID'), (1602, 16, 'Stock code', 9, 2, 2, 'StockCodeID');
-INSERT INTO tblAssessment (AssessmentID, AssessmentTypeID, AssessmentName, StockCodeID) VALUES (1601, 16, 'Avocado AQC at origin', 1);
+INSERT INTO tblAssessment (AssessmentID, AssessmentTypeID, AssessmentName) VALUES (1601, 16, 'Avocado AQC at origin');
 INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionText, DataTypeID, QuestionOrder) VALUES
   (1601, 1601, 'Fruit firmness at packing (kgf)', 8, 1);
 INSERT INTO tblResponse (ResponseID, ResponseGUID, AssessmentID, AssessmentTypeID, UserID, StartDate, EndDate, ResponseStatus,
