@@ -19,6 +19,8 @@ INSERT INTO tblStockCode (StockCodeID, StockCode, StockCodeDescription) VALUES
 -- No customer-specific procedures for the previous checks (option 4 PreviousAssessmentCommand) and the list of checks
 -- (option 31 MobileAssessmentCommand): "0".
 UPDATE tblConfig SET OptionValue = '0' WHERE OptionID IN (4, 31) AND OptionValue IS NULL;
+-- Decimal answers are kept to 2 places (option 198 ufsParamRoundQuestionResponse; unset it reads 0: whole numbers).
+UPDATE tblConfig SET OptionValue = '2' WHERE OptionID = 198 AND OptionValue IS NULL;
 
 INSERT INTO tblDataLookup (DataLookupID, DataLookupName, SourceCommand) VALUES
   (1, 'Supplier', 'QRY_DataLookup_Supplier'), (2, 'Stock code', 'QRY_DataLookup_StockCode');
@@ -29,9 +31,11 @@ INSERT INTO tblSampleSummary (SampleSummaryID, SampleSummaryName) VALUES
   (1, 'Count'), (2, 'Minimum'), (3, 'Maximum'), (4, 'Average'), (5, 'Total'), (6, 'Count of red'), (7, 'Percent red'),
   (8, 'Average ignoring min and max'), (9, 'Percent amber'), (10, 'Count of amber'), (11, 'Average score');
 
--- InstrumentID 2 is the FTA firmness tester (025 InstrumentHandlerResolver), giving decimal readings.
+-- InstrumentID 2 is the FTA firmness tester (025 InstrumentHandlerResolver), giving decimal readings. Its reading
+-- button (clsInstrument: "assembly;type;shared function" run by RunModuleCode) reads the tester's last maximum firmness
+-- through the driver call of 002's FtaOperations.
 INSERT INTO tblInstrument (InstrumentID, InstrumentName, DataTypeID, ReturnType, CommandText) VALUES
-  (2, 'QUARIBEX FTA firmness tester', 8, 1, NULL);
+  (2, 'QUARIBEX FTA firmness tester', 8, 1, 'FtaWcf.Server.exe;FtaOperations;FTAReadMaxFirmness');
 
 INSERT INTO tblQuantityStandard (QuantityFrom, QuantityTo, MinQtyChecked, MinQtyChecked_Reject) VALUES
   (1, 100, 5, 10), (101, 1000, 10, 20), (1001, 1000000, 20, 40);
@@ -47,6 +51,9 @@ INSERT INTO tblHeaderLookup (HeaderLookupID, AssessmentTypeID, HeaderLookupName,
 
 INSERT INTO tblAssessment (AssessmentID, AssessmentTypeID, AssessmentName, StockCodeID) VALUES
   (1, 1, 'Avocado arrival check', 1);
+-- The check's footer (gridFooter, under the comments): the trailer's temperature, its seals, the driver's name.
+INSERT INTO tblAssessmentFooter (AssessmentFooterID, AssessmentTypeID, FooterText, DataTypeID, FooterOrder) VALUES
+  (1, 1, 'Trailer temperature (C)', 8, 1), (2, 1, 'Trailer seals intact', 2, 2), (3, 1, 'Driver name', 1, 3);
 
 -- One question of each data type: 1 short text, 2 yes/no, 3 date, 4 date and time, 5 time, 6 long text,
 -- 7 whole number, 8 decimal (firmness, with samples read by the FTA tester), 9 system lookup, 10 custom lookup.
@@ -89,3 +96,21 @@ INSERT INTO tblResponseHeader (ResponseID, AssessmentHeaderID, Response, SourceI
   (1001, 1, 'Flamingo Farms Kenya', 2), (1001, 2, 'AVO-HASS-22', 1), (1001, 3, '176-12345675', NULL), (1001, 4, '240', NULL);
 INSERT INTO tblResponseQuestion (ResponseID, AssessmentQuestionID, Response, Score, QAFlagID) VALUES
   (1001, 7, '21', 10, 1), (1001, 8, '6.4', 10, 1);
+INSERT INTO tblResponseFooter (ResponseID, AssessmentFooterID, Response, SourceID, Footer_Boolean, Footer_Date, Footer_Numeric) VALUES
+  (1001, 1, NULL, NULL, NULL, NULL, 4.5), (1001, 2, NULL, NULL, 1, NULL, NULL), (1001, 3, 'J. Mwangi', NULL, NULL, NULL, NULL);
+
+-- An AQC check (type 16, which the AQC summary comparison reports on) of the avocados at origin, with its supplier and
+-- stock code header, and one green AQC check from Greenfield Growers. The intake check type links to AQC checks: an
+-- intake check of Greenfield Growers' avocados offers that AQC check's result (frmPreviousChecks).
+INSERT INTO tblAssessmentHeader (AssessmentHeaderID, AssessmentTypeID, HeaderText, DataTypeID, DataLookupID, HeaderOrder, SourceObjectColumn) VALUES
+  (1601, 16, 'Supplier', 9, 1, 1, 'SupplierID'), (1602, 16, 'Stock code', 9, 2, 2, 'StockCodeID');
+INSERT INTO tblAssessment (AssessmentID, AssessmentTypeID, AssessmentName) VALUES (1601, 16, 'Avocado AQC at origin');
+INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionText, DataTypeID, QuestionOrder) VALUES
+  (1601, 1601, 'Fruit firmness at packing (kgf)', 8, 1);
+INSERT INTO tblResponse (ResponseID, ResponseGUID, AssessmentID, AssessmentTypeID, UserID, StartDate, EndDate, ResponseStatus,
+    QuantityReceived, QuantityChecked, Actual_Score, Actual_QAFlagID) VALUES
+  (1601, UUID(), 1601, 16, 2, NOW(3) - INTERVAL 2 DAY, NOW(3) - INTERVAL 2 DAY + INTERVAL 15 MINUTE, 1, 480, 20, 100, 1);
+INSERT INTO tblResponseHeader (ResponseID, AssessmentHeaderID, Response, SourceID) VALUES
+  (1601, 1601, 'Greenfield Growers', 1), (1601, 1602, 'AVO-HASS-22 Avocado Hass size 22', 1);
+INSERT INTO tblResponseQuestion (ResponseID, AssessmentQuestionID, Response, Response_Numeric, Score, QAFlagID) VALUES (1601, 1601, '6.8', 6.8, 0, 1);
+UPDATE tblAssessmentType SET CanLinkAQC = 1 WHERE AssessmentTypeID = 1;
