@@ -91,8 +91,31 @@ int FTABitStatus(int num)
     return (FTAStatus() >> (num - 1)) & 1;
 }
 
+/* The tester keeps the maximum firmness of the last fruit pressed: a process that never connected to the port (the
+   reading button of QC Mobile's check) reads it from the port's last line. */
+static float last_reading(void)
+{
+    const char *path = getenv("FTA_READINGS");
+    FILE *f = path != NULL && *path != '\0' ? fopen(path, "r") : NULL;
+    locale_t c_locale;
+    char line[128];
+    float last = 0;
+
+    if (f == NULL)
+        return 0;
+    c_locale = newlocale(LC_NUMERIC_MASK, "C", (locale_t)0);
+    while (fgets(line, sizeof line, f) != NULL)
+        if (strspn(line, " \t\r\n") != strlen(line))
+            last = strtof_l(line, NULL, c_locale);
+    freelocale(c_locale);
+    fclose(f);
+    return last;
+}
+
 float FTAReadMaxFirmness(void)
 {
+    if (port == NULL)
+        return last_reading();
     ready = 0;
     return maxFirmness;
 }
