@@ -25,9 +25,9 @@ Public Class frmDownloadSpecs
     Private Sub frmDownloadSpecs_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         intSpecStorageMode = NullToZero(SyncConfig.GetConfigSetting("Sync_SpecStorage", myReg))
         strSpecLocation = SyncConfig.GetConfigSetting("Sync_SpecLocation", myReg)
-        ' The trailing backslash is required because file names are appended directly to this path
+        ' The trailing separator is required because file names are appended directly to this path
         ' and the relative path is cut at its length.
-        If Not strSpecLocation.EndsWith("\") Then strSpecLocation &= "\"
+        If Not strSpecLocation.EndsWith(IO.Path.DirectorySeparatorChar) Then strSpecLocation &= IO.Path.DirectorySeparatorChar
     End Sub
 
     Private Sub btnClose_Click(sender As Object, e As EventArgs) Handles btnClose.Click

@@ -92,15 +92,18 @@ BEGIN
     SET InsertCount = 1;
   END IF;
 END//
+-- Every spec of the device: frmDownloadSpecs fetches the new (2) and the changed (20) ones and says "No change" for the
+-- rest, recording their file again.
 CREATE OR REPLACE PROCEDURE SYNC_OfflineSpec_DownloadList(SpecStorageMode INT)
 BEGIN
   SELECT o.AssessmentGUID, o.AssessmentID, o.SpecReportFile, o.Status, o.LastUpdate FROM SYNC_OfflineSpec o
-   WHERE SpecStorageMode > 0 AND o.Status IN (2, 20) ORDER BY o.AssessmentID;
+   WHERE SpecStorageMode > 0 ORDER BY o.AssessmentID;
 END//
--- The PDF is on the device: LastUpdate is the spec's own (a package carries it), else the time of the download.
+-- The PDF is on the device: LastUpdate is the spec's own (009 takes it from a package, 007 from the server), else the
+-- time of the download; a spec already on the device (30) recorded again keeps its own. 006 and 011 send no LastUpdate.
 CREATE OR REPLACE PROCEDURE SYNC_OfflineSpec_FileDownloaded(AssessmentGUID CHAR(36), SpecReportFile VARCHAR(500), LastUpdate DATETIME(3))
 BEGIN
-  UPDATE SYNC_OfflineSpec o SET o.SpecReportFile = SpecReportFile, o.Status = 30, o.LastUpdate = COALESCE(LastUpdate, NOW(3)),
+  UPDATE SYNC_OfflineSpec o SET o.SpecReportFile = SpecReportFile, o.LastUpdate = COALESCE(LastUpdate, IF(o.Status = 30, o.LastUpdate, NULL), NOW(3)), o.Status = 30,
          o.Updated = NOW(3) WHERE o.AssessmentGUID = AssessmentGUID;
   IF ROW_COUNT() = 0 THEN
     INSERT IGNORE INTO SYNC_OfflineSpec (AssessmentGUID, SpecReportFile, Status, LastUpdate) VALUES (AssessmentGUID, SpecReportFile, 30, COALESCE(LastUpdate, NOW(3)));

@@ -18,10 +18,10 @@ Namespace Sync
     Public Class OfflineSpecTests
         Private _work As String
 
-        ''' <summary>The spec folder as the code writes into it: folder &amp; "\" &amp; name (a plain file name on this machine).</summary>
+        ''' <summary>The spec file as the code writes it: the spec folder, the separator, the name.</summary>
         Private ReadOnly Property SpecFile(assessmentId As Integer) As String
             Get
-                Return Path.Combine(_work, "specs") & "\Assessment_" & assessmentId & ".pdf"
+                Return Path.Combine(_work, "specs", "Assessment_" & assessmentId & ".pdf")
             End Get
         End Property
 
@@ -151,6 +151,38 @@ Namespace Sync
             End Using
         End Sub
 
+        ''' <summary>
+        ''' Into the spec folder Sync Config chooses by itself on this machine ("Specs", beside the program: a relative path),
+        ''' each spec is fetched and recorded on the device; a second run finds nothing new.
+        ''' </summary>
+        <Fact>
+        Public Sub Download_IntoARelativeSpecFolder_RecordsTheSpec_ASecondRunSaysNoChange()
+            Using SyncSession.UseMobile()
+                Arrange()
+                Dim folder = "lanvalor-specs-" & Guid.NewGuid.ToString("N")
+                Try
+                    Directory.CreateDirectory(folder)
+                    QcSession.Run(Sub() SyncSession.SyncConfig.SaveConfigSetting("Sync_SpecLocation", folder))
+                    Assert.True(SyncSession.SignIn())
+                    Dim spec = Guid.NewGuid.ToString
+                    PublishSpec(spec, 45, "Fruit", Pdf("Lime spec v1"))
+                    Assert.True(SyncEngineTests.RunSync(eSyncMode.FullSync).Ok)
+
+                    Assert.Contains("Assessment ID 45: Spec downloaded", RunSpecProcess("btnDownload"))
+                    Assert.Equal(Pdf("Lime spec v1"), File.ReadAllBytes(Path.Combine(folder, "Assessment_45.pdf")))
+                    Assert.Equal(Path.Combine(folder, "Assessment_45.pdf"), SpecRow(spec)("SpecReportFile"))
+                    Assert.Equal(30, SpecRow(spec)("Status"))
+
+                    Dim again = RunSpecProcess("btnDownload")
+                    Assert.Contains("Assessment ID 45: No change", again)
+                    Assert.DoesNotContain("Spec downloaded", again)
+                Finally
+                    If Directory.Exists(folder) Then Directory.Delete(folder, True)
+                    CleanUp()
+                End Try
+            End Using
+        End Sub
+
         ''' <summary>After a spec changes on the server, the next sync and download fetch only that spec again.</summary>
         <Fact>
         Public Sub Download_AfterASpecChanges_OnlyThatSpecIsFetchedAgain()
@@ -173,8 +205,9 @@ Namespace Sync
 
                     Dim log = RunSpecProcess("btnDownload")
 
-                    Assert.Contains("1 specs to download", log)
+                    Assert.Contains("2 specs to download", log)
                     Assert.Contains("Assessment ID 41: Spec downloaded", log)
+                    Assert.Contains("Assessment ID 42: No change", log)
                     Assert.Equal(Pdf("Avocado spec v2"), File.ReadAllBytes(SpecFile(41)))
                     Assert.Equal("kept", File.ReadAllText(SpecFile(42)))
                     Assert.Equal(30, SpecRow(changed)("Status"))
