@@ -152,6 +152,78 @@ Namespace Sync
             End Using
         End Sub
 
+        ''' <summary>Runs a procedure on the device's database as QC Mobile's save code does (by name, parameters by name).</summary>
+        Private Shared Function MobileProc(name As String, ParamArray nameValues As Object()) As Object
+            Using cn As New SqlClient.SqlConnection(QcSession.ConnectionString.Replace("Initial Catalog=" & QcSession.Database & ";", "Initial Catalog=" & SyncSession.MobileDatabase & ";"))
+                cn.Open()
+                Using cmd As New SqlClient.SqlCommand(name, cn) With {.CommandType = CommandType.StoredProcedure}
+                    For i = 0 To nameValues.Length - 1 Step 2
+                        cmd.Parameters.AddWithValue("@" & CStr(nameValues(i)), If(nameValues(i + 1), DBNull.Value))
+                    Next
+                    Return cmd.ExecuteScalar()
+                End Using
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' A check completed on the device goes up with its header, answers, samples and footer (listed as unsent until then,
+        ''' an incomplete one stays); a stock code added centrally comes down in a full sync, where QC Mobile's lookup lists it.
+        ''' </summary>
+        <Fact>
+        Public Sub CompletedCheckGoesUp_MasterDataComesDownInAFullSync()
+            Using SyncSession.UseMobile()
+                SyncSession.Reset()
+                Assert.True(SyncSession.SignIn())
+                Dim stockCodeId = 700000 + New Random().Next(99999), stockCode = "KIWI-" & stockCodeId
+                Dim responseGuid As String = Nothing
+                Try
+                    ' saved as clsResponse saves a check: the check, then its rows; completed with status 1
+                    Dim check = CInt(MobileProc("SAVE_Response", "ResponseID", 0, "AssessmentID", 1, "AssessmentTypeID", 1, "UserID", 1, "StartDate", Now,
+                                                "ResponseStatus", 0, "QuantityReceived", 40))
+                    responseGuid = SyncSession.Mobile("SELECT ResponseGUID FROM tblResponse WHERE ResponseID = @p0", check).Rows(0)(0).ToString
+                    MobileProc("SAVE_ResponseHeader", "ResponseHeaderID", 0, "ResponseID", check, "UserID", 1, "AssessmentHeaderID", 3, "Header_Text", "176-" & stockCodeId)
+                    Dim answer = CInt(MobileProc("SAVE_ResponseQuestion", "ResponseQuestionID", 0, "ResponseID", check, "UserID", 1, "AssessmentQuestionID", 8,
+                                                 "Response_Numeric", 6.4D, "Recommended_QAFlagID", 1))
+                    MobileProc("SAVE_ResponseQuestionSample", "UserID", 1, "ResponseSampleID", 0, "ResponseQuestionID", answer, "SampleNo", 1, "Sample_Numeric", 6.2)
+                    MobileProc("SAVE_ResponseFooter", "ResponseFooterID", 0, "ResponseID", check, "UserID", 1, "AssessmentFooterID", 1, "Footer_Text", "signed")
+                    Dim unsent = Function() QcSession.Run(Function() New clsTaskView().GetUnsynchronisedChecks.Select("ResponseID = " & check).Length)
+                    Assert.Equal(0, unsent())
+                    Assert.True(RunSync(eSyncMode.LightSync).Ok)
+                    Assert.Equal(0, SyncSession.Central("SELECT COUNT(*) FROM tblResponse WHERE ResponseGUID = @p0", responseGuid).Rows(0)(0))
+
+                    MobileProc("SAVE_Response", "ResponseID", check, "AssessmentID", 1, "AssessmentTypeID", 1, "UserID", 1, "EndDate", Now, "ResponseStatus", 1,
+                               "QuantityReceived", 40, "Actual_QAFlagID", 1)
+                    Assert.Equal(1, unsent())
+                    SyncSession.Central("INSERT INTO tblStockCode (StockCodeID, StockCode, StockCodeDescription) VALUES (@p0, @p1, 'Kiwi gold 33')", stockCodeId, stockCode)
+
+                    Dim r = RunSync(eSyncMode.FullSync)
+
+                    Assert.True(r.Ok, r.Log)
+                    Assert.Equal(0, unsent())
+                    Dim central = SyncSession.Central("SELECT ResponseID, ResponseStatus, QuantityReceived, Actual_QAFlagID FROM tblResponse WHERE ResponseGUID = @p0", responseGuid)
+                    Assert.Equal({"1", "40", "1"}, {central.Rows(0)(1).ToString, central.Rows(0)(2).ToString, central.Rows(0)(3).ToString})
+                    Dim id = central.Rows(0)(0)
+                    Assert.Equal("176-" & stockCodeId, SyncSession.Central("SELECT Response FROM tblResponseHeader WHERE ResponseID = @p0 AND AssessmentHeaderID = 3", id).Rows(0)(0))
+                    Assert.Equal(6.4D, CDec(SyncSession.Central("SELECT Response_Numeric FROM tblResponseQuestion WHERE ResponseID = @p0 AND AssessmentQuestionID = 8", id).Rows(0)(0)))
+                    Assert.Equal(6.2, CDbl(SyncSession.Central("SELECT s.Sample_Numeric FROM tblResponseQuestionSample s JOIN tblResponseQuestion q ON q.ResponseQuestionID = s.ResponseQuestionID WHERE q.ResponseID = @p0", id).Rows(0)(0)))
+                    Assert.Equal("signed", SyncSession.Central("SELECT Response FROM tblResponseFooter WHERE ResponseID = @p0", id).Rows(0)(0))
+                    Dim lookup = QcSession.Run(Function() DataFunctions.OpenDataTable(New SqlClient.SqlCommand("QRY_DataLookup_StockCode", SystemGlobals.myDb.cnn) With {.CommandType = CommandType.StoredProcedure}))
+                    Assert.Contains(lookup.Rows.Cast(Of DataRow), Function(row) row(1).ToString = stockCode & " Kiwi gold 33")
+                Finally
+                    SyncSession.Central("DELETE FROM tblStockCode WHERE StockCodeID = @p0", stockCodeId)
+                    SyncSession.Mobile("DELETE FROM tblStockCode WHERE StockCodeID = @p0", stockCodeId)
+                    For Each t In {"tblResponseHeader", "tblResponseQuestion", "tblResponseQuestionSample", "tblResponseFooter"}
+                        For Each db In {"Central", "Mobile"}
+                            Dim sql = "DELETE FROM " & t & " WHERE ResponseID IN (SELECT ResponseID FROM tblResponse WHERE ResponseGUID = @p0)"
+                            If db = "Central" Then SyncSession.Central(sql, responseGuid) Else SyncSession.Mobile(sql, responseGuid)
+                        Next
+                    Next
+                    SyncSession.Central("DELETE FROM tblResponse WHERE ResponseGUID = @p0", responseGuid)
+                    SyncSession.Mobile("DELETE FROM tblResponse WHERE ResponseGUID = @p0", responseGuid)
+                End Try
+            End Using
+        End Sub
+
         ''' <summary>A row changed on both sides keeps the newer change on both sides.</summary>
         <Fact>
         Public Sub Conflict_BothSidesChanged_NewerChangeWinsOnBothSides()
