@@ -9,6 +9,8 @@ DELIMITER //
 CREATE OR REPLACE TRIGGER tblResponse_SyncInsert BEFORE INSERT ON tblResponse FOR EACH ROW
 BEGIN
   IF @sync_import IS NULL THEN SET NEW.SyncAnchor = NEXTVAL(SYNC_ChangeSeq); END IF;
+  -- the check is known by its GUID on the server (SAVE_Response gives one; a check written otherwise gets one here)
+  IF NEW.ResponseGUID IS NULL THEN SET NEW.ResponseGUID = UUID(); END IF;
 END//
 CREATE OR REPLACE TRIGGER tblResponse_SyncUpdate BEFORE UPDATE ON tblResponse FOR EACH ROW
 BEGIN
