@@ -17,7 +17,7 @@ Namespace Sync
                 ' the service reads its connection settings under the registry key its configuration names
                 Dim config = File.ReadAllText(exe & ".config")
                 File.WriteAllText(exe & ".config", config.Replace("<add key=""RegistryKey"" value="""" />", "<add key=""RegistryKey"" value=""" & SyncSession.RegistryKey & """ />"))
-                Dim lockFile = Path.Combine(Path.GetTempPath(), "lanvalor-syncservice-test.lock")
+                Dim lockFile = Path.Combine(Path.GetTempPath(), "lanvalor-syncservice-" & Guid.NewGuid.ToString("N") & ".lock")
                 File.Delete(lockFile)
                 Dim info As New ProcessStartInfo("mono-service", String.Format("-d:""{0}"" -l:""{1}"" Lanvalor.Sync.Service.exe", SyncSession.TestFolder, lockFile)) With {.UseShellExecute = False}
                 Using p = Process.Start(info)
