@@ -14,6 +14,9 @@ chmod +x bin/*.exe tests/*/bin/Debug/net48/*.exe 2>/dev/null
 if [ -x stubs/SqlServer/start-db.sh ]; then
   stubs/SqlServer/start-db.sh start || { echo "database start failed"; echo "0 passed, 1 failed"; exit 1; }
 fi
+# The programs extract helpers (the FTA server, its driver) and write work files under the temp folder (TMPDIR); other
+# runs on this machine share /tmp, so the tests get a temp folder of their own, as each Windows user has their own %TEMP%.
+tmp=$(mktemp -d)
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 runner="$packages/xunit.runner.console/2.9.3/tools/net48"
 passed=0; failed=0; status=0
@@ -26,7 +29,7 @@ run() {
   dir=$(dirname "$dll"); xml=$(mktemp -u)
   cp "$runner"/xunit.console.exe "$runner"/xunit.runner.*.dll "$dir"/
   cp "$dll.config" "$dir/xunit.console.exe.config" 2>/dev/null || cp "$runner/xunit.console.exe.config" "$dir"/
-  setsid xvfb-run -a -s "-screen 0 1280x1024x24" mono "$dir/xunit.console.exe" "$dll" -noshadow -noappdomain -parallel none -xml "$xml" "$@" &
+  TMPDIR=$tmp setsid xvfb-run -a -s "-screen 0 1280x1024x24" mono "$dir/xunit.console.exe" "$dll" -noshadow -noappdomain -parallel none -xml "$xml" "$@" &
   pid=$!
   while kill -0 "$pid" 2>/dev/null && [ ! -s "$xml" ] && [ "$waited" -lt 1800 ]; do sleep 2; waited=$((waited + 2)); done
   for _ in $(seq 10); do kill -0 "$pid" 2>/dev/null || break; sleep 1; done
@@ -50,5 +53,6 @@ run tests/CSharpTests/bin/Debug/net48/CSharpTests.dll
 for ns in $(cd tests/VbTests && ls -d */ | tr -d / | grep -vx 'bin\|obj'); do
   run tests/VbTests/bin/Debug/net48/VbTests.dll -namespace "VbTests.$ns"
 done
+rm -rf "$tmp"
 echo "$passed passed, $failed failed"
 [ "$status" -eq 0 ] && [ "$failed" -eq 0 ]

@@ -16,10 +16,11 @@ namespace CSharpTests
     /// </summary>
     public class FtaFirmnessHandlerTests
     {
+        // Only the server the handler extracted to this run's temp folder: other runs on the machine start their own.
         private static int ServersRunning() =>
             Process.GetProcesses().Count(p =>
             {
-                try { return File.ReadAllText($"/proc/{p.Id}/cmdline").Contains("FtaWcf.Server.exe"); }
+                try { return File.ReadAllText($"/proc/{p.Id}/cmdline").Contains(Path.Combine(Path.GetTempPath(), "FtaWcf.Server.exe")); }
                 catch { return false; }
             });
 
