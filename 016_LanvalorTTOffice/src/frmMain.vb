@@ -87,6 +87,15 @@ Public Class frmMain
         If CBool(Common.SystemGlobals.mySettings.OptionValue("ShowStartPage")) Then Common.SystemGlobals.Forms.Add(frmStartup, Me)
       End If
 
+    Catch ex As Exception
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmMain_Load", eErrorLevel.CriticalError)
+    End Try
+  End Sub
+
+  ' The startup action opens its screen once the main window is shown at its size: under Mono a screen docked
+  ' into the MDI area before then keeps its hidden bottom-anchored panels below the grown window's edge.
+  Private Sub frmMain_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
+    Try
       If Not SystemFunctions.IsNull(Common.SystemGlobals.gStartupAction) Then
         ' A startup action needs three fields split on ';'. For example,
         ' "DataAnalyser;frmSearch;True" becomes Forms.Show("frmSearch", True, "DataAnalyser",
@@ -99,12 +108,12 @@ Public Class frmMain
           UserGlobals.LoadFormPermissions(eApplication.PMOffice, CInt(SystemFunctions.NullToZero(cmdMenu.ExecuteScalar())))
           Common.SystemGlobals.Forms.Show(dta(1), CBool(dta(2)), dta(0), "")
         Else
-          Common.SystemGlobals.ErrLog.WriteToErrLog(Nothing, "frmMain_Load", eErrorLevel.Warning, "Invalid startup action: " & Common.SystemGlobals.gStartupAction)
+          Common.SystemGlobals.ErrLog.WriteToErrLog(Nothing, "frmMain_Shown", eErrorLevel.Warning, "Invalid startup action: " & Common.SystemGlobals.gStartupAction)
         End If
       End If
 
     Catch ex As Exception
-      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmMain_Load", eErrorLevel.CriticalError)
+      Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmMain_Shown", eErrorLevel.CriticalError)
     End Try
   End Sub
 
