@@ -15,8 +15,10 @@ if [ -x stubs/SqlServer/start-db.sh ]; then
   stubs/SqlServer/start-db.sh start || { echo "database start failed"; echo "0 passed, 1 failed"; exit 1; }
 fi
 # The programs extract helpers (the FTA server, its driver) and write work files under the temp folder (TMPDIR); other
-# runs on this machine share /tmp, so the tests get a temp folder of their own, as each Windows user has their own %TEMP%.
-tmp=$(mktemp -d)
+# runs on this machine share /tmp, so the tests of this checkout get a temp folder of their own, as each Windows user
+# has their own %TEMP%. It is kept: Mono's file dialog opens in the last folder it used, and a folder that is gone
+# sends it to ~/Desktop, which it refuses when missing.
+tmp="/tmp/lanvalor-tests-$(pwd | md5sum | cut -c1-12)"; mkdir -p "$tmp"
 packages=$(dotnet nuget locals global-packages -l | sed 's/^global-packages: //')
 runner="$packages/xunit.runner.console/2.9.3/tools/net48"
 passed=0; failed=0; status=0
@@ -53,6 +55,5 @@ run tests/CSharpTests/bin/Debug/net48/CSharpTests.dll
 for ns in $(cd tests/VbTests && ls -d */ | tr -d / | grep -vx 'bin\|obj'); do
   run tests/VbTests/bin/Debug/net48/VbTests.dll -namespace "VbTests.$ns"
 done
-rm -rf "$tmp"
 echo "$passed passed, $failed failed"
 [ "$status" -eq 0 ] && [ "$failed" -eq 0 ]
