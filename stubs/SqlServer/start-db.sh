@@ -27,14 +27,14 @@ logins() {
 
 start_mariadb() {
   alive "$dbpid" && return 0
-  mkdir -p "$dir"
+  mkdir -p "$dir/tmp"
   local opts=(--no-defaults --datadir="$dir/data" --user="$me" --lower-case-table-names=1
               --character-set-server=utf8mb4 --collation-server=utf8mb4_uca1400_as_ci)
   if [ ! -d "$dir/data/mysql" ]; then
     mariadb-install-db "${opts[@]}" --auth-root-authentication-method=socket --skip-test-db > "$dir/install.log" 2>&1 \
       || { cat "$dir/install.log" >&2; exit 1; }
   fi
-  nohup setsid mariadbd "${opts[@]}" --socket="$sock" --pid-file="$dbpid" --skip-networking \
+  nohup setsid mariadbd "${opts[@]}" --socket="$sock" --pid-file="$dbpid" --skip-networking --tmpdir="$dir/tmp" \
     --log-error="$dir/mariadb.err" > /dev/null 2>&1 &
   for _ in $(seq 60); do client -e "SELECT 1" > /dev/null 2>&1 && break; sleep 0.5; done
   client -e "SELECT 1" > /dev/null || { tail -20 "$dir/mariadb.err" >&2; exit 1; }
