@@ -49,9 +49,10 @@ Namespace QCMobile
         ''' <summary>
         ''' A double-click on a grid cell as the mouse gives it: each press and release goes to the window under the pointer,
         ''' the grid, or the cell's editor that the first click opened there; a second press on the same window is the
-        ''' double-click message the display driver makes of it. The grid is shown on its tab first, as a user does.
+        ''' double-click message the display driver makes of it (clicks = 1: a single click). The grid is shown on its tab
+        ''' first, as a user does.
         ''' </summary>
-        Private Shared Sub DoubleClick(grid As UltraGrid, cell As UltraGridCell)
+        Private Shared Sub DoubleClick(grid As UltraGrid, cell As UltraGridCell, Optional clicks As Integer = 2)
             Dim page = grid.Parent
             While page IsNot Nothing AndAlso TypeOf page IsNot TabPage : page = page.Parent : End While
             If page IsNot Nothing Then DirectCast(page.Parent, TabControl).SelectedTab = DirectCast(page, TabPage)
@@ -66,7 +67,7 @@ Namespace QCMobile
             Assert.False(at.IsEmpty, "cell " & cell.Column.Key & " of " & grid.Name & " is not shown")
             Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             Dim first As Control = Nothing
-            For i = 1 To 2
+            For i = 1 To clicks
                 Dim target As Control = grid
                 Do
                     Dim child = target.GetChildAtPoint(target.PointToClient(grid.PointToScreen(at)))
@@ -291,6 +292,103 @@ Namespace QCMobile
             Finally
                 Query("UPDATE tblAssessmentQuestion SET ResponseRequired = 0 WHERE AssessmentQuestionID = 2")
             End Try
+        End Sub
+
+        ''' <summary>
+        ''' An amber check: the packaging question's comment is picked from its list (the comment cell's button opens the
+        ''' comment dialog with it); choosing amber offers its QC action (accept with concession), saved with the check.
+        ''' </summary>
+        <Fact>
+        Public Sub AmberCheck_ACommentPickedFromItsList_AndTheFlagsQCAction_AreSaved()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim listed As New List(Of String)
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d Is frmTextDialog Then
+                                             Dim lookup = DialogDriver.Ctl(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(d, "cboLookup")
+                                             listed.AddRange(lookup.Items.Cast(Of Infragistics.Win.ValueListItem).Select(Function(i) i.DisplayText))
+                                             lookup.SelectedIndex = 1
+                                             Return DialogDriver.Reply(d, DialogResult.OK)
+                                         End If
+                                         Return TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK)
+                                     End Function)
+            Dim action = QcSession.Run(Function()
+                                           Dim host As New Form With {.IsMdiContainer = True, .Size = New Drawing.Size(1280, 1000)}
+                                           host.Show()
+                                           SystemGlobals.myForms.SetMDIForm(host)
+                                           Try
+                                               Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
+                                               f.Size = host.ClientSize
+                                               TypeAnswer(f, 2, "Y")
+                                               TypeAnswer(f, 7, "20")
+                                               Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
+                                               DoubleClick(grid, RowOf(grid, "AssessmentQuestionID", 2).Cells("QuestionComment"), 1)
+                                               ClickCellButton(f, "")
+                                               DialogDriver.Ctl(Of RadioButton)(f, "radQAAmber").Checked = True
+                                               Dim chosen = DialogDriver.Ctl(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(f, "cboAction").Text
+                                               DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnComplete").PerformClick()
+                                               Return chosen
+                                           Finally
+                                               host.Dispose()
+                                           End Try
+                                       End Function)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal({"Corner boards crushed", "Stretch wrap torn", "Wet cartons"}, listed)
+            Assert.Equal("Accept with concession", action)
+            Dim saved = Query("SELECT r.ResponseStatus, r.Actual_QAFlagID, r.QAActionID, q.QuestionComment, a.QAActionID, a.Action_QAFlagID FROM tblResponseHeader h " &
+                              "JOIN tblResponse r ON r.ResponseID = h.ResponseID JOIN tblResponseQuestion q ON q.ResponseID = r.ResponseID AND q.AssessmentQuestionID = 2 " &
+                              "JOIN tblResponseAction a ON a.ResponseID = r.ResponseID WHERE h.Response = @p0", awb)
+            Assert.Equal({"1", "2", "2", "Stretch wrap torn", "2", "2"}, saved.Rows.Cast(Of DataRow).Single().ItemArray.Select(Function(v) v.ToString).ToArray())
+        End Sub
+
+        ''' <summary>Three firmness samples saved with the check; reopened, one is deleted (Delete key, confirmed) and another
+        ''' keyed in: the deleted one is gone.</summary>
+        <Fact>
+        Public Sub SavedSample_DeletedInTheSamplesDialog_IsGoneFromTheCheck()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim opened As Integer
+            Dim keyUp = GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d Is frmSamplesDialog Then
+                                             opened += 1
+                                             If opened = 2 Then
+                                                 Dim list = DialogDriver.Ctl(Of UltraGrid)(d, "gridSamples")
+                                                 ' The first sample's row selected (the grid stand-in selects rows only where it shows row selectors).
+                                                 DirectCast(list, DataGridView).SelectionMode = DataGridViewSelectionMode.RowHeaderSelect
+                                                 list.Rows(0).Selected = True
+                                                 keyUp.Invoke(list, {New KeyEventArgs(Keys.Delete)})
+                                             End If
+                                             ' Three fruit pressed and keyed in; reopened, the first deleted and another keyed in.
+                                             Dim box = DialogDriver.Ctl(Of NumericUpDown)(d, "numSample")
+                                             For Each v In If(opened = 1, {6.2D, 5.9D, 7.1D}, {6D})
+                                                 box.Value = v
+                                                 keyUp.Invoke(box, {New KeyEventArgs(Keys.Enter)})
+                                             Next
+                                             DialogDriver.Ctl(Of Button)(d, "btnEnterSummary").PerformClick()
+                                             Return True
+                                         End If
+                                         If TypeOf d IsNot frmMessageBox Then Return False
+                                         If DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_ConfirmDelete") Then Return DialogDriver.Reply(d, DialogResult.Yes)
+                                         Return DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK)
+                                     End Function)
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
+                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
+                                  For i = 1 To 2
+                                      grid.ActiveCell = RowOf(grid, "AssessmentQuestionID", 8).Cells("Response")
+                                      ClickCellButton(f, "S")
+                                      DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+                                  Next
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Dim samples = Query("SELECT s.Sample_Numeric FROM tblResponseQuestionSample s JOIN tblResponseHeader h ON h.ResponseID = s.ResponseID WHERE h.Response = @p0 ORDER BY s.ResponseSampleID", awb)
+            Assert.Equal({5.9, 7.1, 6.0}, samples.Rows.Cast(Of DataRow).Select(Function(r) Math.Round(CDbl(r(0)), 1)).ToArray())
         End Sub
 
     End Class
