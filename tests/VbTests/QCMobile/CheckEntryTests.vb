@@ -317,7 +317,7 @@ Namespace QCMobile
                                            SystemGlobals.myForms.SetMDIForm(host)
                                            Try
                                                Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
-                                               f.Size = host.ClientSize
+                                               f.Size = host.ClientSize   ' wide enough to show the comment column
                                                TypeAnswer(f, 2, "Y")
                                                TypeAnswer(f, 7, "20")
                                                Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
@@ -340,7 +340,7 @@ Namespace QCMobile
             Assert.Equal({"1", "2", "2", "Stretch wrap torn", "2", "2"}, saved.Rows.Cast(Of DataRow).Single().ItemArray.Select(Function(v) v.ToString).ToArray())
         End Sub
 
-        ''' <summary>Three firmness samples saved with the check; reopened, one is deleted (Delete key, confirmed) and another
+        ''' <summary>Three firmness samples saved with the check; their dialog opened again, one is deleted (Delete key, confirmed) and another
         ''' keyed in: the deleted one is gone.</summary>
         <Fact>
         Public Sub SavedSample_DeletedInTheSamplesDialog_IsGoneFromTheCheck()
