@@ -117,7 +117,7 @@ namespace C1.C1Report
                 rows = rows.Where(x => x.Table.Columns.Contains(master.LinkChild) && Equals(Convert.ToString(x[master.LinkChild]), Convert.ToString(key))).ToList();
             }
             r.allRows = rows;
-            r.Body();
+            if (rows.Count > 0) r.Body(); // a subreport with no records prints nothing
             height = r.y;
             return r.page.Items;
         }
@@ -200,19 +200,20 @@ namespace C1.C1Report
         {
             var ctx = new EvalContext { Row = row, ScopeRows = scope, Page = pageNo, Pages = totalPages, Report = report };
             var b = new Built { Height = s.Height };
-            foreach (var f in s.fields.Where(x => x.Visible))
+            var grown = new List<KeyValuePair<double, double>>(); // a field's bottom in the layout, and how far it and the fields above it grew
+            foreach (var f in s.fields.Where(x => x.Visible).OrderBy(x => x.Top))
             {
-                double h = f.Height;
+                double h = f.Height, top = f.Top + grown.Where(g => g.Key <= f.Top).Select(g => g.Value).DefaultIfEmpty(0).Max();
                 if (f.Subreport != null)
                 {
                     double sh; var items = Flow(f.Subreport, f, row, pageNo, totalPages, out sh);
-                    foreach (var it in items) { it.Rect.Offset((float)f.Left, (float)f.Top); b.Items.Add(it); }
+                    foreach (var it in items) { it.Rect.Offset((float)f.Left, (float)top); b.Items.Add(it); }
                     h = f.CanGrow ? Math.Max(f.Height, sh) : f.Height;
                 }
                 else if (f is CustomFields.Chart)
                 {
                     var img = ChartImage((CustomFields.Chart)f, scope);
-                    if (img != null) b.Items.Add(new PageItem { Rect = Rect(f), Image = img, Border = f.Border });
+                    if (img != null) b.Items.Add(new PageItem { Rect = new RectangleF((float)f.Left, (float)top, (float)f.Width, (float)f.Height), Image = img, Border = f.Border });
                 }
                 else
                 {
@@ -223,14 +224,13 @@ namespace C1.C1Report
                         SizeF size; lock (measure) size = measure.MeasureString(text, ReportPage.WorldFont(f.Font), (int)Math.Max(1, f.Width / 20));
                         h = Math.Max(f.Height, size.Height * 20 + 20);
                     }
-                    b.Items.Add(new PageItem { Rect = new RectangleF((float)f.Left, (float)f.Top, (float)f.Width, (float)h), Text = text, Font = f.Font, Fore = f.ForeColor, Back = f.BackColor, Align = f.Align, Wrap = f.WordWrap, Border = f.Border, Image = img });
+                    b.Items.Add(new PageItem { Rect = new RectangleF((float)f.Left, (float)top, (float)f.Width, (float)h), Text = text, Font = f.Font, Fore = f.ForeColor, Back = f.BackColor, Align = f.Align, Wrap = f.WordWrap, Border = f.Border, Image = img });
                 }
-                if (s.CanGrow) b.Height = Math.Max(b.Height, f.Top + h);
+                grown.Add(new KeyValuePair<double, double>(f.Top + f.Height, top - f.Top + h - f.Height));
+                if (s.CanGrow) b.Height = Math.Max(b.Height, top + h);
             }
             return b;
         }
-
-        static RectangleF Rect(Field f) { return new RectangleF((float)f.Left, (float)f.Top, (float)f.Width, (float)f.Height); }
 
         /// <summary>Draws the chart field's rows: one bar series per DataY column, labelled by DataX.</summary>
         static Image ChartImage(CustomFields.Chart f, IList<DataRow> rows)

@@ -70,6 +70,29 @@ Namespace QCCommon
             Assert.Equal({p.StockCode & "|3|1|0|2", "Pulp temperature=2", p.Checks(2).ToString(), "0"}, result)   ' latest 1 rejection; no stock-code breakdown on a stock code
         End Sub
 
+        ''' <summary>The profile's questions and latest rejections print one under another, their headings over no
+        ''' other text; the stock codes, which have no rows here, print nothing.</summary>
+        <Fact>
+        Public Sub ProductProfile_PrintsItsSubreportsOneUnderAnother()
+            Dim p = NewSupplierProduct(3)
+            QcSession.Dialogs.Answer(Nothing)
+            Dim texts As List(Of (Text As String, Box As Drawing.RectangleF)) = Nothing
+            QcSession.Run(Sub()
+                              Dim f As New frmPrintProductProfile
+                              f.Show()
+                              DialogDriver.Ctl(Of UltraComboEditor)(f, "cboProduct").Value = p.StockCodeID
+                              DialogDriver.Ctl(Of Button)(f, "btnPreview").PerformClick()
+                              Dim viewer = Application.OpenForms.OfType(Of frmViewReport)().Last()
+                              texts = ResponseReportTests.PageTexts(viewer.MyReport.Report)
+                              viewer.Close()
+                              f.Close()
+                          End Sub)
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Assert.Superset({"Questions", "Latest Rejections", "Pulp temperature", "Flag 3"}.ToHashSet(), texts.Select(Function(t) t.Text).ToHashSet())
+            Assert.DoesNotContain(texts, Function(t) t.Text = "Stock Codes")      ' no breakdown by stock code on a stock code: not headed
+            Assert.Empty(texts.Where(Function(a) texts.LongCount(Function(b) b.Box.IntersectsWith(a.Box)) > 1))
+        End Sub
+
         <Fact>
         Public Sub SupplierProfile_CountsTheSuppliersChecksByFlag()
             Dim p = NewSupplierProduct(1, 2, 3)

@@ -72,6 +72,39 @@ Namespace QCCommon
             Assert.Equal("of 1", pages)
         End Sub
 
+        ''' <summary>The texts the report lays onto its pages, with their boxes (twips).</summary>
+        Friend Shared Function PageTexts(rpt As C1.C1Report.C1Report) As List(Of (Text As String, Box As Drawing.RectangleF))
+            Dim all As New List(Of (String, Drawing.RectangleF))
+            For Each pg In DirectCast(GetType(C1.C1Report.C1Report).GetField("pages", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(rpt), IEnumerable)
+                For Each it In DirectCast(pg.GetType().GetField("Items").GetValue(pg), IEnumerable)
+                    Dim text = CStr(it.GetType().GetField("Text").GetValue(it))
+                    If text <> "" Then all.Add((text, DirectCast(it.GetType().GetField("Rect").GetValue(it), Drawing.RectangleF)))
+                Next
+            Next
+            Return all
+        End Function
+
+        ''' <summary>The check report lays its sections one under another, each with its data: the footer answers and the QC
+        ''' action under the questions, no field printed as its placeholder and no text over another.</summary>
+        <Fact>
+        Public Sub ResponseReport_PrintsEachSectionInItsPlaceWithItsData()
+            Dim id = CheckWithAnswers()
+            QcSession.Execute("INSERT IGNORE INTO tblAssessmentFooter (AssessmentFooterID, AssessmentTypeID, FooterText, DataTypeID, FooterOrder) VALUES (9101, 1, 'Driver name', 1, 1)")
+            QcSession.Execute("INSERT INTO tblResponseFooter (ResponseID, AssessmentFooterID, Response) VALUES (@p0, 9101, 'J. Mwangi')", id)
+            QcSession.Dialogs.Answer(Nothing)
+            Dim texts As List(Of (Text As String, Box As Drawing.RectangleF)) = Nothing
+            Dim viewer = ViewReport(id)
+            QcSession.Run(Sub()
+                              texts = PageTexts(viewer.MyReport.Report)
+                              viewer.Close()
+                          End Sub)
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Dim shown = texts.Select(Function(t) t.Text).ToList()
+            Assert.Superset({"Pulp temperature", "Driver name", "J. Mwangi", "Concession agreed with buyer"}.ToHashSet(), shown.ToHashSet())
+            Assert.DoesNotContain(shown, Function(t) t.StartsWith("["))
+            Assert.Empty(texts.Where(Function(a) texts.LongCount(Function(b) b.Box.IntersectsWith(a.Box)) > 1))
+        End Sub
+
         ''' <summary>Option 142 (HideUserDetailsOnQCCheckReport) withholds who did the check and who took each action.</summary>
         <Fact>
         Public Sub ResponseReport_HidesUserNamesWhenConfigured()
