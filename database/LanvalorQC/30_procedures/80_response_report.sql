@@ -52,7 +52,8 @@ BEGIN
 END//
 CREATE OR REPLACE PROCEDURE RPT_Response_ResponseFooter(UserID INT)
 BEGIN
-  SELECT rf.ResponseID, af.FooterText, COALESCE(rf.Response, CAST(CAST(rf.Footer_Numeric AS DOUBLE) AS CHAR)) AS Response
+  SELECT rf.ResponseID, af.FooterText, COALESCE(rf.Response, CAST(CAST(rf.Footer_Numeric AS DOUBLE) AS CHAR),
+         CASE rf.Footer_Boolean WHEN 1 THEN 'Yes' WHEN 0 THEN 'No' END, DATE_FORMAT(rf.Footer_Date, '%d/%m/%Y')) AS Response
     FROM TEMP_Selected ts JOIN tblResponseFooter rf ON rf.ResponseID = ts.SelectedID
     JOIN tblAssessmentFooter af ON af.AssessmentFooterID = rf.AssessmentFooterID
    WHERE ts.UserID = UserID ORDER BY rf.ResponseID, af.FooterOrder;

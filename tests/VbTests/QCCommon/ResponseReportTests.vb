@@ -89,8 +89,8 @@ Namespace QCCommon
         <Fact>
         Public Sub ResponseReport_PrintsEachSectionInItsPlaceWithItsData()
             Dim id = CheckWithAnswers()
-            QcSession.Execute("INSERT IGNORE INTO tblAssessmentFooter (AssessmentFooterID, AssessmentTypeID, FooterText, DataTypeID, FooterOrder) VALUES (9101, 1, 'Driver name', 1, 1)")
-            QcSession.Execute("INSERT INTO tblResponseFooter (ResponseID, AssessmentFooterID, Response) VALUES (@p0, 9101, 'J. Mwangi')", id)
+            QcSession.Execute("INSERT IGNORE INTO tblAssessmentFooter (AssessmentFooterID, AssessmentTypeID, FooterText, DataTypeID, FooterOrder) VALUES (9101, 1, 'Driver name', 1, 1), (9102, 1, 'Seals intact', 2, 2)")
+            QcSession.Execute("INSERT INTO tblResponseFooter (ResponseID, AssessmentFooterID, Response, Footer_Boolean) VALUES (@p0, 9101, 'J. Mwangi', NULL), (@p0, 9102, NULL, 1)", id)
             QcSession.Dialogs.Answer(Nothing)
             Dim texts As List(Of (Text As String, Box As Drawing.RectangleF)) = Nothing
             Dim viewer = ViewReport(id)
@@ -100,7 +100,7 @@ Namespace QCCommon
                           End Sub)
             Assert.Empty(QcSession.Dialogs.Unexpected)
             Dim shown = texts.Select(Function(t) t.Text).ToList()
-            Assert.Superset({"Pulp temperature", "Driver name", "J. Mwangi", "Concession agreed with buyer"}.ToHashSet(), shown.ToHashSet())
+            Assert.Superset({"Pulp temperature", "Driver name", "J. Mwangi", "Seals intact", "Yes", "Concession agreed with buyer"}.ToHashSet(), shown.ToHashSet())
             Assert.DoesNotContain(shown, Function(t) t.StartsWith("["))
             Assert.Empty(texts.Where(Function(a) texts.LongCount(Function(b) b.Box.IntersectsWith(a.Box)) > 1))
         End Sub
