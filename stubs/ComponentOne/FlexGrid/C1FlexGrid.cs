@@ -811,7 +811,8 @@ namespace C1.Win.C1FlexGrid
                 e.Handled = true; e.SuppressKeyPress = true;
             }
         }
-        void EditorLeave(object sender, EventArgs e) { FinishEditing(false); }
+        // Mono raises Leave when the window is activated again (after a message box) while the editor stays active: no finish then
+        void EditorLeave(object sender, EventArgs e) { if (editor?.GetContainerControl()?.ActiveControl != editor) FinishEditing(false); }
 
         /// <summary>Ends editing: ValidateEdit may keep the editor open; otherwise the value is stored and AfterEdit raised, unless the column's DataType refuses it.</summary>
         bool finishing;

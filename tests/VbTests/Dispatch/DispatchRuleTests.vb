@@ -51,6 +51,42 @@ Namespace Dispatch
         End Sub
 
         <Fact>
+        Public Sub StockQuantities_ARefusedEntryIsToldOnceAndStaysInTheCellTillEscaped()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            Dim oldMdi = SystemGlobals.Forms.AppMDIForm
+            Dim key = Sub(c As Control, k As Keys) GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
+            Try
+                Ui.Run(Sub(ui)
+                           ' In T&T Office's main window, which the window manager activates again when the message box closes.
+                           SystemGlobals.Forms.AppMDIForm = New Form With {.IsMdiContainer = True}
+                           SystemGlobals.Forms.AppMDIForm.Show()
+                           Dim units = ProcurementScreens.Grid(OpenPallet(s, dispatchID), "flexUnits")
+                           Dim told = Function() ui.Messages.FindAll(Function(m) m = SystemGlobals.myCaptions.ReadCaption("MSG_0039")).Count
+                           ' Should the message come back, the entry is put right so that it ends.
+                           ui.Answer = Function(dlg)
+                                           If told() > 1 AndAlso units.Editor IsNot Nothing Then units.Editor.Text = "60"
+                                           Return False
+                                       End Function
+                           Dim r = FindRow(units, 0, s.ProductItemID)
+                           units.Select(r, 3)
+                           key(units, Keys.F2)
+                           units.Editor.Text = "70"
+                           key(units.Editor, Keys.Enter)
+                           SystemGlobals.Forms.AppMDIForm.Activate()
+                           Ui.Pump()
+                           Assert.Equal(1, told())
+                           Assert.Equal("70", units.Editor.Text)
+                           key(units.Editor, Keys.Escape)
+                           Assert.Null(units.Editor)
+                           Assert.Equal(60.0F, CSng(units(r, 3)))
+                       End Sub)
+            Finally
+                SystemGlobals.Forms.AppMDIForm = oldMdi
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub OrderQuantities_LoadingMoreThanTheLineStillNeedsIsAskedFirst()
             Dim s As New DispatchScenario()
             Dim dispatchID = s.AddDispatch()
