@@ -237,10 +237,11 @@ namespace C1.Win.C1FlexGrid
             finally { EndUpdate(); }
         }
 
-        /// <summary>Empties every cell (rows and columns stay).</summary>
+        /// <summary>Empties every cell and gives the columns back their default settings (the counts stay).</summary>
         public void Clear()
         {
             foreach (var r in rows.list) r.cells.Clear();
+            int n = cols.Count; cols.list.Clear(); cols.Count = n;
             Changed();
         }
 

@@ -132,6 +132,47 @@ Namespace DemandForecast
         End Sub
 
         <Fact>
+        Public Sub FieldAllocation_ASecondAllocationInTheSameOpeningIsSaved()
+            Using d As New DemandData
+                Dim intRegion As Integer = d.Region(Unique("DF two region"))
+                Dim strGrower As String = Unique("DF two grower")
+                Dim intFarm, intFarmer, intField As Integer
+                d.Grower(strGrower, intRegion, intFarm, intFarmer)
+                Dim strGuid As String = d.Field(Unique("DF two field"), intFarmer, intFarm, 5, intField)
+                Dim strCode As String = Unique("DFT")
+                Dim intStock As Integer = d.StockCode(strCode, "Two leeks", 1)
+                Dim intCustomer As Integer = d.Customer(Unique("DF two customer"))
+                For Each intWeek As Integer In {30, 32}
+                    d.Setup(intRegion, intStock, intWeek, 90, 20000)
+                    d.Demand(intCustomer, intStock, DemandData.WeekMonday(intWeek, Today.Year), 1000)
+                Next
+
+                Answer(Sub()
+                           Dim frm As Form = ShowScreen("frmFieldAllocation")
+                           Try
+                               Choose(Ctl(Of FlatComboBox)(frm, "cboSupplier"), strGrower)
+                               Choose(Ctl(Of FlatComboBox)(frm, "cboStockCode"), strCode & " - Two leeks")
+                               Raise(frm, "btnFill_Click", Nothing, EventArgs.Empty)
+                               Dim variety As C1FlexGrid = Ctl(Of C1FlexGrid)(frm, "flexVariety")
+                               ' Each drilling in turn is ticked and saved to the field; the grid is filled again after each save.
+                               For r As Integer = 1 To 2
+                                   variety.Row = r
+                                   PointAtFirstRow(variety)
+                                   Raise(frm, "flexVariety_Click", variety, EventArgs.Empty)
+                                   Raise(frm, "btnFillFields_Click", Nothing, EventArgs.Empty)
+                                   Dim fields As C1FlexGrid = Ctl(Of C1FlexGrid)(frm, "flexFields")
+                                   Procurement.GridInput.ClickCheck(fields, FindRow(fields, "PMFieldGUID", strGuid), "Allocated")
+                                   Raise(frm, "btnSave_Click", Nothing, EventArgs.Empty)
+                                   Assert.Equal(r, CInt(TTCore.TTDatabase.Scalar("SELECT COUNT(*) FROM PM_DemandAllocatonField WHERE PMFieldGUID = '" & strGuid & "'")))
+                               Next
+                           Finally
+                               CloseScreen(frm)
+                           End Try
+                       End Sub, "OK")
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub AllocationStatus_MissingShortAndMetDemand()
             Using d As New DemandData
                 ' Allocated crop is harvested a week before the week it serves.
