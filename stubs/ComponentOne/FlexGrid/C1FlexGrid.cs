@@ -947,7 +947,8 @@ namespace C1.Win.C1FlexGrid
 
         /// <summary>
         /// Inserts a node row of the given level for each run of data rows whose values in columns
-        /// groupFrom..groupTo are equal (all rows when groupTo is -1), holding the aggregate of totalOn.
+        /// groupFrom..groupTo are equal (all rows when groupTo is -1), holding the aggregate of totalOn;
+        /// a node row of this level or a lower one already there ends a run.
         /// Called again for the same grouping, it fills the existing subtotal rows.
         /// </summary>
         public void Subtotal(AggregateEnum function, int level, int groupFrom, int groupTo, int totalOn, string caption)
@@ -955,10 +956,11 @@ namespace C1.Win.C1FlexGrid
             if (function == AggregateEnum.Clear) { ClearSubtotals(); return; }
             var data = rows.list.Skip(rows.Fixed).Where(r => !r.isNode).ToList();
             var groups = new List<List<Row>>(); string lastKey = null;
-            foreach (var r in data)
+            foreach (var r in rows.list.Skip(rows.Fixed))
             {
+                if (r.isNode) { if (r.level <= level) lastKey = null; continue; }
                 string key = groupTo < 0 ? "" : string.Join("\u0001", Enumerable.Range(Math.Max(0, groupFrom), groupTo - Math.Max(0, groupFrom) + 1).Select(c => Convert.ToString(r.GetCell(cols[c], false)?.Data)));
-                if (groups.Count == 0 || key != lastKey) groups.Add(new List<Row>());
+                if (lastKey == null || key != lastKey) groups.Add(new List<Row>());
                 groups[groups.Count - 1].Add(r); lastKey = key;
             }
             double grand = 0;

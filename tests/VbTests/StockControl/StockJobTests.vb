@@ -28,6 +28,24 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub CurrentStock_EachSubtotalTotalsItsOwnRowsOnly()
+            Dim d As New StockData()
+            Dim bc = d.Batch("INT", d.LocationA, 120, 300)
+            Ui.Run(Sub(ui)
+                       Dim f = StockData.Open("frmCurrentStock")
+                       StockData.SelectID(StockData.Ctl(Of ComboBox)(f, "cboLocation"), d.LocationA)
+                       Dim flex = StockData.Grid(f, "flexStock")
+                       ' The batch's box, produce and pallet rows follow one another under their own codes with the same
+                       ' batch ID in hidden column 0, on which the subtotals group.
+                       For Each code In {d.Box, d.Produce, d.Pallet}
+                           Dim r = d.ItemRow(flex, bc, code)
+                           Assert.True(flex.Rows(r - 1).IsNode)
+                           Assert.Equal(CDec(flex(r, "TotalQuantity")), CDec(flex(r - 1, "TotalQuantity")))
+                       Next
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub CurrentStock_ListsEveryBatchWhenItsProduceHasNoUseBy()
             Dim d As New StockData()
             ' A code with no default use-by: the batches production out books of it hold no use-by date.
