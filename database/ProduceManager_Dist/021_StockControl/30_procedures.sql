@@ -10,12 +10,13 @@ BEGIN
 END$$
 
 -- Current stock (frmCurrentStock, frmAdjustStock): one row per live item of the batches at this user's
--- TEMP_Selected locations, ordered by stock code (the grid subtotals on column 1). StockType: 0 all, else the
+-- TEMP_Selected locations, ordered by stock code (the grid's nodes group on column 1, their sums on the
+-- hidden column 0, the stock code's ID). StockType: 0 all, else the
 -- APP_StockType.StockMainGroup. Closed = 1 adds the batches closed between the two dates.
 CREATE OR REPLACE PROCEDURE QRY_Stocks_Current(IN UserID INT, IN StockType INT, IN Closed BOOLEAN,
                                                IN ClosedFromDate DATETIME(3), IN ClosedToDate DATETIME(3))
 BEGIN
-  SELECT si.StockBatchID, si.DisplayText AS StockCode, si.Barcode, l.LocationName, su.SupplierName,
+  SELECT si.StockCodeID, si.DisplayText AS StockCode, si.Barcode, l.LocationName, su.SupplierName,
          qa.QAStatus, si.TotalQuantity, si.UnitName,
          CAST(IF(si.StockTypeID < 10, IFNULL((SELECT SUM(pk.TotalQuantity) FROM VW_StockItems pk
                      WHERE pk.StockBatchID = si.StockBatchID AND pk.StockTypeID = 10), 0), 0) AS SIGNED) AS UnitQuantity,

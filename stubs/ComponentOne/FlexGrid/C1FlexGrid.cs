@@ -949,7 +949,7 @@ namespace C1.Win.C1FlexGrid
         /// Inserts a node row of the given level for each run of data rows whose values in columns
         /// groupFrom..groupTo are equal (all rows when groupTo is -1), holding the aggregate of totalOn;
         /// a node row of this level or a lower one already there ends a run.
-        /// Called again for the same grouping, it fills the existing subtotal rows.
+        /// Called again for the same level and groups, it fills the existing subtotal rows.
         /// </summary>
         public void Subtotal(AggregateEnum function, int level, int groupFrom, int groupTo, int totalOn, string caption)
         {
@@ -968,13 +968,13 @@ namespace C1.Win.C1FlexGrid
             int captionCol = groupTo >= 0 ? groupTo : tree.Column >= 0 ? tree.Column : Math.Min(cols.Fixed, cols.Count - 1);
             foreach (var grp in groups)
             {
-                var sub = rows.list.FirstOrDefault(r => r.isSubtotal && r.level == level && r.subFirst == grp[0] && r.subGroup == groupTo);
+                var sub = rows.list.FirstOrDefault(r => r.isSubtotal && r.level == level && r.subFirst == grp[0]);
                 // A subtotal row made before SubtotalPosition changed moves to the group's side the position now names.
                 bool move = sub != null && (SubtotalPosition == SubtotalPositionEnum.BelowData) != (sub.index > grp[grp.Count - 1].index);
                 if (move) { rows.list.Remove(sub); rows.Renumber(); }
                 if (sub == null || move)
                 {
-                    if (!move) sub = new Row(this) { isSubtotal = true, isNode = true, level = level, subFirst = grp[0], subGroup = groupTo, Style = styles["Subtotal" + Math.Min(5, Math.Max(0, level))] };
+                    if (!move) sub = new Row(this) { isSubtotal = true, isNode = true, level = level, subFirst = grp[0], Style = styles["Subtotal" + Math.Min(5, Math.Max(0, level))] };
                     int at;
                     if (SubtotalPosition == SubtotalPositionEnum.BelowData)
                     {

@@ -48,7 +48,7 @@ namespace C1.Win.C1FlexGrid
         internal readonly Dictionary<Column, Cell> cells = new Dictionary<Column, Cell>();
         internal int level; internal bool isNode, collapsed, isSubtotal; internal Node node;
         internal System.Data.DataRow dataRow;
-        internal Row subFirst; internal int subGroup;
+        internal Row subFirst;
         internal Row(C1FlexGridBase g) : base(g) { }
 
         internal int Height { get; set; } = -1;

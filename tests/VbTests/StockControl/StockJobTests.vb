@@ -28,19 +28,24 @@ Namespace StockControl
         End Sub
 
         <Fact>
-        Public Sub CurrentStock_EachSubtotalTotalsItsOwnRowsOnly()
+        Public Sub CurrentStock_EachStockCodeNodeTotalsItsOwnRows()
             Dim d As New StockData()
             Dim bc = d.Batch("INT", d.LocationA, 120, 300)
             Ui.Run(Sub(ui)
                        Dim f = StockData.Open("frmCurrentStock")
                        StockData.SelectID(StockData.Ctl(Of ComboBox)(f, "cboLocation"), d.LocationA)
                        Dim flex = StockData.Grid(f, "flexStock")
-                       ' The batch's box, produce and pallet rows follow one another under their own codes with the same
-                       ' batch ID in hidden column 0, on which the subtotals group.
+                       ' The batch's box, produce and pallet rows follow one another under their own codes: each code's
+                       ' node holds its caption and the sum of its own rows, the last code's too.
                        For Each code In {d.Box, d.Produce, d.Pallet}
-                           Dim r = d.ItemRow(flex, bc, code)
-                           Assert.True(flex.Rows(r - 1).IsNode)
-                           Assert.Equal(CDec(flex(r, "TotalQuantity")), CDec(flex(r - 1, "TotalQuantity")))
+                           Dim node = d.ItemRow(flex, bc, code), total As Decimal = 0
+                           Do While Not flex.Rows(node).IsNode : node -= 1 : Loop
+                           Dim r = node + 1
+                           Do While r < flex.Rows.Count AndAlso Not flex.Rows(r).IsNode
+                               Assert.Equal(flex(node, "StockCode"), flex(r, "StockCode"))
+                               total += CDec(flex(r, "TotalQuantity")) : r += 1
+                           Loop
+                           Assert.Equal(total, CDec(flex(node, "TotalQuantity")))
                        Next
                    End Sub)
         End Sub
