@@ -237,10 +237,11 @@ namespace C1.Win.C1FlexGrid
             finally { EndUpdate(); }
         }
 
-        /// <summary>Empties every cell (rows and columns stay).</summary>
+        /// <summary>Empties every cell and gives the columns back their default settings (the counts stay).</summary>
         public void Clear()
         {
             foreach (var r in rows.list) r.cells.Clear();
+            int n = cols.Count; cols.list.Clear(); cols.Count = n;
             Changed();
         }
 
@@ -811,7 +812,8 @@ namespace C1.Win.C1FlexGrid
                 e.Handled = true; e.SuppressKeyPress = true;
             }
         }
-        void EditorLeave(object sender, EventArgs e) { FinishEditing(false); }
+        // Mono raises Leave when the window is activated again (after a message box) while the editor stays active: no finish then
+        void EditorLeave(object sender, EventArgs e) { if (editor?.GetContainerControl()?.ActiveControl != editor) FinishEditing(false); }
 
         /// <summary>Ends editing: ValidateEdit may keep the editor open; otherwise the value is stored and AfterEdit raised, unless the column's DataType refuses it.</summary>
         bool finishing;
@@ -945,18 +947,20 @@ namespace C1.Win.C1FlexGrid
 
         /// <summary>
         /// Inserts a node row of the given level for each run of data rows whose values in columns
-        /// groupFrom..groupTo are equal (all rows when groupTo is -1), holding the aggregate of totalOn.
-        /// Called again for the same grouping, it fills the existing subtotal rows.
+        /// groupFrom..groupTo are equal (all rows when groupTo is -1), holding the aggregate of totalOn;
+        /// a node row of this level or a lower one already there ends a run.
+        /// Called again for the same level and groups, it fills the existing subtotal rows.
         /// </summary>
         public void Subtotal(AggregateEnum function, int level, int groupFrom, int groupTo, int totalOn, string caption)
         {
             if (function == AggregateEnum.Clear) { ClearSubtotals(); return; }
             var data = rows.list.Skip(rows.Fixed).Where(r => !r.isNode).ToList();
             var groups = new List<List<Row>>(); string lastKey = null;
-            foreach (var r in data)
+            foreach (var r in rows.list.Skip(rows.Fixed))
             {
+                if (r.isNode) { if (r.level <= level) lastKey = null; continue; }
                 string key = groupTo < 0 ? "" : string.Join("\u0001", Enumerable.Range(Math.Max(0, groupFrom), groupTo - Math.Max(0, groupFrom) + 1).Select(c => Convert.ToString(r.GetCell(cols[c], false)?.Data)));
-                if (groups.Count == 0 || key != lastKey) groups.Add(new List<Row>());
+                if (lastKey == null || key != lastKey) groups.Add(new List<Row>());
                 groups[groups.Count - 1].Add(r); lastKey = key;
             }
             double grand = 0;
@@ -964,13 +968,13 @@ namespace C1.Win.C1FlexGrid
             int captionCol = groupTo >= 0 ? groupTo : tree.Column >= 0 ? tree.Column : Math.Min(cols.Fixed, cols.Count - 1);
             foreach (var grp in groups)
             {
-                var sub = rows.list.FirstOrDefault(r => r.isSubtotal && r.level == level && r.subFirst == grp[0] && r.subGroup == groupTo);
+                var sub = rows.list.FirstOrDefault(r => r.isSubtotal && r.level == level && r.subFirst == grp[0]);
                 // A subtotal row made before SubtotalPosition changed moves to the group's side the position now names.
                 bool move = sub != null && (SubtotalPosition == SubtotalPositionEnum.BelowData) != (sub.index > grp[grp.Count - 1].index);
                 if (move) { rows.list.Remove(sub); rows.Renumber(); }
                 if (sub == null || move)
                 {
-                    if (!move) sub = new Row(this) { isSubtotal = true, isNode = true, level = level, subFirst = grp[0], subGroup = groupTo, Style = styles["Subtotal" + Math.Min(5, Math.Max(0, level))] };
+                    if (!move) sub = new Row(this) { isSubtotal = true, isNode = true, level = level, subFirst = grp[0], Style = styles["Subtotal" + Math.Min(5, Math.Max(0, level))] };
                     int at;
                     if (SubtotalPosition == SubtotalPositionEnum.BelowData)
                     {
