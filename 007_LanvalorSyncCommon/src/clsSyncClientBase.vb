@@ -213,6 +213,7 @@ Public MustInherit Class clsSyncClientBase
                 Return False
             End If
             Config.SaveConfigSetting("Sync_ClientId", CStr(Link.ClientId))
+            LocalExecute("SYNC_ClientGuid_Save", New SqlParameter("@ClientID", Link.ClientId), New SqlParameter("@ClientGuid", Link.ClientGuid.ToString))
             WriteToLog("Client id: " & Link.ClientId)
             SetProgress(10)
 

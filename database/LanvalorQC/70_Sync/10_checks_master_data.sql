@@ -1,8 +1,8 @@
 -- Checks and master data in the sync (central side; loaded after the QC tables, here and in LanvalorQC_Mobile):
 -- - up (U, every sync): a check completed on a device, as its rows in tblResponse, tblResponseHeader,
 --   tblResponseQuestion, tblResponseQuestionSample and tblResponseFooter (the device's SYNC_Export_* give them). A check
---   is known by its ResponseGUID (its ResponseID is the device's own); its rows by their header/question/footer (and
---   sample number) within it, so a check sent again replaces its rows.
+--   is known by its ResponseGUID (its ResponseID is the device's own); its rows by their header/question/footer (a
+--   sample by the device's ResponseSampleID: a sample set holds several) within it, so a check sent again replaces its rows.
 -- - down (D, full sync): the master data a check on the device reads: stock codes, suppliers, check types, checks
 --   (assessments) with their headers, questions and footers. SyncAnchor is the change counter as for the other synced
 --   tables (rows loaded with the schema keep 0: each database is loaded with them).
@@ -15,6 +15,7 @@ ALTER TABLE tblAssessmentQuestion ADD COLUMN IF NOT EXISTS SyncAnchor BIGINT NOT
 ALTER TABLE tblAssessmentFooter ADD COLUMN IF NOT EXISTS SyncAnchor BIGINT NOT NULL DEFAULT 0;
 -- A child check of a multi-check keeps its parent's GUID (as on the device).
 ALTER TABLE tblResponse ADD COLUMN IF NOT EXISTS ParentResponseGUID CHAR(36) NULL;
+ALTER TABLE tblResponseQuestionSample ADD COLUMN IF NOT EXISTS DeviceSampleID INT NULL;
 
 DELIMITER //
 CREATE OR REPLACE TRIGGER tblStockCode_SyncInsert BEFORE INSERT ON tblStockCode FOR EACH ROW
@@ -188,7 +189,7 @@ BEGIN
   END IF;
 END//
 CREATE OR REPLACE PROCEDURE SYNC_Server_Import_ResponseQuestionSample(ResponseGUID CHAR(36), AssessmentQuestionID INT, SampleNo INT,
-  Sample_Numeric DOUBLE, Sample_Boolean BOOLEAN, Recommended_QAFlagID INT, ClientID INT,
+  Sample_Numeric DOUBLE, Sample_Boolean BOOLEAN, Recommended_QAFlagID INT, ResponseSampleID INT, ClientID INT,
   OUT InsertCount INT, OUT UpdateCount INT, OUT ReceivedAnchor BIGINT)
 BEGIN
   DECLARE vResponseID, vQuestionID INT;
@@ -196,16 +197,15 @@ BEGIN
   SELECT r.ResponseID INTO vResponseID FROM tblResponse r WHERE r.ResponseGUID = ResponseGUID;
   SELECT q.ResponseQuestionID INTO vQuestionID FROM tblResponseQuestion q
    WHERE q.ResponseID = vResponseID AND q.AssessmentQuestionID = AssessmentQuestionID LIMIT 1;
-  IF EXISTS (SELECT 1 FROM tblResponseQuestionSample s WHERE s.ResponseID = vResponseID AND s.AssessmentQuestionID = AssessmentQuestionID
-                AND s.SampleNo <=> SampleNo) THEN
-    UPDATE tblResponseQuestionSample s SET s.ResponseQuestionID = vQuestionID, s.Sample_Numeric = Sample_Numeric,
+  IF EXISTS (SELECT 1 FROM tblResponseQuestionSample s WHERE s.ResponseID = vResponseID AND s.DeviceSampleID = ResponseSampleID) THEN
+    UPDATE tblResponseQuestionSample s SET s.ResponseQuestionID = vQuestionID, s.SampleNo = SampleNo, s.Sample_Numeric = Sample_Numeric,
            s.Sample_Boolean = Sample_Boolean, s.Recommended_QAFlagID = Recommended_QAFlagID
-     WHERE s.ResponseID = vResponseID AND s.AssessmentQuestionID = AssessmentQuestionID AND s.SampleNo <=> SampleNo;
+     WHERE s.ResponseID = vResponseID AND s.DeviceSampleID = ResponseSampleID;
     SET UpdateCount = 1;
   ELSE
     INSERT INTO tblResponseQuestionSample (ResponseQuestionID, ResponseID, AssessmentQuestionID, SampleNo, Sample_Numeric, Sample_Boolean,
-        Recommended_QAFlagID)
-    VALUES (vQuestionID, vResponseID, AssessmentQuestionID, SampleNo, Sample_Numeric, Sample_Boolean, Recommended_QAFlagID);
+        Recommended_QAFlagID, DeviceSampleID)
+    VALUES (vQuestionID, vResponseID, AssessmentQuestionID, SampleNo, Sample_Numeric, Sample_Boolean, Recommended_QAFlagID, ResponseSampleID);
     SET InsertCount = 1;
   END IF;
 END//

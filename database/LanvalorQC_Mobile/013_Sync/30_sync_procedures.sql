@@ -22,6 +22,12 @@ BEGIN
   INSERT INTO SYNC_Anchor (TableName, LastSent) VALUES (TableName, LastSent)
     ON DUPLICATE KEY UPDATE LastSent = VALUES(LastSent);
 END//
+-- The client id the server hands out, where 011 SystemGlobals.SyncEnabled reads it (one row: this device).
+CREATE OR REPLACE PROCEDURE SYNC_ClientGuid_Save(ClientID INT, ClientGuid CHAR(36))
+BEGIN
+  DELETE FROM SYNC_ClientGuid;
+  INSERT INTO SYNC_ClientGuid (ClientID, ClientGuid) VALUES (ClientID, ClientGuid);
+END//
 
 -- The AES key of the key exchange, by this client's public key. 011 names the key ClientPublicKeyBase64, 029
 -- ClientPublicKey; each fills the parameter it names.

@@ -41,7 +41,8 @@ BEGIN
 END//
 CREATE OR REPLACE PROCEDURE SYNC_Export_ResponseQuestionSample(LastSent BIGINT)
 BEGIN
-  SELECT r.ResponseGUID, s.AssessmentQuestionID, s.SampleNo, s.Sample_Numeric, s.Sample_Boolean, s.Recommended_QAFlagID, r.SyncAnchor
+  SELECT r.ResponseGUID, s.AssessmentQuestionID, s.SampleNo, s.Sample_Numeric, s.Sample_Boolean, s.Recommended_QAFlagID, s.ResponseSampleID,
+         r.SyncAnchor
     FROM tblResponseQuestionSample s JOIN tblResponse r ON r.ResponseID = s.ResponseID
    WHERE r.ResponseStatus = 1 AND r.SyncAnchor > LastSent ORDER BY r.SyncAnchor, s.ResponseSampleID;
 END//

@@ -69,6 +69,8 @@ Namespace Sync
                 Assert.True(r.Ok, r.Log)
                 Assert.Equal(New Byte() {7}, SyncSession.Mobile("SELECT Attachment FROM QMS_Attachment WHERE GUID = @p0", serverRow).Rows(0)(0))
                 Assert.Equal(SyncSession.Central("SELECT ClientID FROM SYNC_Client").Rows(0)(0).ToString, SyncSession.Mobile("SELECT ConfigValue FROM SYNC_Config WHERE ConfigName = 'Sync_ClientId'").Rows(0)(0))
+                ' where 011 reads it: QC Mobile's Sync button is enabled
+                Assert.True(QcSession.Run(Function() SystemGlobals.SyncEnabled()))
             End Using
         End Sub
 
@@ -184,7 +186,9 @@ Namespace Sync
                     MobileProc("SAVE_ResponseHeader", "ResponseHeaderID", 0, "ResponseID", check, "UserID", 1, "AssessmentHeaderID", 3, "Header_Text", "176-" & stockCodeId)
                     Dim answer = CInt(MobileProc("SAVE_ResponseQuestion", "ResponseQuestionID", 0, "ResponseID", check, "UserID", 1, "AssessmentQuestionID", 8,
                                                  "Response_Numeric", 6.4D, "Recommended_QAFlagID", 1))
-                    MobileProc("SAVE_ResponseQuestionSample", "UserID", 1, "ResponseSampleID", 0, "ResponseQuestionID", answer, "SampleNo", 1, "Sample_Numeric", 6.2)
+                    For Each reading In {6.2, 5.8, 7.1} ' one sample set (SampleNo 1), as frmSamplesDialog stores it
+                        MobileProc("SAVE_ResponseQuestionSample", "UserID", 1, "ResponseSampleID", 0, "ResponseQuestionID", answer, "SampleNo", 1, "Sample_Numeric", reading)
+                    Next
                     MobileProc("SAVE_ResponseFooter", "ResponseFooterID", 0, "ResponseID", check, "UserID", 1, "AssessmentFooterID", 1, "Footer_Text", "signed")
                     Dim unsent = Function() QcSession.Run(Function() New clsTaskView().GetUnsynchronisedChecks.Select("ResponseID = " & check).Length)
                     Assert.Equal(0, unsent())
@@ -205,10 +209,15 @@ Namespace Sync
                     Dim id = central.Rows(0)(0)
                     Assert.Equal("176-" & stockCodeId, SyncSession.Central("SELECT Response FROM tblResponseHeader WHERE ResponseID = @p0 AND AssessmentHeaderID = 3", id).Rows(0)(0))
                     Assert.Equal(6.4D, CDec(SyncSession.Central("SELECT Response_Numeric FROM tblResponseQuestion WHERE ResponseID = @p0 AND AssessmentQuestionID = 8", id).Rows(0)(0)))
-                    Assert.Equal(6.2, CDbl(SyncSession.Central("SELECT s.Sample_Numeric FROM tblResponseQuestionSample s JOIN tblResponseQuestion q ON q.ResponseQuestionID = s.ResponseQuestionID WHERE q.ResponseID = @p0", id).Rows(0)(0)))
+                    Dim samples = Function() SyncSession.Central("SELECT s.Sample_Numeric FROM tblResponseQuestionSample s JOIN tblResponseQuestion q ON q.ResponseQuestionID = s.ResponseQuestionID WHERE q.ResponseID = @p0 ORDER BY s.ResponseSampleID", id).Rows.Cast(Of DataRow).Select(Function(x) CDbl(x(0))).ToArray()
+                    Assert.Equal({6.2, 5.8, 7.1}, samples())
                     Assert.Equal("signed", SyncSession.Central("SELECT Response FROM tblResponseFooter WHERE ResponseID = @p0", id).Rows(0)(0))
                     Dim lookup = QcSession.Run(Function() DataFunctions.OpenDataTable(New SqlClient.SqlCommand("QRY_DataLookup_StockCode", SystemGlobals.myDb.cnn) With {.CommandType = CommandType.StoredProcedure}))
                     Assert.Contains(lookup.Rows.Cast(Of DataRow), Function(row) row(1).ToString = stockCode & " Kiwi gold 33")
+                    ' the check's samples sent again replace their rows
+                    SyncSession.Mobile("UPDATE SYNC_Anchor SET LastSent = 0 WHERE TableName = 'tblResponseQuestionSample'")
+                    Assert.Contains("tblResponseQuestionSample: 3 sent, 3 received, 0 inserted, 3 updated", RunSync(eSyncMode.LightSync).Log)
+                    Assert.Equal({6.2, 5.8, 7.1}, samples())
                 Finally
                     SyncSession.Central("DELETE FROM tblStockCode WHERE StockCodeID = @p0", stockCodeId)
                     SyncSession.Mobile("DELETE FROM tblStockCode WHERE StockCodeID = @p0", stockCodeId)

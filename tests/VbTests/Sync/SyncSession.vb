@@ -91,6 +91,7 @@ Namespace Sync
         Private Class Restore
             Implements IDisposable
             Public Sub Dispose() Implements IDisposable.Dispose
+                Mobile("DELETE FROM SYNC_ClientGuid") ' the identity a sync wrote; QC Mobile's tests arrange their own
                 SwitchTo(QcSession.Database)
             End Sub
         End Class
@@ -127,7 +128,7 @@ Namespace Sync
             For Each t In {"QMS_Attachment", "SYNC_Subscription", "SYNC_OfflineSpec", "SYNC_MobileCommand", "SYNC_Client"}
                 Central("DELETE FROM " & t)
             Next
-            For Each t In {"QMS_Attachment", "SYNC_Anchor", "SYNC_Subscription", "SYNC_OfflineSpec", "SYNC_OfflineSpecStockCode"}
+            For Each t In {"QMS_Attachment", "SYNC_Anchor", "SYNC_Subscription", "SYNC_OfflineSpec", "SYNC_OfflineSpecStockCode", "SYNC_ClientGuid"}
                 Mobile("DELETE FROM " & t)
             Next
             Mobile("DELETE FROM SYNC_Config WHERE ConfigName IN ('Sync_ClientId', 'Sync_LastSync', 'Sync_Full_LastSync', 'Sync_CheckEvery', 'Sync_CheckInterval', 'Sync_Full_CheckEvery', 'Sync_Full_CheckInterval', 'Sync_PostCommand')")
