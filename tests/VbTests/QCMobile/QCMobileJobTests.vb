@@ -65,6 +65,50 @@ Namespace QCMobile
             Assert.False(enabled("Trace AWB Report"))
         End Sub
 
+        ''' <summary>A synced device: the status bar gives the last full sync as caption and date; closing with checks not yet sent asks with their count, and No stays.</summary>
+        <Fact>
+        Public Sub SyncedDevice_StatusBarGivesTheLastFullSync_ExitAsksWithTheUnsentCount()
+            Query("DELETE FROM SYNC_ClientGuid")
+            Query("INSERT INTO SYNC_ClientGuid (ClientID, ClientGuid) VALUES (7, @p0)", Guid.NewGuid.ToString)
+            Query("DELETE FROM SYNC_Config WHERE ConfigName IN ('Sync_Full_LastSync', 'Sync_Progress')")
+            Query("INSERT INTO SYNC_Config (ConfigName, ConfigValue) VALUES ('Sync_Full_LastSync', '2026-12-15 10:00:00'), ('Sync_Progress', '-1')")
+            Query("DELETE FROM SYNC_Anchor WHERE TableName = 'tblResponse'")
+            Query("INSERT INTO SYNC_Anchor (TableName, LastSent) VALUES ('tblResponse', -1)") ' every completed check unsent
+            Dim unsent = QcSession.Run(Function() New clsTaskView().GetUnsynchronisedChecks.Rows.Count)
+            Dim asked As String = Nothing, statusBar As String = Nothing, stayed As Boolean
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmMessageBox Then Return False
+                                         If DialogDriver.TextOf(d) <> SystemGlobals.myResources.LookupResource("MSG_UnsynchronisedChecks").Replace("{CHECKCOUNT}", unsent.ToString) Then Return DialogDriver.Reply(d, DialogResult.Yes)
+                                         asked = DialogDriver.TextOf(d)
+                                         Return DialogDriver.Reply(d, DialogResult.No)
+                                     End Function)
+            Try
+                QcSession.Run(Sub()
+                                  Dim f As New frmMain
+                                  Try
+                                      f.Show()
+                                      Dim label = DialogDriver.Ctl(Of ToolStripStatusLabel)(f, "tlblLastSync")
+                                      Dim until = Now.AddSeconds(10)
+                                      While Not label.Text.EndsWith(CDate("2026-12-15 10:00:00").ToString) AndAlso Now < until ' the status timer's tick
+                                          Application.DoEvents() : Threading.Thread.Sleep(50)
+                                      End While
+                                      statusBar = label.Text
+                                      f.Close()
+                                      stayed = Not f.IsDisposed AndAlso f.Visible
+                                  Finally
+                                      f.Dispose()
+                                  End Try
+                              End Sub)
+            Finally
+                Query("DELETE FROM SYNC_ClientGuid")
+                Query("DELETE FROM SYNC_Anchor WHERE TableName = 'tblResponse'")
+            End Try
+            Assert.Equal("Last full sync: " & CDate("2026-12-15 10:00:00").ToString, statusBar)
+            Assert.True(unsent > 0)
+            Assert.Contains(" " & unsent & " ", asked)
+            Assert.True(stayed)
+        End Sub
+
         <Fact>
         Public Sub QCOverrides_TheChosenCheckShowsItsFooterAnswers()
             QcSession.Dialogs.Answer(Function(d) False)
