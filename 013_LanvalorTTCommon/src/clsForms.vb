@@ -484,7 +484,8 @@ Public Class MyFormCollection
         Dim childForm As Form
         Dim i As Integer
 
-        ' When already loaded, every listed form with that name gets focus.
+        ' When already loaded, every listed form with that name is shown (a report preview hides its
+        ' calling form) and activated, which brings an MDI child to the front.
         If Not IsLoaded(frmName) Then
             If SubClass <> "" Then
                 Try
@@ -518,6 +519,8 @@ Public Class MyFormCollection
                         childForm = objAssembly.CreateInstance(tpType.FullName)
                         ' Listed before showing, so IsLoaded finds it while it is open.
                         List.Add(childForm)
+                        ' A closed form leaves the list, so the next Show opens it afresh.
+                        AddHandler childForm.FormClosed, Sub() If List.Contains(childForm) Then List.Remove(childForm)
                         ' In debug mode every control text is dumped to the debug output.
                         If blnDebug Then GetTextValues(childForm)
 
@@ -552,7 +555,7 @@ Public Class MyFormCollection
         Else
             For i = 0 To List.Count - 1
                 frm = CType(List.Item(i), Form)
-                If frm.Name = frmName Then frm.Focus()
+                If frm.Name = frmName Then frm.Show() : frm.Activate()
             Next
         End If
 

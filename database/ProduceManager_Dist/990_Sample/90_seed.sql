@@ -72,3 +72,7 @@ INSERT INTO PM_StockBatchMovements (StockItemID, MovementSource, Quantity, NetWe
   (1, 1, 60, 60, NOW() - INTERVAL 1 DAY, 1), (2, 1, 6, NULL, NOW() - INTERVAL 1 DAY, 1), (3, 1, 1, NULL, NOW() - INTERVAL 1 DAY, 1),
   (4, 1, 40, 40, NOW() - INTERVAL 1 DAY, 1), (5, 1, 4, NULL, NOW() - INTERVAL 1 DAY, 1), (6, 1, 1, NULL, NOW() - INTERVAL 1 DAY, 1),
   (7, 1, 500, 500, NOW() - INTERVAL 1 DAY, 1), (8, 1, 50, NULL, NOW() - INTERVAL 1 DAY, 1), (9, 1, 1, NULL, NOW() - INTERVAL 1 DAY, 1);
+-- Their goods intakes (an intake pallet's label is printed from its intake row).
+INSERT INTO PM_GoodsIntake (GoodsIntakeID, Barcode, StoreID, LocationID, SupplierID, StockCodeID, NetWeight, DateArrived) VALUES
+  (1, 'INT000001', 1, 1, 1, 3, 60, NOW() - INTERVAL 1 DAY), (2, 'INT000002', 2, 2, 1, 3, 40, NOW() - INTERVAL 1 DAY),
+  (3, 'INT000003', 1, 1, 1, 1, 500, NOW() - INTERVAL 1 DAY);

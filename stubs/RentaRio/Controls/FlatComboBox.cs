@@ -142,7 +142,7 @@ namespace RentaRio
         [Category("Data")]
         public ComboDataSource LoadingType { get; set; } = ComboDataSource.None;
 
-        /// <summary>Typed text must match an item: on leaving, a matching item is selected, other text is undone.</summary>
+        /// <summary>Typed text must match an item: on leaving, the item it names, else the first it begins, is selected; other text is undone.</summary>
         [Category("Behavior")]
         public bool LimitToList { get; set; }
 
@@ -173,8 +173,8 @@ namespace RentaRio
                 case CustomDropDownStyle.StandardList:
                 case CustomDropDownStyle.List:
                     return ComboBoxStyle.DropDownList;
-                case CustomDropDownStyle.Simple:
-                case CustomDropDownStyle.SimpleCombo:
+                // Simple and SimpleCombo are one-line combos (22 px high on every form) that are typed into
+                // or dropped down: an edit box with a list.
                 case CustomDropDownStyle.ListBox:
                     return ComboBoxStyle.Simple;
                 default:
@@ -204,6 +204,10 @@ namespace RentaRio
                         match = i;
                         break;
                     }
+                }
+                for (int i = 0; match < 0 && typed.Length > 0 && i < Items.Count; i++)
+                {
+                    if (GetItemText(Items[i]).StartsWith(typed, StringComparison.CurrentCultureIgnoreCase)) match = i;
                 }
                 if (match >= 0)
                 {

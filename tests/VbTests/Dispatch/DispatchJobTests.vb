@@ -48,6 +48,20 @@ Namespace Dispatch
         End Sub
 
         <Fact>
+        Public Sub DispatchEntry_ShowsAndSavesTheDispatchDate()
+            Dim s As New DispatchScenario()
+            Ui.Run(Sub(ui)
+                       Dim f = OpenDispatch(s)
+                       Dim dtp = Ctl(Of DateTimePicker)(f, "dtpDispatch")
+                       dtp.Value = DateTime.Today.AddDays(1)
+                       Assert.Equal(DateTime.Today.AddDays(1).ToString("dd/MM/yyyy"), dtp.Text)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDepot"), s.DepotID)
+                       ProcurementScreens.Click(f, "btnSaveLorry")
+                   End Sub)
+            Assert.Equal(DateTime.Today.AddDays(1), CDate(ProcurementFixture.Scalar("SELECT DispatchDate FROM PM_Dispatch WHERE LocationID = @p0", s.LocationID)))
+        End Sub
+
+        <Fact>
         Public Sub PalletTab_UnbarcodedShowsTheSalesLineAndStockPickers()
             Dim s As New DispatchScenario()
             Dim dispatchID = s.AddDispatch()

@@ -48,6 +48,44 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub CurrentStock_StockTypePackagingListsOnlyPackaging()
+            Dim d As New StockData()
+            Dim bc = d.Batch("INT", d.LocationA, 10, 20)
+            Ui.Run(Sub(ui)
+                       Dim f = StockData.Open("frmCurrentStock")
+                       Dim cbo = StockData.Ctl(Of ComboBox)(f, "cboStockType")
+                       Assert.Equal({"(All)", "Other", "Produce", "Packaging"}, cbo.Items.Cast(Of Object).Select(Function(i) i.ToString).ToArray())
+                       cbo.SelectedIndex = cbo.FindStringExact("Packaging")
+                       StockData.SelectID(StockData.Ctl(Of ComboBox)(f, "cboLocation"), d.LocationA)
+                       Dim flex = StockData.Grid(f, "flexStock")
+                       Assert.True(d.ItemRow(flex, bc, d.Box) > 0, "the box is listed")
+                       Assert.Equal(-1, d.ItemRow(flex, bc, d.Produce))
+                   End Sub)
+        End Sub
+
+        <Fact>
+        Public Sub CurrentStock_PrintOpensItsDialogAgainAfterAPreviewAndAfterItIsClosed()
+            Dim d As New StockData()
+            d.Batch("INT", d.LocationA, 10, 20)
+            Ui.Run(Sub(ui)
+                       Dim f = StockData.Open("frmCurrentStock")
+                       StockData.Click(f, "tbtnPrint")
+                       Dim dlg = SystemGlobals.Forms.GetLoadedForm("frmPrintCurrentStock")
+                       d.TickMine(StockData.Ctl(Of CheckedListBox)(dlg, "lstLocations"))
+                       StockData.Click(dlg, "btnPreview")
+                       StockData.AssertReportShown(ui)
+                       Assert.False(dlg.Visible, "the preview hides its dialog")
+                       StockData.Click(f, "tbtnPrint")
+                       Assert.True(dlg.Visible, "Print shows the dialog again")
+                       StockData.Click(dlg, "btnClose")
+                       StockData.Click(f, "tbtnPrint")
+                       Dim dlg2 = SystemGlobals.Forms.GetLoadedForm("frmPrintCurrentStock")
+                       Assert.NotSame(dlg, dlg2)
+                       Assert.True(dlg2.Visible, "Print opens a new dialog once the first is closed")
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub AdjustStock_NewTotalWritesTheDifferenceAsAnAdjustment()
             Dim d As New StockData()
             Dim bc = d.Batch("INT", d.LocationA, 100, 250)
@@ -87,6 +125,38 @@ Namespace StockControl
             Assert.Equal(60D, CDec(t.Rows(0)("QuantityTransferred")))
             Assert.Equal(10D, CDec(t.Rows(0)("UnitsTransferred")))
             Assert.Equal(60D, d.Quantity(bc, d.Produce))
+        End Sub
+
+        <Fact>
+        Public Sub TransferStock_ToATypedLocationThenPrintsTheIntakePalletsLabel()
+            ' The sample's intake pallet (990_Sample), moved to the other sample store chosen by typing its start.
+            Const bc As String = "INT000001"
+            ProcurementFixture.SignIn()
+            Dim toID = If(CInt(ProcurementFixture.Scalar("SELECT LocationID FROM PM_StockBatch WHERE Barcode = @p0", bc)) = 1, 2, 1)
+            Dim toName = CStr(ProcurementFixture.Scalar("SELECT LocationName FROM PM_Location WHERE LocationID = @p0", toID))
+            Dim printable As Boolean = False
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       ui.Answer = Function(dlg)
+                                       If dlg.GetType.Name <> "frmGoodsIntakeAccept" Then Return False
+                                       printable = StockData.Ctl(Of Button)(dlg, "btnPrint").Enabled AndAlso StockData.Ctl(Of Label)(dlg, "lblBarcode").Text = bc
+                                       dlg.Close()
+                                       Return True
+                                   End Function
+                       Dim f = StockData.Open("frmAdjustStock")
+                       StockData.Ctl(Of TextBox)(f, "txtBarcode").Text = bc
+                       StockData.Click(f, "btnGo")
+                       Dim cbo = StockData.Ctl(Of ComboBox)(f, "cboNewLocation"), txt = StockData.Ctl(Of TextBox)(f, "txtTransferReason")
+                       CType(cbo.Parent.Parent, TabControl).SelectedTab = CType(cbo.Parent, TabPage)
+                       cbo.Focus()
+                       cbo.Text = toName.Substring(0, 4)
+                       txt.Focus()
+                       Ui.Pump()
+                       txt.Text = "moved"
+                       StockData.Click(f, "btnTransfer")
+                   End Sub)
+            Assert.Equal(toID, CInt(ProcurementFixture.Scalar("SELECT LocationID FROM PM_StockBatch WHERE Barcode = @p0", bc)))
+            Assert.True(printable, "the label dialog prints the pallet's label")
         End Sub
 
         <Fact>
