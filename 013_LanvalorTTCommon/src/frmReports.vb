@@ -124,6 +124,8 @@ Public Class frmReports
                 If Not CallingForm Is Nothing Then
                     frmHide = CallingForm
                     frmHide.Hide()
+                    ' Hiding a modal form ends its dialog; Mono then leaves the forms the dialog disabled (the main window, its screens) disabled.
+                    If frmHide.Modal Then For Each f As Form In Application.OpenForms : f.Enabled = True : Next
                 End If
             End If
 

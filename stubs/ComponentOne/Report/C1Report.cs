@@ -169,6 +169,9 @@ namespace C1.C1Report
         {
             get
             {
+                // Mono's print preview leaves its preview controller on the document it showed: printed so, it would only be
+                // previewed again (no job to the printer) and the pages the preview shows disposed.
+                if (document != null && document.PrintController.IsPreview) document.PrintController = new StandardPrintController();
                 if (document != null) return document;
                 EnsureRendered();
                 var doc = new PrintDocument { DocumentName = string.IsNullOrEmpty(ReportInfo.Title) ? ReportName : ReportInfo.Title };
@@ -196,7 +199,9 @@ namespace C1.C1Report
                     {
                         var g = e.Graphics;
                         g.TranslateTransform(-e.PageSettings.HardMarginX, -e.PageSettings.HardMarginY);
-                        pages[next].Draw(g, 100f / 72f); // printer pages are in hundredths of an inch
+                        // Mono's printer page draws text in points whatever its unit (shapes in hundredths of an inch): printed in points.
+                        if (!doc.PrintController.IsPreview) g.PageUnit = GraphicsUnit.Point;
+                        pages[next].Draw(g, g.PageUnit == GraphicsUnit.Point ? 1f : 100f / 72f); // preview pages are in hundredths of an inch
                     }
                     next++;
                     e.HasMorePages = next < last;
