@@ -244,6 +244,69 @@ Namespace Dispatch
             Assert.Equal("", ProcurementFixture.ErrorsSince(logStart))
         End Sub
 
+        ''' <summary>
+        ''' Print GDN shows the print screen as a dialog (ShowDialog); its Print hides it and previews the note in the main
+        ''' window (013 frmReports): the preview and the Dispatch screen behind it stay usable.
+        ''' </summary>
+        <Fact>
+        Public Sub PrintGDN_ThePreviewAndTheScreenBehindStayUsable()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch(complete:=True)
+            s.AddLoad(dispatchID, 30, 3)
+            Dim oldMdi = SystemGlobals.Forms.AppMDIForm, host As New Form With {.IsMdiContainer = True}, usable As String = Nothing
+            Try
+                host.Show()
+                SystemGlobals.Forms.SetMDIForm(host)
+                Ui.Run(Sub(ui)
+                           ui.Answer = Function(d)
+                                           If d.GetType().Name <> "frmPrintDispatch" Then Return False
+                                           ProcurementScreens.SelectByID(ProcurementScreens.Combo(d, "cboCustomer"), s.CustomerID)
+                                           ProcurementScreens.SelectByID(ProcurementScreens.Combo(d, "cboDepot"), s.DepotID)
+                                           ProcurementScreens.SelectByID(ProcurementScreens.Combo(d, "cboDispatch"), dispatchID)
+                                           ProcurementScreens.Click(d, "btnPrint")
+                                           Return True
+                                       End Function
+                           Dim f = OpenDispatch(s)
+                           ProcurementScreens.Click(f, "btnPrintGDN")
+                           Dim preview = SystemGlobals.Forms.GetLoadedForm("frmReports")
+                           usable = preview.Name & " " & preview.Enabled & ", " & f.Name & " " & f.Enabled
+                       End Sub)
+            Finally
+                host.Dispose()
+                SystemGlobals.Forms.AppMDIForm = oldMdi
+            End Try
+            Assert.Equal("frmReports True, frmDispatch True", usable)
+        End Sub
+
+        ''' <summary>
+        ''' The note's preview prints: Print, OK in the printer dialog sends the note to the PDF printer (CUPS-PDF's PDF holds
+        ''' its text), and the preview still shows the page as before.
+        ''' </summary>
+        <Fact>
+        Public Sub PrintDispatch_ThePreviewPrintsTheNoteAndStaysAsItWas()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch(complete:=True)
+            s.AddLoad(dispatchID, 30, 3)
+            Dim since = Date.Now, shots As New List(Of Integer)
+            Ui.Run(Sub(ui)
+                       ui.Answer = Function(d)                                   ' the printer dialog: OK
+                                       d.AcceptButton.PerformClick()
+                                       Return True
+                                   End Function
+                       Dim f = Open("frmPrintDispatch")
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboCustomer"), s.CustomerID)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDepot"), s.DepotID)
+                       ProcurementScreens.SelectByID(ProcurementScreens.Combo(f, "cboDispatch"), dispatchID)
+                       ProcurementScreens.Click(f, "btnPrint")
+                       Dim preview = SystemGlobals.Forms.GetLoadedForm("frmReports")
+                       shots.Add(QCCommon.DialogDriver.Ink(Ctl(Of PrintPreviewControl)(preview, "PrintPreview")))
+                       Ctl(Of ToolStrip)(preview, "toolStripReports").Items("btnReportPrint").PerformClick()
+                       shots.Add(QCCommon.DialogDriver.Ink(Ctl(Of PrintPreviewControl)(preview, "PrintPreview")))
+                   End Sub)
+            Assert.Contains("GDN: " & s.Tag, QCCommon.DialogDriver.PrintedPdfText(since, "GDN: " & s.Tag))
+            Assert.True(shots(0) > 0 AndAlso shots(1) = shots(0), "dark pixels of the preview before and after: " & String.Join(", ", shots))
+        End Sub
+
         <Fact>
         Public Sub ViewDispatch_ReopensALorryAndPrintsTheNoteOfAnother()
             Dim s As New DispatchScenario()

@@ -253,5 +253,31 @@ Namespace QCCommon
             f.DialogResult = result
             Return True
         End Function
+
+        ''' <summary>The dark pixels a control paints (a preview: its page's text and lines).</summary>
+        Public Shared Function Ink(c As Control) As Integer
+            Using bmp As New Drawing.Bitmap(c.Width, c.Height)
+                c.DrawToBitmap(bmp, New Drawing.Rectangle(0, 0, c.Width, c.Height))
+                Return Enumerable.Range(0, bmp.Width * bmp.Height).Count(Function(i) bmp.GetPixel(i Mod bmp.Width, i \ bmp.Width).GetBrightness() < 0.3)
+            End Using
+        End Function
+
+        ''' <summary>
+        ''' The text (Ghostscript's txtwrite) of a PDF printed since the given time that holds the given text: the PDF printer
+        ''' (CUPS-PDF) writes into ~/PDF of the printing user, root here and in CI; "" when none comes within 30 seconds.
+        ''' </summary>
+        Public Shared Function PrintedPdfText(since As Date, holding As String) As String
+            Dim until = Date.Now.AddSeconds(30)
+            Do
+                For Each pdf In If(Directory.Exists("/root/PDF"), Directory.GetFiles("/root/PDF", "*.pdf"), {}).Where(Function(p) File.GetLastWriteTime(p) >= since)
+                    Dim gs = Process.Start(New ProcessStartInfo("gs", "-q -dNOPAUSE -dBATCH -sDEVICE=txtwrite -sOutputFile=- """ & pdf & """") With {.UseShellExecute = False, .RedirectStandardOutput = True})
+                    Dim text = gs.StandardOutput.ReadToEnd()
+                    gs.WaitForExit()
+                    If text.Contains(holding) Then Return text
+                Next
+                Thread.Sleep(500)
+            Loop While Date.Now < until
+            Return ""
+        End Function
     End Class
 End Namespace

@@ -198,6 +198,35 @@ Namespace QCMobile
             Assert.Equal("Two boxes of avocados received crushed.", comment)
         End Sub
 
+        ''' <summary>The check's report (View Responses > the check > View QC Check Report) prints from its preview: Print, OK in the
+        ''' printer dialog sends it to the PDF printer (CUPS-PDF's PDF holds the check's supplier), and the preview still shows
+        ''' the page as before.</summary>
+        <Fact>
+        Public Sub CheckReport_ThePreviewPrintsTheReportAndStaysAsItWas()
+            Dim supplier = NewSupplierWithChecks(1, 1)
+            Dim id = CInt(Query("SELECT MAX(ResponseID) FROM tblResponse").Rows(0)(0)), since = Date.Now
+            QcSession.Dialogs.Answer(Function(d)                             ' the printer dialog: OK
+                                         d.AcceptButton.PerformClick()
+                                         Return True
+                                     End Function)
+            Dim shots = InHost(Function(host)
+                                   SystemGlobals.myUser.LoadScreenPermissions(106)
+                                   Dim f As New frmViewResponses With {.MdiParent = host}
+                                   f.Show()
+                                   DialogDriver.Ctl(Of UltraComboEditor)(f, "cboView").Value = 1
+                                   Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridResponses")
+                                   grid.ActiveCell = grid.Rows.Cast(Of UltraGridRow).First(Function(r) CInt(r.Cells("ResponseID").Value) = id).Cells("ResponseID")
+                                   DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnViewReport").PerformClick()
+                                   Dim viewer = host.MdiChildren.OfType(Of frmViewReport)().Single()
+                                   Dim before = DialogDriver.Ink(DialogDriver.Ctl(Of PrintPreviewControl)(viewer, "PrintPreview"))
+                                   DialogDriver.Ctl(Of ToolStripButton)(viewer, "btnReportPrint").PerformClick()
+                                   Return {before, DialogDriver.Ink(DialogDriver.Ctl(Of PrintPreviewControl)(viewer, "PrintPreview"))}
+                               End Function)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Contains(CStr(supplier), DialogDriver.PrintedPdfText(since, CStr(supplier)))
+            Assert.True(shots(0) > 0 AndAlso shots(1) = shots(0), "dark pixels of the preview before and after: " & String.Join(", ", shots))
+        End Sub
+
         ''' <summary>Option 194 off: the supplier has no profile button.</summary>
         <Fact>
         Public Sub SupplierProfile_NoButtonWhenTheSupplierListOptionIsOff()
