@@ -98,6 +98,9 @@ namespace Infragistics.Win.UltraWinEditors
         protected override void OnEnabledChanged(EventArgs e) { base.OnEnabledChanged(e); Inner.Enabled = Enabled; }
         protected override void OnGotFocus(EventArgs e) { base.OnGotFocus(e); Inner.Focus(); }
         protected override void OnPaint(PaintEventArgs e) { ApplyAppearance(); base.OnPaint(e); }
+        // The editor is as tall as its text needs, whatever room a layout leaves it (a collapsed table row gives none).
+        protected override void SetBoundsCore(int x, int y, int width, int height, BoundsSpecified specified) =>
+            base.SetBoundsCore(x, y, width, Math.Max(height, Inner.PreferredSize.Height), specified);
 
         internal void ApplyAppearance()
         {

@@ -95,12 +95,17 @@ CREATE TABLE IF NOT EXISTS tblQuestionLevel (
   QuestionLevelID INT NOT NULL PRIMARY KEY,
   QuestionLevelName VARCHAR(100) NOT NULL
 );
--- System lookups a header or question row lists from (1 supplier, 2 stock code): SourceCommand names the procedure
--- that gives the items (value, text); clsDataLookup.GetLookupCommand runs it with its parameters derived.
+-- System lookups a header or question row lists from (1 supplier, 2 stock code, 3 country of origin): SourceCommand names
+-- the procedure that gives the items (value, text); clsDataLookup.GetLookupCommand runs it with its parameters derived.
 CREATE TABLE IF NOT EXISTS tblDataLookup (
   DataLookupID INT NOT NULL PRIMARY KEY,
   DataLookupName VARCHAR(100) NOT NULL,
   SourceCommand VARCHAR(200) NOT NULL
+);
+-- The countries produce comes from (system lookup 3).
+CREATE TABLE IF NOT EXISTS tblCountryOfOrigin (
+  CountryOfOriginID INT NOT NULL PRIMARY KEY,
+  CountryName VARCHAR(100) NOT NULL
 );
 -- The header rows that look up a target record (none kept: no rows).
 CREATE TABLE IF NOT EXISTS tblAssessmentHeaderTarget (

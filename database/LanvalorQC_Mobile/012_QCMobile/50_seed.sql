@@ -23,7 +23,8 @@ UPDATE tblConfig SET OptionValue = '0' WHERE OptionID IN (4, 31) AND OptionValue
 UPDATE tblConfig SET OptionValue = '2' WHERE OptionID = 198 AND OptionValue IS NULL;
 
 INSERT INTO tblDataLookup (DataLookupID, DataLookupName, SourceCommand) VALUES
-  (1, 'Supplier', 'QRY_DataLookup_Supplier'), (2, 'Stock code', 'QRY_DataLookup_StockCode');
+  (1, 'Supplier', 'QRY_DataLookup_Supplier'), (2, 'Stock code', 'QRY_DataLookup_StockCode'), (3, 'Country of origin', 'QRY_DataLookup_Country');
+INSERT INTO tblCountryOfOrigin (CountryOfOriginID, CountryName) VALUES (1, 'Kenya'), (2, 'Peru'), (3, 'South Africa'), (4, 'Spain');
 
 INSERT INTO tblQuestionLevel (QuestionLevelID, QuestionLevelName) VALUES (1, 'Question'), (2, 'Sub-question');
 
@@ -69,6 +70,8 @@ INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionT
   (8, 1, 'Firmness (kgf)', 8, 8, 4, 9, 1, 3, 4, 8, 2),
   (9, 1, 'Country of origin', 9, 9, NULL, NULL, 0, NULL, NULL, NULL, NULL),
   (10, 1, 'Ripeness stage', 10, 10, NULL, NULL, 0, NULL, NULL, NULL, NULL);
+-- A system lookup's answer is the item's ID (SAVE_ResponseQuestion's Response_SourceID): the question lists its lookup.
+UPDATE tblAssessmentQuestion SET DataLookupID = 3 WHERE AssessmentQuestionID = 9;
 
 -- Firmness samples: 4 to 9 kgf is green, 3 to 4 amber; outside the green limits red.
 INSERT INTO tblAssessmentSampleConstraint (AssessmentQuestionID, ConstraintOrder, SampleConstraint_Numeric_Min, SampleConstraint_Numeric_Max, QAFlagID) VALUES

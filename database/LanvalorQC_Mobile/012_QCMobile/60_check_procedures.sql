@@ -47,7 +47,7 @@ CREATE OR REPLACE PROCEDURE QRY_DataLookup_SourceCommand(DataLookupID INT)
 BEGIN
   SELECT l.SourceCommand FROM tblDataLookup l WHERE l.DataLookupID = DataLookupID;
 END//
--- The items of the supplier and stock code lookups.
+-- The items of the supplier, stock code and country of origin lookups.
 CREATE OR REPLACE PROCEDURE QRY_DataLookup_Supplier()
 BEGIN
   SELECT s.SupplierID, s.SupplierName FROM tblSupplier s ORDER BY s.SupplierName;
@@ -55,6 +55,10 @@ END//
 CREATE OR REPLACE PROCEDURE QRY_DataLookup_StockCode()
 BEGIN
   SELECT c.StockCodeID, CONCAT(c.StockCode, ' ', c.StockCodeDescription) FROM tblStockCode c WHERE c.Deleted = 0 ORDER BY c.StockCode;
+END//
+CREATE OR REPLACE PROCEDURE QRY_DataLookup_Country()
+BEGIN
+  SELECT c.CountryOfOriginID, c.CountryName FROM tblCountryOfOrigin c ORDER BY c.CountryName;
 END//
 CREATE OR REPLACE PROCEDURE QRY_AssessmentHeader_GetLookupTargetType(AssessmentHeaderID INT)
 BEGIN
