@@ -156,5 +156,34 @@ Namespace QCCommon
             Assert.Contains("Intake Check", shown(2).Split(","c))
             Assert.DoesNotContain("DataRowView", shown(2))
         End Sub
+
+        ''' <summary>The hotsheet screen, opened from its menu, shows its filter's "Filter by" and "Filter for" lists once "Filter
+        ''' data" is ticked.</summary>
+        <Fact>
+        Public Sub HotsheetFilterTicked_ShowsItsLists()
+            Dim heights As Integer() = Nothing
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmPrintHotsheet Then Return False
+                                         Dim filter = DialogDriver.Ctl(Of ctlReportFilter)(d, "uxReportFilter")
+                                         Application.DoEvents()
+                                         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(DialogDriver.Ctl(Of CheckBox)(filter, "uxFilterTierOne"), {EventArgs.Empty})
+                                         Application.DoEvents()
+                                         heights = {"uxFilterBy", "uxFilterFor"}.Select(Function(n) DialogDriver.Ctl(Of UltraComboEditor)(filter, n).Height).ToArray()
+                                         d.Close()
+                                         Return True
+                                     End Function)
+            QcSession.Run(Sub()
+                              ' At QC Mobile's "Small" font size, the one its main window gives an unset size.
+                              Dim size = SystemGlobals.QMSSettings("FontSize")
+                              SystemGlobals.QMSSettings("FontSize") = 9.0F
+                              Try
+                                  SystemGlobals.myForms.Show("Lanvalor.QC.Common.dll", "frmPrintHotsheet", False)
+                              Finally
+                                  SystemGlobals.QMSSettings("FontSize") = size
+                              End Try
+                          End Sub)
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Assert.All(heights, Sub(h) Assert.InRange(h, 15, 40))
+        End Sub
     End Class
 End Namespace

@@ -47,11 +47,11 @@ Namespace QCMobile
         End Sub
 
         ''' <summary>
-        ''' A double-click on a grid cell as the mouse gives it: each press and release goes to the window under the pointer,
-        ''' the grid, or the cell's editor that the first click opened there; a second press on the same window is the
-        ''' double-click message the display driver makes of it. The grid is shown on its tab first, as a user does.
+        ''' A double-click (or one click) on a grid cell as the mouse gives it: each press and release goes to the window under
+        ''' the pointer, the grid, or the cell's editor that the first click opened there; a second press on the same window is
+        ''' the double-click message the display driver makes of it. The grid is shown on its tab first, as a user does.
         ''' </summary>
-        Private Shared Sub DoubleClick(grid As UltraGrid, cell As UltraGridCell)
+        Private Shared Sub DoubleClick(grid As UltraGrid, cell As UltraGridCell, Optional clicks As Integer = 2)
             Dim page = grid.Parent
             While page IsNot Nothing AndAlso TypeOf page IsNot TabPage : page = page.Parent : End While
             If page IsNot Nothing Then DirectCast(page.Parent, TabControl).SelectedTab = DirectCast(page, TabPage)
@@ -66,7 +66,7 @@ Namespace QCMobile
             Assert.False(at.IsEmpty, "cell " & cell.Column.Key & " of " & grid.Name & " is not shown")
             Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
             Dim first As Control = Nothing
-            For i = 1 To 2
+            For i = 1 To clicks
                 Dim target As Control = grid
                 Do
                     Dim child = target.GetChildAtPoint(target.PointToClient(grid.PointToScreen(at)))
@@ -291,6 +291,108 @@ Namespace QCMobile
             Finally
                 Query("UPDATE tblAssessmentQuestion SET ResponseRequired = 0 WHERE AssessmentQuestionID = 2")
             End Try
+        End Sub
+
+        ''' <summary>Opens a new intake check (not started) in the host, as its menu row does.</summary>
+        Private Shared Function OpenIntakeCheck(host As Form) As Form
+            SystemGlobals.myForms.CustomAction = "AssessmentTypeID=1"
+            SystemGlobals.myForms.Show("Lanvalor.QC.Mobile.exe", "frmAssessment", True)
+            Application.DoEvents()
+            Return host.MdiChildren.Single()
+        End Function
+
+        ''' <summary>
+        ''' A supplier typed that is not in the supplier list: clicking another header row is refused once ("Select combo item."),
+        ''' the supplier stays in edit with the text typed; the main window taking the focus back as the message closes (its
+        ''' activation) does not ask again.
+        ''' </summary>
+        <Fact>
+        Public Sub SupplierTypedOffTheList_LeavingItIsRefusedOnce()
+            Dim asked As Integer
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmMessageBox OrElse DialogDriver.TextOf(d) <> SystemGlobals.myResources.LookupResource("MSG_SelectComboItem") Then Return False
+                                         asked += 1
+                                         Return DialogDriver.Reply(d, DialogResult.OK)
+                                     End Function)
+            Dim kept = QcSession.Run(Function()
+                                         Dim host As New Form With {.IsMdiContainer = True}
+                                         host.Show()
+                                         SystemGlobals.myForms.SetMDIForm(host)
+                                         Try
+                                             Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
+                                             Dim supplier = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
+                                             DoubleClick(grid, supplier, 1)
+                                             Dim editor = DirectCast(grid, DataGridView).EditingControl
+                                             Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                                             For Each ch In "Fresh Farms"   ' WM_CHAR to the list's text box
+                                                 Dim box = If(editor.Controls.OfType(Of TextBoxBase).FirstOrDefault(), editor)
+                                                 wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+                                             Next
+                                             DoubleClick(grid, RowOf(grid, "AssessmentHeaderID", 2).Cells("Response"), 1)
+                                             wndProc.Invoke(host, {Message.Create(host.Handle, &H6, New IntPtr(1), IntPtr.Zero)})   ' WM_ACTIVATE
+                                             Application.DoEvents()
+                                             Return grid.ActiveCell Is supplier AndAlso supplier.IsInEditMode AndAlso supplier.Text = "Fresh Farms"
+                                         Finally
+                                             host.Dispose()
+                                         End Try
+                                     End Function)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal(1, asked)
+            Assert.True(kept, "the supplier is no longer in edit with its text")
+        End Sub
+
+        ''' <summary>The country of origin (a system lookup question) typed from its list is saved with the check as the item.</summary>
+        <Fact>
+        Public Sub CountryOfOrigin_TypedFromItsList_IsSavedWithTheCheck()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK))
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
+                                  TypeAnswer(f, 9, "Kenya")
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Dim answers = Query("SELECT q.AssessmentQuestionID, q.Response, q.SourceID FROM tblResponseQuestion q JOIN tblResponseHeader h ON h.ResponseID = q.ResponseID WHERE h.Response = @p0 ORDER BY q.AssessmentQuestionID", awb)
+            Assert.Equal(10, answers.Rows.Count)
+            Assert.Equal("Kenya:1", answers.Rows(8)(1).ToString & ":" & answers.Rows(8)(2).ToString)
+        End Sub
+
+        ''' <summary>The supplier's lookup popup (its cell button) shows a picture on each of its five buttons.</summary>
+        <Fact>
+        Public Sub SupplierLookupPopup_ItsButtonsShowTheirPictures()
+            Dim blank As New List(Of String), shown As Boolean
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmComboPopup Then Return False
+                                         shown = True
+                                         For Each b In {"btnFirst", "btnPrevious", "btnNext", "btnLast", "btnClose"}.Select(Function(n) DialogDriver.Ctl(Of Button)(d, n))
+                                             Dim img = TryCast(b.Image, Drawing.Bitmap)
+                                             If b.Text = "" AndAlso (img Is Nothing OrElse Not Enumerable.Range(0, img.Width * img.Height).Any(Function(i) img.GetPixel(i Mod img.Width, i \ img.Width).A > 0)) Then blank.Add(b.Name)
+                                         Next
+                                         Return DialogDriver.Reply(d, DialogResult.Cancel)
+                                     End Function)
+            QcSession.Run(Sub()
+                              Dim host As New Form With {.IsMdiContainer = True}
+                              host.Show()
+                              SystemGlobals.myForms.SetMDIForm(host)
+                              Try
+                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
+                                  grid.ActiveCell = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
+                                  Dim popup = grid.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Control).Last()
+                                  GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(popup, {EventArgs.Empty})
+                              Finally
+                                  host.Dispose()
+                              End Try
+                          End Sub)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.True(shown, "no lookup popup")
+            Assert.Empty(blank)
         End Sub
 
     End Class
