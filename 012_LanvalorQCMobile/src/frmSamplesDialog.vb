@@ -54,6 +54,8 @@ Public Class frmSamplesDialog
             Dim intDecimals As Integer
 
             FormatControls(Me)
+            ' Mono's NumericUpDown raises no KeyUp of its own (its text box has the keys): Enter there adds the sample.
+            If Type.GetType("Mono.Runtime") IsNot Nothing Then AddHandler numSample.Controls.OfType(Of TextBox).Single().KeyUp, AddressOf numSample_KeyUp
             '   expand and center on mdi form
             Dim fontSize As Single = QMSSettings("FontSize")
             Font = New Font("Verdana", fontSize)

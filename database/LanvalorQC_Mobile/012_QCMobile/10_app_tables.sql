@@ -107,6 +107,19 @@ CREATE TABLE IF NOT EXISTS tblCountryOfOrigin (
   CountryOfOriginID INT NOT NULL PRIMARY KEY,
   CountryName VARCHAR(100) NOT NULL
 );
+-- Custom lookups (a question's CustomLookupID) and their items; a lookup the code asks for by name has a SysLookupName.
+CREATE TABLE IF NOT EXISTS tblCustomLookup (
+  CustomLookupID INT NOT NULL PRIMARY KEY,
+  CustomLookupName VARCHAR(100) NOT NULL,
+  SysLookupName VARCHAR(100) NULL
+);
+CREATE TABLE IF NOT EXISTS tblCustomLookupItem (
+  CustomLookupItemID INT NOT NULL PRIMARY KEY,
+  CustomLookupID INT NOT NULL,
+  LookupText VARCHAR(200) NOT NULL,
+  QAFlagID INT NULL,
+  ItemOrder INT NOT NULL
+);
 -- The header rows that look up a target record (none kept: no rows).
 CREATE TABLE IF NOT EXISTS tblAssessmentHeaderTarget (
   AssessmentHeaderTargetID INT AUTO_INCREMENT PRIMARY KEY,

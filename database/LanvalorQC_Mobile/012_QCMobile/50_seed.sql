@@ -72,6 +72,12 @@ INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionT
   (10, 1, 'Ripeness stage', 10, 10, NULL, NULL, 0, NULL, NULL, NULL, NULL);
 -- A system lookup's answer is the item's ID (SAVE_ResponseQuestion's Response_SourceID): the question lists its lookup.
 UPDATE tblAssessmentQuestion SET DataLookupID = 3 WHERE AssessmentQuestionID = 9;
+-- A custom lookup's answer is its item's ID too: Ripeness stage lists custom lookup 1. Lookup 2 names the QAS spec's flags.
+UPDATE tblAssessmentQuestion SET CustomLookupID = 1 WHERE AssessmentQuestionID = 10;
+INSERT INTO tblCustomLookup (CustomLookupID, CustomLookupName, SysLookupName) VALUES (1, 'Ripeness stage', NULL), (2, 'QAS assessment', 'QAS_Assessment');
+INSERT INTO tblCustomLookupItem (CustomLookupItemID, CustomLookupID, LookupText, QAFlagID, ItemOrder) VALUES
+  (1, 1, 'Unripe', NULL, 1), (2, 1, 'Breaking', NULL, 2), (3, 1, 'Ripe', NULL, 3), (4, 1, 'Overripe', NULL, 4),
+  (5, 2, 'Accept', 1, 1), (6, 2, 'Hold', 2, 2), (7, 2, 'Reject', 3, 3);
 
 -- Firmness samples: 4 to 9 kgf is green, 3 to 4 amber; outside the green limits red.
 INSERT INTO tblAssessmentSampleConstraint (AssessmentQuestionID, ConstraintOrder, SampleConstraint_Numeric_Min, SampleConstraint_Numeric_Max, QAFlagID) VALUES

@@ -60,6 +60,11 @@ CREATE OR REPLACE PROCEDURE QRY_DataLookup_Country()
 BEGIN
   SELECT c.CountryOfOriginID, c.CountryName FROM tblCountryOfOrigin c ORDER BY c.CountryName;
 END//
+-- 011 clsDataLookup.GetLookupCommand: a custom lookup's items (value, text).
+CREATE OR REPLACE PROCEDURE QRY_CustomLookupItem_Combo(CustomLookupID INT)
+BEGIN
+  SELECT i.CustomLookupItemID, i.LookupText FROM tblCustomLookupItem i WHERE i.CustomLookupID = CustomLookupID ORDER BY i.ItemOrder;
+END//
 CREATE OR REPLACE PROCEDURE QRY_AssessmentHeader_GetLookupTargetType(AssessmentHeaderID INT)
 BEGIN
   SELECT t.AssessmentTargetTypeID, t.LookupSP, t.SourceObjectColumn FROM tblAssessmentHeaderTarget t

@@ -56,4 +56,10 @@ BEGIN
    WHERE a.Active AND a.AssessmentStatusID = 3
    ORDER BY a.AssessmentID;
 END//
+-- 011 clsLookupAdmin.GetNamedLookupItems (the spec's flag headings): the items of the custom lookup with that name.
+CREATE OR REPLACE PROCEDURE QRY_CustomLookupItem_NamedList(SysLookupName VARCHAR(100))
+BEGIN
+  SELECT i.CustomLookupItemID, i.LookupText, i.QAFlagID FROM tblCustomLookupItem i
+    JOIN tblCustomLookup l ON l.CustomLookupID = i.CustomLookupID WHERE l.SysLookupName = SysLookupName ORDER BY i.ItemOrder;
+END//
 DELIMITER ;

@@ -439,9 +439,9 @@ Namespace QCMobile
             Assert.True(kept, "the supplier is no longer in edit with its text")
         End Sub
 
-        ''' <summary>The country of origin (a system lookup question) typed from its list is saved with the check as the item.</summary>
+        ''' <summary>The country of origin (a system lookup question) and the ripeness stage (a custom lookup) typed from their lists are saved with the check as the items.</summary>
         <Fact>
-        Public Sub CountryOfOrigin_TypedFromItsList_IsSavedWithTheCheck()
+        Public Sub CountryOfOriginAndRipeness_TypedFromTheirLists_AreSavedWithTheCheck()
             Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
             QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK))
             QcSession.Run(Sub()
@@ -451,6 +451,7 @@ Namespace QCMobile
                               Try
                                   Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
                                   TypeAnswer(f, 9, "Kenya")
+                                  TypeAnswer(f, 10, "Ripe")
                                   DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
                               Finally
                                   host.Dispose()
@@ -460,6 +461,7 @@ Namespace QCMobile
             Dim answers = Query("SELECT q.AssessmentQuestionID, q.Response, q.SourceID FROM tblResponseQuestion q JOIN tblResponseHeader h ON h.ResponseID = q.ResponseID WHERE h.Response = @p0 ORDER BY q.AssessmentQuestionID", awb)
             Assert.Equal(10, answers.Rows.Count)
             Assert.Equal("Kenya:1", answers.Rows(8)(1).ToString & ":" & answers.Rows(8)(2).ToString)
+            Assert.Equal("Ripe:3", answers.Rows(9)(1).ToString & ":" & answers.Rows(9)(2).ToString)
         End Sub
 
         ''' <summary>The supplier's lookup popup (its cell button) shows a picture on each of its five buttons.</summary>

@@ -26,6 +26,8 @@ Namespace QCMobile
                 Assert.Contains("Avocado arrival check v1 Intake Check", spec)
                 Assert.Contains("7 Fruit count per box Whole number 18 to 24", spec)
                 Assert.Contains("Firmness (kgf) Sample 3 to 4 Amber", spec)
+                ' its flag headings are the named lookup's items
+                Assert.Contains("ACCEPT HOLD REJECT", spec)
                 Dim kept = Query("SELECT SpecReportFileName, SpecReportImage FROM QAS_Specification WHERE AssessmentGUID = @p0", specGuid.ToString)
                 Assert.Equal("Assessment_1.pdf", kept.Rows(0)("SpecReportFileName"))
                 Assert.Equal(pdf.ToArray, DirectCast(kept.Rows(0)("SpecReportImage"), Byte()))

@@ -39,6 +39,22 @@ Namespace QCMobile
             Assert.Equal({1, 2, 3, 3, 1}, flags)
         End Sub
 
+        ''' <summary>A sample typed into the number box's text (where Mono's NumericUpDown takes the keys) and Enter is added to the list.</summary>
+        <Fact>
+        Public Sub SampleTypedIntoTheNumberBox_EnterAddsItToTheList()
+            QcSession.Dialogs.Answer(Function(d) False)
+            Dim listed = QcSession.Run(Function()
+                                           Using f = QCMobileJobTests.SamplesDialog()
+                                               f.Show()
+                                               Dim text = DialogDriver.Ctl(Of NumericUpDown)(f, "numSample").Controls.OfType(Of TextBox).Single()
+                                               text.Text = "6.2"
+                                               GetType(Control).GetMethod("OnKeyUp", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(text, {New KeyEventArgs(Keys.Enter)})
+                                               Return f.SamplesDataTable.Rows.Cast(Of DataRow).Select(Function(r) CDbl(r("Sample_Numeric"))).ToArray()
+                                           End Using
+                                       End Function)
+            Assert.Equal({6.2}, listed)
+        End Sub
+
         <Fact>
         Public Sub SampleLimits_FormulaLimitsReadOtherAnswersAndTheHeader()
             ' A question whose samples must lie between a quarter of question 7's answer and the header's received
