@@ -173,11 +173,9 @@ namespace RentaRio
                 case CustomDropDownStyle.StandardList:
                 case CustomDropDownStyle.List:
                     return ComboBoxStyle.DropDownList;
-                // Simple and SimpleCombo are one-line combos (22 px high on every form) that are typed into
-                // or dropped down: an edit box with a list.
                 case CustomDropDownStyle.ListBox:
                     return ComboBoxStyle.Simple;
-                default:
+                default: // Simple and SimpleCombo too: one-line combos (22 px high on every form), typed into or dropped down
                     return ComboBoxStyle.DropDown;
             }
         }
