@@ -311,26 +311,20 @@ Namespace QCMobile
                                          End If
                                          Return TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK)
                                      End Function)
-            Dim action = QcSession.Run(Function()
-                                           Dim host As New Form With {.IsMdiContainer = True, .Size = New Drawing.Size(1280, 1000)}
-                                           host.Show()
-                                           SystemGlobals.myForms.SetMDIForm(host)
-                                           Try
-                                               Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
-                                               f.Size = host.ClientSize   ' wide enough to show the comment column
-                                               TypeAnswer(f, 2, "Y")
-                                               TypeAnswer(f, 7, "20")
-                                               Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
-                                               DoubleClick(grid, RowOf(grid, "AssessmentQuestionID", 2).Cells("QuestionComment"), 1)
-                                               ClickCellButton(f, "")
-                                               DialogDriver.Ctl(Of RadioButton)(f, "radQAAmber").Checked = True
-                                               Dim chosen = DialogDriver.Ctl(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(f, "cboAction").Text
-                                               DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnComplete").PerformClick()
-                                               Return chosen
-                                           Finally
-                                               host.Dispose()
-                                           End Try
-                                       End Function)
+            Dim action = InHost(Function(host)
+                                    host.Size = New Drawing.Size(1280, 1000)
+                                    Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
+                                    f.Size = host.ClientSize   ' wide enough to show the comment column
+                                    TypeAnswer(f, 2, "Y")
+                                    TypeAnswer(f, 7, "20")
+                                    Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
+                                    DoubleClick(grid, RowOf(grid, "AssessmentQuestionID", 2).Cells("QuestionComment"), 1)
+                                    ClickCellButton(f, "")
+                                    DialogDriver.Ctl(Of RadioButton)(f, "radQAAmber").Checked = True
+                                    Dim chosen = DialogDriver.Ctl(Of Infragistics.Win.UltraWinEditors.UltraComboEditor)(f, "cboAction").Text
+                                    DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnComplete").PerformClick()
+                                    Return chosen
+                                End Function, False)
             Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
             Assert.Equal({"Corner boards crushed", "Stretch wrap torn", "Wet cartons"}, listed)
             Assert.Equal("Accept with concession", action)
@@ -370,22 +364,15 @@ Namespace QCMobile
                                          If DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_ConfirmDelete") Then Return DialogDriver.Reply(d, DialogResult.Yes)
                                          Return DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK)
                                      End Function)
-            QcSession.Run(Sub()
-                              Dim host As New Form With {.IsMdiContainer = True}
-                              host.Show()
-                              SystemGlobals.myForms.SetMDIForm(host)
-                              Try
-                                  Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
-                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
-                                  For i = 1 To 2
-                                      grid.ActiveCell = RowOf(grid, "AssessmentQuestionID", 8).Cells("Response")
-                                      ClickCellButton(f, "S")
-                                      DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
-                                  Next
-                              Finally
-                                  host.Dispose()
-                              End Try
-                          End Sub)
+            InHost(Sub(host)
+                       Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
+                       Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment")
+                       For i = 1 To 2
+                           grid.ActiveCell = RowOf(grid, "AssessmentQuestionID", 8).Cells("Response")
+                           ClickCellButton(f, "S")
+                           DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+                       Next
+                   End Sub, False)
             Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
             Dim samples = Query("SELECT s.Sample_Numeric FROM tblResponseQuestionSample s JOIN tblResponseHeader h ON h.ResponseID = s.ResponseID WHERE h.Response = @p0 ORDER BY s.ResponseSampleID", awb)
             Assert.Equal({5.9, 7.1, 6.0}, samples.Rows.Cast(Of DataRow).Select(Function(r) Math.Round(CDbl(r(0)), 1)).ToArray())
@@ -412,28 +399,21 @@ Namespace QCMobile
                                          asked += 1
                                          Return DialogDriver.Reply(d, DialogResult.OK)
                                      End Function)
-            Dim kept = QcSession.Run(Function()
-                                         Dim host As New Form With {.IsMdiContainer = True}
-                                         host.Show()
-                                         SystemGlobals.myForms.SetMDIForm(host)
-                                         Try
-                                             Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
-                                             Dim supplier = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
-                                             DoubleClick(grid, supplier, 1)
-                                             Dim editor = DirectCast(grid, DataGridView).EditingControl
-                                             Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-                                             For Each ch In "Fresh Farms"   ' WM_CHAR to the list's text box
-                                                 Dim box = If(editor.Controls.OfType(Of TextBoxBase).FirstOrDefault(), editor)
-                                                 wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
-                                             Next
-                                             DoubleClick(grid, RowOf(grid, "AssessmentHeaderID", 2).Cells("Response"), 1)
-                                             wndProc.Invoke(host, {Message.Create(host.Handle, &H6, New IntPtr(1), IntPtr.Zero)})   ' WM_ACTIVATE
-                                             Application.DoEvents()
-                                             Return grid.ActiveCell Is supplier AndAlso supplier.IsInEditMode AndAlso supplier.Text = "Fresh Farms"
-                                         Finally
-                                             host.Dispose()
-                                         End Try
-                                     End Function)
+            Dim kept = InHost(Function(host)
+                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
+                                  Dim supplier = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
+                                  DoubleClick(grid, supplier, 1)
+                                  Dim editor = DirectCast(grid, DataGridView).EditingControl
+                                  Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                                  For Each ch In "Fresh Farms"   ' WM_CHAR to the list's text box
+                                      Dim box = If(editor.Controls.OfType(Of TextBoxBase).FirstOrDefault(), editor)
+                                      wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+                                  Next
+                                  DoubleClick(grid, RowOf(grid, "AssessmentHeaderID", 2).Cells("Response"), 1)
+                                  wndProc.Invoke(host, {Message.Create(host.Handle, &H6, New IntPtr(1), IntPtr.Zero)})   ' WM_ACTIVATE
+                                  Application.DoEvents()
+                                  Return grid.ActiveCell Is supplier AndAlso supplier.IsInEditMode AndAlso supplier.Text = "Fresh Farms"
+                              End Function, False)
             Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
             Assert.Equal(1, asked)
             Assert.True(kept, "the supplier is no longer in edit with its text")
@@ -444,19 +424,12 @@ Namespace QCMobile
         Public Sub CountryOfOriginAndRipeness_TypedFromTheirLists_AreSavedWithTheCheck()
             Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
             QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK))
-            QcSession.Run(Sub()
-                              Dim host As New Form With {.IsMdiContainer = True}
-                              host.Show()
-                              SystemGlobals.myForms.SetMDIForm(host)
-                              Try
-                                  Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
-                                  TypeAnswer(f, 9, "Kenya")
-                                  TypeAnswer(f, 10, "Ripe")
-                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
-                              Finally
-                                  host.Dispose()
-                              End Try
-                          End Sub)
+            InHost(Sub(host)
+                       Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
+                       TypeAnswer(f, 9, "Kenya")
+                       TypeAnswer(f, 10, "Ripe")
+                       DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+                   End Sub, False)
             Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
             Dim answers = Query("SELECT q.AssessmentQuestionID, q.Response, q.SourceID FROM tblResponseQuestion q JOIN tblResponseHeader h ON h.ResponseID = q.ResponseID WHERE h.Response = @p0 ORDER BY q.AssessmentQuestionID", awb)
             Assert.Equal(10, answers.Rows.Count)
@@ -477,19 +450,12 @@ Namespace QCMobile
                                          Next
                                          Return DialogDriver.Reply(d, DialogResult.Cancel)
                                      End Function)
-            QcSession.Run(Sub()
-                              Dim host As New Form With {.IsMdiContainer = True}
-                              host.Show()
-                              SystemGlobals.myForms.SetMDIForm(host)
-                              Try
-                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
-                                  grid.ActiveCell = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
-                                  Dim popup = grid.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Control).Last()
-                                  GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(popup, {EventArgs.Empty})
-                              Finally
-                                  host.Dispose()
-                              End Try
-                          End Sub)
+            InHost(Sub(host)
+                       Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
+                       grid.ActiveCell = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
+                       Dim popup = grid.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Control).Last()
+                       GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(popup, {EventArgs.Empty})
+                   End Sub, False)
             Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
             Assert.True(shown, "no lookup popup")
             Assert.Empty(blank)

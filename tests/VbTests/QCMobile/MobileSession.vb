@@ -93,6 +93,31 @@ Namespace QCMobile
             Return False
         End Function
 
+        ''' <summary>Runs a job in an MDI host as QC Mobile's main window, where the screens open; closes them after (with
+        ''' closeScreens False the host is only disposed).</summary>
+        Protected Shared Function InHost(Of T)(job As Func(Of Windows.Forms.Form, T), Optional closeScreens As Boolean = True) As T
+            Return QcSession.Run(Function()
+                                     Dim host As New Windows.Forms.Form With {.IsMdiContainer = True}
+                                     host.Show()
+                                     SystemGlobals.myForms.SetMDIForm(host)
+                                     Try
+                                         Return job(host)
+                                     Finally
+                                         If closeScreens Then
+                                             For Each c In host.MdiChildren : c.Close() : Next
+                                         End If
+                                         host.Dispose()
+                                     End Try
+                                 End Function)
+        End Function
+
+        Protected Shared Sub InHost(job As Action(Of Windows.Forms.Form), Optional closeScreens As Boolean = True)
+            InHost(Function(host)
+                       job(host)
+                       Return True
+                   End Function, closeScreens)
+        End Sub
+
     End Class
 
 End Namespace

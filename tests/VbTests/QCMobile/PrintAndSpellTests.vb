@@ -76,21 +76,6 @@ Namespace QCMobile
             QcSession.Run(Sub() Call New clsCache(Of Object)("Config").Clear())
         End Sub
 
-        ''' <summary>Runs a job in an MDI host as QC Mobile's main window, where the screens open; closes them all after.</summary>
-        Private Shared Function InHost(Of T)(job As Func(Of Form, T)) As T
-            Return QcSession.Run(Function()
-                                     Dim host As New Form With {.IsMdiContainer = True}
-                                     host.Show()
-                                     SystemGlobals.myForms.SetMDIForm(host)
-                                     Try
-                                         Return job(host)
-                                     Finally
-                                         For Each c In host.MdiChildren : c.Close() : Next
-                                         host.Dispose()
-                                     End Try
-                                 End Function)
-        End Function
-
         ''' <summary>Runs a job on a check type opened in the host.</summary>
         Private Shared Function OnCheck(Of T)(assessmentTypeId As Integer, job As Func(Of Form, Form, T)) As T
             Return InHost(Function(host) job(host, OpenCheck(host, assessmentTypeId)))
