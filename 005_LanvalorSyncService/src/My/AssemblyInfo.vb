@@ -1,0 +1,9 @@
+Imports System.Reflection
+
+' My.Application.Info.Description is the application name (SystemGlobals.ApplicationName).
+<Assembly: AssemblyTitle("Lanvalor.Sync.Service")>
+<Assembly: AssemblyDescription("Lanvalor Sync Service")>
+<Assembly: AssemblyCompany("RentaRio Software Limited")>
+<Assembly: AssemblyProduct("Lanvalor QC")>
+<Assembly: AssemblyVersion("1.0.0.0")>
+<Assembly: AssemblyFileVersion("1.0.0.0")>
