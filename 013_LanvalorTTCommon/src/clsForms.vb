@@ -485,7 +485,9 @@ Public Class MyFormCollection
         Dim i As Integer
 
         ' When already loaded, every listed form with that name is shown (a report preview hides its
-        ' calling form) and activated, which brings an MDI child to the front.
+        ' calling form) and activated, which brings an MDI child to the front. It is sent back first:
+        ' Mono lists a hidden MDI child first as it shows it, before its window is mapped, so the window
+        ' stays behind and Activate, finding it first, does not raise it.
         If Not IsLoaded(frmName) Then
             If SubClass <> "" Then
                 Try
@@ -555,7 +557,7 @@ Public Class MyFormCollection
         Else
             For i = 0 To List.Count - 1
                 frm = CType(List.Item(i), Form)
-                If frm.Name = frmName Then frm.Show() : frm.Activate()
+                If frm.Name = frmName Then frm.Show() : frm.SendToBack() : frm.Activate()
             Next
         End If
 

@@ -171,6 +171,21 @@ Namespace StockControl
             m.Invoke(txt, New Object() {New KeyEventArgs(Keys.Enter)})
             Ui.Pump()
         End Sub
+
+        Private Declare Function XQueryTree Lib "libX11" (ByVal d As IntPtr, ByVal w As IntPtr, ByRef root As IntPtr, ByRef parent As IntPtr, ByRef children As IntPtr, ByRef n As Integer) As Integer
+
+        ''' <summary>The child of a control whose window is on top on the screen (X's stacking order, not the Controls order).</summary>
+        Public Shared Function TopWindow(ByVal c As Control) As Control
+            Dim dpy = CType(System.Type.GetType("System.Windows.Forms.XplatUIX11, System.Windows.Forms").GetProperty("Display", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing), IntPtr)
+            Dim root, parent, kids As IntPtr, n As Integer
+            XQueryTree(dpy, c.Handle, root, parent, kids, n)
+            Dim top = Runtime.InteropServices.Marshal.ReadIntPtr(kids, (n - 1) * IntPtr.Size)
+            For Each k As Control In c.Controls
+                XQueryTree(dpy, k.Handle, root, parent, kids, n)
+                If parent = top Then Return k
+            Next
+            Return Nothing
+        End Function
     End Class
 
 End Namespace
