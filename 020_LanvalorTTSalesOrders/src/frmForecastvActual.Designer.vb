@@ -478,35 +478,35 @@ Partial Class frmForecastvActual
         '
         resources.ApplyResources(Me.chkASTYAccepted, "chkASTYAccepted")
         Me.chkASTYAccepted.Name = "chkASTYAccepted"
-        Me.chkASTYAccepted.Tag = "9;ASTY Accepted"
+        Me.chkASTYAccepted.Tag = "11;ASTY Accepted"
         Me.chkASTYAccepted.UseVisualStyleBackColor = True
         '
         'chkRejected
         '
         resources.ApplyResources(Me.chkRejected, "chkRejected")
         Me.chkRejected.Name = "chkRejected"
-        Me.chkRejected.Tag = "8;Rejected"
+        Me.chkRejected.Tag = "10;Rejected"
         Me.chkRejected.UseVisualStyleBackColor = True
         '
         'chkAccepted
         '
         resources.ApplyResources(Me.chkAccepted, "chkAccepted")
         Me.chkAccepted.Name = "chkAccepted"
-        Me.chkAccepted.Tag = "7;Accepted"
+        Me.chkAccepted.Tag = "9;Accepted"
         Me.chkAccepted.UseVisualStyleBackColor = True
         '
         'chkDispatched
         '
         resources.ApplyResources(Me.chkDispatched, "chkDispatched")
         Me.chkDispatched.Name = "chkDispatched"
-        Me.chkDispatched.Tag = "6;Dispatched"
+        Me.chkDispatched.Tag = "8;Dispatched"
         Me.chkDispatched.UseVisualStyleBackColor = True
         '
         'chkConfirmed
         '
         resources.ApplyResources(Me.chkConfirmed, "chkConfirmed")
         Me.chkConfirmed.Name = "chkConfirmed"
-        Me.chkConfirmed.Tag = "5;Confirmed"
+        Me.chkConfirmed.Tag = "7;Confirmed"
         Me.chkConfirmed.UseVisualStyleBackColor = True
         '
         'chkProvisional
@@ -515,7 +515,7 @@ Partial Class frmForecastvActual
         Me.chkProvisional.Checked = True
         Me.chkProvisional.CheckState = System.Windows.Forms.CheckState.Checked
         Me.chkProvisional.Name = "chkProvisional"
-        Me.chkProvisional.Tag = "4;Provisional"
+        Me.chkProvisional.Tag = "6;Provisional"
         Me.chkProvisional.UseVisualStyleBackColor = True
         '
         'chkAvailable
@@ -524,7 +524,7 @@ Partial Class frmForecastvActual
         Me.chkAvailable.Checked = True
         Me.chkAvailable.CheckState = System.Windows.Forms.CheckState.Checked
         Me.chkAvailable.Name = "chkAvailable"
-        Me.chkAvailable.Tag = "1;Available"
+        Me.chkAvailable.Tag = "2;Available"
         Me.chkAvailable.UseVisualStyleBackColor = True
         '
         'chkProgram

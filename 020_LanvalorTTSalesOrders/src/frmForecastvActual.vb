@@ -1158,21 +1158,21 @@ OnExit:
 
                                 Case 1
 
-                                    ' Tags have the form "digit;title". The digit is added to
-                                    ' a block's start column, so it can only be 0 to 9.
-                                    ' "4;Provisional" gives offset 4 and title "Provisional".
-                                    detailA.ColumnID = Strings.Left(currControl.Tag, 1)
-                                    detailA.Title = Strings.Right(currControl.Tag, Len(currControl.Tag) - 2)
+                                    ' Tags have the form "offset;title". The offset is added to
+                                    ' a block's start column.
+                                    ' "6;Provisional" gives offset 6 and title "Provisional".
+                                    detailA.ColumnID = Strings.Split(currControl.Tag, ";")(0)
+                                    detailA.Title = Strings.Split(currControl.Tag, ";")(1)
 
                                 Case 2
 
-                                    detailB.ColumnID = Strings.Left(currControl.Tag, 1)
-                                    detailB.Title = Strings.Right(currControl.Tag, Len(currControl.Tag) - 2)
+                                    detailB.ColumnID = Strings.Split(currControl.Tag, ";")(0)
+                                    detailB.Title = Strings.Split(currControl.Tag, ";")(1)
 
                                 Case 3
 
-                                    detailC.ColumnID = Strings.Left(currControl.Tag, 1)
-                                    detailC.Title = Strings.Right(currControl.Tag, Len(currControl.Tag) - 2)
+                                    detailC.ColumnID = Strings.Split(currControl.Tag, ";")(0)
+                                    detailC.Title = Strings.Split(currControl.Tag, ";")(1)
 
                             End Select
                         End If
@@ -1247,7 +1247,7 @@ OnExit:
 
                 ' The X axis starts at the first block's unwrapped period number.
                 axis.Min = CType((flexForecast.GetUserData(0, flexForecast.Cols.Frozen + 1)), Double)
-                axis.Max = CType((flexForecast.GetUserData(0, flexForecast.Cols.Count - iAvailUptakeCol)) + 1, Double)
+                axis.Max = CType(flexForecast.GetUserData(0, flexForecast.Cols.Count - iWeekMonthCols - 1), Double)
 
                 If cboShowByWeek.Checked Then
                     axis.Text = "Week No"
@@ -1270,25 +1270,25 @@ OnExit:
                 If detailA.Visible Then
                     seriesA = .ChartGroups(0).ChartData.SeriesList.AddNewSeries
                     ' Points are indexed by period number, not by position. The arrays are
-                    ' sized to the axis maximum so that the highest period index fits.
-                    seriesA.X.Length = axis.Max
-                    seriesA.Y.Length = axis.Max
+                    ' sized one past the axis maximum so that the highest period index fits.
+                    seriesA.X.Length = axis.Max + 1
+                    seriesA.Y.Length = axis.Max + 1
                     seriesA.Label = detailA.Title
                     seriesA.LineStyle.Color = System.Drawing.Color.Blue
                 End If
 
                 If detailB.Visible Then
                     seriesB = .ChartGroups(0).ChartData.SeriesList.AddNewSeries
-                    seriesB.X.Length = axis.Max
-                    seriesB.Y.Length = axis.Max
+                    seriesB.X.Length = axis.Max + 1
+                    seriesB.Y.Length = axis.Max + 1
                     seriesB.LineStyle.Color = System.Drawing.Color.Yellow
                     seriesB.Label = detailB.Title
                 End If
 
                 If detailC.Visible Then
                     seriesC = .ChartGroups(0).ChartData.SeriesList.AddNewSeries
-                    seriesC.X.Length = axis.Max
-                    seriesC.Y.Length = axis.Max
+                    seriesC.X.Length = axis.Max + 1
+                    seriesC.Y.Length = axis.Max + 1
                     seriesC.LineStyle.Color = System.Drawing.Color.Red
                     seriesC.Label = detailC.Title
                 End If

@@ -213,6 +213,48 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub ForecastvActual_EachChartSeriesPlotsItsOwnGridColumnOverEveryWeek()
+            Dim d As New SalesData()
+            Dim year = SystemFunctions.GetISOYear(Date.Today)
+            Dim wk = Function(n As Integer) SystemFunctions.GetWeekStart(n, year).AddDays(1)
+            ProcurementFixture.Exec("INSERT INTO PM_DemandForecast (CustomerID, StockCodeID, Quantity, DateRequired) VALUES (@p0, @p1, 300, @p2)", d.DepotID, d.Product, wk(12))
+            d.Order(1, wk(10), 30)
+            d.Order(1, wk(11), 50)
+            d.Order(2, wk(11), 100, 1.5D)
+            ProcurementFixture.Exec("INSERT INTO PM_CustomerStock (SalesItemID, QuantityDispatched, QuantityAccepted, QuantityRejected, QuantityASTYAccepted) VALUES (@p0, 90, 70, 15, 5)", d.Order(3, wk(12), 90, 2D))
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmForecastvActual")
+                       SalesData.Ctl(Of RadioButton)(f, "cboShowByWeek").Checked = True
+                       SalesData.Ctl(Of CheckBox)(f, "chkShowCustomerStocks").Checked = True
+                       For Each c In {"cboYearFrom", "cboYearTo"}
+                           SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, c), year)
+                       Next
+                       ' The "to" week first: choosing the "from" week compares it with the "to" week.
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboWeekTo"), 12)
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboWeekFrom"), 10)
+                       SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.DepotID)
+                       Dim chart = SalesData.Ctl(Of C1.Win.C1Chart.C1Chart)(f, "chartGC")
+                       ' Each series box ticked alone, and the grid heading of the column it stands for.
+                       For Each s In {("chkProgram", "Demand"), ("chkAvailable", "Available"), ("chkProvisional", "Provisional"), ("chkConfirmed", "Actual"),
+                                      ("chkDispatched", "Dispatched"), ("chkAccepted", "Accepted"), ("chkRejected", "Rejected"), ("chkASTYAccepted", "Accepted last year")}
+                           For Each b In SalesData.Ctl(Of GroupBox)(f, "grpChartSeries").Controls.OfType(Of CheckBox)()
+                               b.Checked = (b.Name = s.Item1)
+                           Next
+                           SalesData.Click(f, "btnFillGrid")
+                           Dim flex = SalesData.Grid(f, "flexForecast")
+                           Dim r = SalesData.FindRow(flex, 0, d.Product, 2, d.DepotID)
+                           Dim series = chart.ChartGroups(0).ChartData.SeriesList.Cast(Of C1.Win.C1Chart.ChartDataSeries)().Single()
+                           ' The X axis spans the grid's weeks, and each week's point is the row's cell in that week's column.
+                           Assert.Equal({10.0, 12.0}, {chart.ChartArea.AxisX.Min, chart.ChartArea.AxisX.Max})
+                           Dim weeks = {10, 11, 12}
+                           Dim cols = weeks.Select(Function(w) Enumerable.Range(0, flex.Cols.Count).First(Function(x) CStr(flex(0, x)) = CStr(w) AndAlso CStr(flex(2, x)) = s.Item2))
+                           Assert.Equal(s.Item2 & ": " & String.Join(" ", cols.Select(Function(c) SystemFunctions.NullToZero(flex(r, c)))),
+                                        s.Item2 & ": " & String.Join(" ", weeks.Select(Function(w) series.Y(w))))
+                       Next
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub ForecastvActual_FillGridWithNoCustomerTickedKeepsTheHeadingsAndShowsNoError()
             ProcurementFixture.SignIn()
             Ui.Run(Sub(ui)
