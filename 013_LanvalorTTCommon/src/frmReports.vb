@@ -189,6 +189,8 @@ Public Class frmReports
             PrintPreview.Refresh()
 
             If Not blnPrint Then
+                ' Mono sizes a tool strip text box by its text, not by its Size (40 in the resources), and leaves the box 1 px wide once laid out empty.
+                txtPage.TextBox.MinimumSize = New Size(40, 0)
                 ' The getter returns StartPage + 1, so the box shows a 1-based page number.
                 txtPage.Text = ChangePage
                 txtPage.ToolTipText = "Total pages: " & Report.Page

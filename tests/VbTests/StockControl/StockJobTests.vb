@@ -425,6 +425,26 @@ Namespace StockControl
             Assert.Equal(d.LocationA, CInt(ProcurementFixture.Scalar("SELECT MIN(SelectedID) FROM TEMP_Selected WHERE UserID = 1")))
         End Sub
 
+        ''' <summary>The detail of a dozen batches takes two pages: Next in the preview (013 frmReports) shows page 2 in its page box.</summary>
+        <Fact>
+        Public Sub PrintCurrentStock_NextShowsThePageNumberInThePreviewsPageBox()
+            Dim d As New StockData()
+            For i As Integer = 1 To 12 : d.Batch("INT", d.LocationA, 10, 20) : Next
+            Dim shown As String = Nothing
+            Ui.Run(Sub(ui)
+                       Dim f = StockData.Open("frmPrintCurrentStock")
+                       d.TickMine(StockData.Ctl(Of CheckedListBox)(f, "lstLocations"))
+                       StockData.Ctl(Of RadioButton)(f, "radDetail").Checked = True
+                       StockData.Click(f, "btnPreview")
+                       Dim strip = StockData.Ctl(Of ToolStrip)(SystemGlobals.Forms.GetLoadedForm("frmReports"), "toolStripReports")
+                       strip.Items("btnReportNext").PerformClick()
+                       Ui.Pump()
+                       Dim box = CType(strip.Items("txtPage"), ToolStripTextBox).TextBox
+                       shown = box.Text & " " & strip.Items("lblPageCount").Text & If(box.ClientSize.Width >= TextRenderer.MeasureText(box.Text, box.Font).Width, "", " in a box " & box.Width & " px wide")
+                   End Sub)
+            Assert.Equal("2 of 2", shown)
+        End Sub
+
         <Fact>
         Public Sub PrintDispatch_PreviewsTheCompleteDispatchesOfTheTickedCustomer()
             Dim d As New StockData()
