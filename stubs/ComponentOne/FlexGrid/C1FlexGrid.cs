@@ -816,18 +816,19 @@ namespace C1.Win.C1FlexGrid
         void EditorLeave(object sender, EventArgs e) { if (editor?.GetContainerControl()?.ActiveControl != editor) FinishEditing(false); }
 
         /// <summary>Ends editing: ValidateEdit may keep the editor open; otherwise the value is stored and AfterEdit raised, unless the column's DataType refuses it.</summary>
-        bool finishing;
+        bool finishing, refused;
         internal bool FinishEditing(bool cancel)
         {
             if (editor == null) return true;
-            if (finishing) return false;
+            if (finishing || (refused && !cancel)) return false;
             int r = editRow, c = editCol;
             if (!cancel)
             {
                 var ve = new ValidateEditEventArgs(r, c, CheckEnum.None);
                 finishing = true;
                 try { ValidateEdit?.Invoke(this, ve); } finally { finishing = false; }
-                if (ve.Cancel) { if (editor != null && !editor.Focused) editor.Focus(); return false; }
+                // refused: not asked again while the click or key that asked is handled (Mono moves focus more than once for a click); then back to the editor
+                if (ve.Cancel) { refused = true; BeginInvoke(new Action(() => { refused = false; editor?.Focus(); })); return false; }
             }
             var ed = editor; string text = ed.Text;
             editor = null; editRow = editCol = -1;

@@ -56,6 +56,14 @@ Namespace Dispatch
             Dim dispatchID = s.AddDispatch()
             Dim oldMdi = SystemGlobals.Forms.AppMDIForm
             Dim key = Sub(c As Control, k As Keys) GetType(Control).GetMethod("OnKeyDown", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {New KeyEventArgs(k)})
+            ' A left click as the control gets it from the window system (button down, then up, at a point of it); the main window is activated again.
+            Dim click = Sub(c As Control, p As Drawing.Point)
+                            For Each msg In {&H201, &H202}
+                                GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, {Message.Create(c.Handle, msg, New IntPtr(If(msg = &H201, 1, 0)), New IntPtr((p.Y << 16) Or p.X))})
+                            Next
+                            SystemGlobals.Forms.AppMDIForm.Activate()
+                            Ui.Pump()
+                        End Sub
             Try
                 Ui.Run(Sub(ui)
                            ' In T&T Office's main window, which the window manager activates again when the message box closes.
@@ -63,9 +71,9 @@ Namespace Dispatch
                            SystemGlobals.Forms.AppMDIForm.Show()
                            Dim units = ProcurementScreens.Grid(OpenPallet(s, dispatchID), "flexUnits")
                            Dim told = Function() ui.Messages.FindAll(Function(m) m = SystemGlobals.myCaptions.ReadCaption("MSG_0039")).Count
-                           ' Should the message come back, the entry is put right so that it ends.
+                           ' Should the message come more often than asked, the entry is put right so that it ends.
                            ui.Answer = Function(dlg)
-                                           If told() > 1 AndAlso units.Editor IsNot Nothing Then units.Editor.Text = "60"
+                                           If told() > 3 AndAlso units.Editor IsNot Nothing Then units.Editor.Text = "60"
                                            Return False
                                        End Function
                            Dim r = FindRow(units, 0, s.ProductItemID)
@@ -76,6 +84,12 @@ Namespace Dispatch
                            SystemGlobals.Forms.AppMDIForm.Activate()
                            Ui.Pump()
                            Assert.Equal(1, told())
+                           Assert.Equal("70", units.Editor.Text)
+                           ' A click away, on the cell below or on the temperature box, asks once each too.
+                           click(units, New Drawing.Point(units.Editor.Left + 5, units.Editor.Bottom + 5))
+                           Assert.Equal(2, told())
+                           click(Ctl(Of TextBox)(units.FindForm(), "txtDispatchTemp"), New Drawing.Point(5, 5))
+                           Assert.Equal(3, told())
                            Assert.Equal("70", units.Editor.Text)
                            key(units.Editor, Keys.Escape)
                            Assert.Null(units.Editor)
