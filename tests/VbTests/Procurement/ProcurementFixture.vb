@@ -148,6 +148,28 @@ Namespace Procurement
             Return f.Text
         End Function
 
+        ''' <summary>Runs body in T&amp;T Office's main window started with /ACTION=action (its screens MDI children), then closes it and gives the forms collection its main window back.</summary>
+        Public Shared Sub InOffice(ByVal action As String, ByVal body As Action(Of Form))
+            Dim oldMdi As Form = SystemGlobals.Forms.AppMDIForm, oldStrip As ToolStrip = SystemGlobals.Forms.AppToolStrip, oldBar As StatusBar = SystemGlobals.Forms.AppStatusBar
+            Try
+                SystemGlobals.gStartupAction = action
+                Dim main As New Lanvalor.TT.Office.frmMain
+                main.Show()
+                Pump()
+                SystemGlobals.gStartupAction = ""
+                Try
+                    body(main)
+                Finally
+                    main.Close()
+                    Pump()
+                End Try
+            Finally
+                SystemGlobals.Forms.AppMDIForm = oldMdi
+                SystemGlobals.Forms.AppToolStrip = oldStrip
+                SystemGlobals.Forms.AppStatusBar = oldBar
+            End Try
+        End Sub
+
         ''' <summary>Lets queued window messages and events run.</summary>
         Public Shared Sub Pump()
             For i As Integer = 1 To 5

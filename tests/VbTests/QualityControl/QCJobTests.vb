@@ -98,39 +98,25 @@ Namespace QualityControl
         <Fact>
         Public Sub StockQAStatus_OpenedByActionBeforeTheMainWindowIsMaximisedShowsItsUpdatePanelInReach()
             Dim d As New QCData()
-            Dim oldMdi As Form = SystemGlobals.Forms.AppMDIForm, oldStrip As ToolStrip = SystemGlobals.Forms.AppToolStrip, oldBar As StatusBar = SystemGlobals.Forms.AppStatusBar
-            Try
-                Ui.Run(Sub(ui)
-                           ui.MessageBoxResult = DialogResult.Yes
-                           ' T&T Office started with /ACTION=<the menu row's MenuAction>; the window manager maximises it after.
-                           SystemGlobals.gStartupAction = QCData.Asm & ";frmStockQAStatus;True"
-                           Dim main As New Lanvalor.TT.Office.frmMain
-                           main.Show()
-                           Ui.Pump()
-                           SystemGlobals.gStartupAction = ""
-                           main.Bounds = Screen.PrimaryScreen.WorkingArea
-                           Ui.Pump()
-                           Try
-                               Dim f = SystemGlobals.Forms.GetLoadedForm("frmStockQAStatus")
-                               QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboQAStatus"), 0)
-                               QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboLocation"), d.LocationID)
-                               QCData.Tick(QCData.Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexStock"), d.Barcode)
-                               Dim grp = QCData.Ctl(Of GroupBox)(f, "grpAction")
-                               Assert.True(grp.Visible AndAlso f.ClientRectangle.Contains(grp.Bounds), grp.Bounds.ToString() & " in " & f.ClientRectangle.ToString())
-                               QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboAction"), 1)
-                               QCData.Ctl(Of TextBox)(f, "txtComments").Text = "released " & d.Tag
-                               QCData.Click(f, "btnUpdateStock")
-                               Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0019"), ui.Messages)
-                           Finally
-                               main.Close()
-                               Ui.Pump()
-                           End Try
-                       End Sub)
-            Finally
-                SystemGlobals.Forms.AppMDIForm = oldMdi
-                SystemGlobals.Forms.AppToolStrip = oldStrip
-                SystemGlobals.Forms.AppStatusBar = oldBar
-            End Try
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       ' T&T Office started with /ACTION=<the menu row's MenuAction>; the window manager maximises it after.
+                       Ui.InOffice(QCData.Asm & ";frmStockQAStatus;True",
+                                   Sub(main)
+                                       main.Bounds = Screen.PrimaryScreen.WorkingArea
+                                       Ui.Pump()
+                                       Dim f = SystemGlobals.Forms.GetLoadedForm("frmStockQAStatus")
+                                       QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboQAStatus"), 0)
+                                       QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboLocation"), d.LocationID)
+                                       QCData.Tick(QCData.Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexStock"), d.Barcode)
+                                       Dim grp = QCData.Ctl(Of GroupBox)(f, "grpAction")
+                                       Assert.True(grp.Visible AndAlso f.ClientRectangle.Contains(grp.Bounds), grp.Bounds.ToString() & " in " & f.ClientRectangle.ToString())
+                                       QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboAction"), 1)
+                                       QCData.Ctl(Of TextBox)(f, "txtComments").Text = "released " & d.Tag
+                                       QCData.Click(f, "btnUpdateStock")
+                                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0019"), ui.Messages)
+                                   End Sub)
+                   End Sub)
             Assert.Equal(4, CInt(d.BatchField(d.Barcode, "QAStatus")))
             Assert.Equal("released " & d.Tag, CStr(ProcurementFixture.Scalar("SELECT q.Comments FROM PM_StockBatchQAAction q JOIN PM_StockBatch b ON b.StockBatchID = q.StockBatchID WHERE b.Barcode = @p0 AND q.QAActionID = 1", d.Barcode)))
         End Sub

@@ -112,35 +112,21 @@ Namespace StockControl
         Public Sub CurrentStock_PrintAfterAPreviewIsClosedShowsItsDialogInFront()
             Dim d As New StockData()
             d.Batch("INT", d.LocationA, 10, 20)
-            Dim oldMdi As Form = SystemGlobals.Forms.AppMDIForm, oldStrip As ToolStrip = SystemGlobals.Forms.AppToolStrip, oldBar As StatusBar = SystemGlobals.Forms.AppStatusBar
-            Try
-                Ui.Run(Sub(ui)
-                           ui.MessageBoxResult = DialogResult.Yes
-                           ' In T&T Office's main window, as /ACTION opens the screen.
-                           SystemGlobals.gStartupAction = StockData.Asm & ";frmCurrentStock;True"
-                           Dim main As New Lanvalor.TT.Office.frmMain
-                           main.Show()
-                           Ui.Pump()
-                           SystemGlobals.gStartupAction = ""
-                           Try
-                               Dim f = SystemGlobals.Forms.GetLoadedForm("frmCurrentStock")
-                               StockData.Click(f, "tbtnPrint")
-                               Dim dlg = SystemGlobals.Forms.GetLoadedForm("frmPrintCurrentStock")
-                               d.TickMine(StockData.Ctl(Of CheckedListBox)(dlg, "lstLocations"))
-                               StockData.Click(dlg, "btnPreview")
-                               StockData.Click(SystemGlobals.Forms.GetLoadedForm("frmReports"), "btnReportClose")
-                               StockData.Click(f, "tbtnPrint")
-                               Assert.Same(dlg, StockData.TopWindow(dlg.Parent))
-                           Finally
-                               main.Close()
-                               Ui.Pump()
-                           End Try
-                       End Sub)
-            Finally
-                SystemGlobals.Forms.AppMDIForm = oldMdi
-                SystemGlobals.Forms.AppToolStrip = oldStrip
-                SystemGlobals.Forms.AppStatusBar = oldBar
-            End Try
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       ' In T&T Office's main window, as /ACTION opens the screen.
+                       Ui.InOffice(StockData.Asm & ";frmCurrentStock;True",
+                                   Sub(main)
+                                       Dim f = SystemGlobals.Forms.GetLoadedForm("frmCurrentStock")
+                                       StockData.Click(f, "tbtnPrint")
+                                       Dim dlg = SystemGlobals.Forms.GetLoadedForm("frmPrintCurrentStock")
+                                       d.TickMine(StockData.Ctl(Of CheckedListBox)(dlg, "lstLocations"))
+                                       StockData.Click(dlg, "btnPreview")
+                                       StockData.Click(SystemGlobals.Forms.GetLoadedForm("frmReports"), "btnReportClose")
+                                       StockData.Click(f, "tbtnPrint")
+                                       Assert.Same(dlg, StockData.TopWindow(dlg.Parent))
+                                   End Sub)
+                   End Sub)
         End Sub
 
         <Fact>
