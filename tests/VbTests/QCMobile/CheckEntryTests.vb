@@ -419,6 +419,47 @@ Namespace QCMobile
             Assert.True(kept, "the supplier is no longer in edit with its text")
         End Sub
 
+        ''' <summary>
+        ''' A fruit count typed out of its range (30; 18 to 24) is asked about once for the Return key, and once for a click on the
+        ''' firmness row ("Correct it?", Yes): the main window taking the focus back as the message closes does not ask again; the
+        ''' count stays in edit with the text typed.
+        ''' </summary>
+        <Fact>
+        Public Sub CountTypedOutOfRange_LeavingItIsAskedOnce()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim asked As Integer
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmMessageBox OrElse DialogDriver.TextOf(d) <> SystemGlobals.myResources.LookupResource("MSG_ResponseNotInRange") Then Return False
+                                         asked += 1
+                                         Return DialogDriver.Reply(d, DialogResult.Yes)
+                                     End Function)
+            Dim seen = InHost(Function(host)
+                                  Dim grid = DialogDriver.Ctl(Of UltraGrid)(QCMobileJobTests.StartIntakeCheck(host, awb), "gridAssessment")
+                                  Dim count = RowOf(grid, "AssessmentQuestionID", 7).Cells("Response")
+                                  DoubleClick(grid, count, 1)
+                                  Dim editor = DirectCast(grid, DataGridView).EditingControl
+                                  Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                                  For Each ch In "30"   ' WM_CHAR
+                                      wndProc.Invoke(editor, {Message.Create(editor.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+                                  Next
+                                  Dim states As New List(Of String)
+                                  Dim activated = Sub()
+                                                      wndProc.Invoke(host, {Message.Create(host.Handle, &H6, New IntPtr(1), IntPtr.Zero)})   ' WM_ACTIVATE
+                                                      Application.DoEvents()
+                                                      states.Add(asked & If(grid.ActiveCell Is count AndAlso count.IsInEditMode, " in edit: " & count.Text.Replace("_", ""), " left"))
+                                                  End Sub
+                                  ' WM_KEYDOWN Return, through the key handling the message loop gives it first
+                                  Dim key = Message.Create(editor.Handle, &H100, New IntPtr(Keys.Return), IntPtr.Zero)
+                                  If editor.PreProcessControlMessage(key) <> PreProcessControlState.MessageProcessed Then wndProc.Invoke(editor, {key})
+                                  activated()
+                                  DoubleClick(grid, RowOf(grid, "AssessmentQuestionID", 8).Cells("Response"), 1)
+                                  activated()
+                                  Return states
+                              End Function, False)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal({"1 in edit: 30", "2 in edit: 30"}, seen)
+        End Sub
+
         ''' <summary>The country of origin (a system lookup question) and the ripeness stage (a custom lookup) typed from their lists are saved with the check as the items.</summary>
         <Fact>
         Public Sub CountryOfOriginAndRipeness_TypedFromTheirLists_AreSavedWithTheCheck()
