@@ -422,7 +422,7 @@ Namespace QCMobile
         ''' <summary>
         ''' A fruit count typed out of its range (30; 18 to 24) is asked about once for the Return key, and once for a click on the
         ''' firmness row ("Correct it?", Yes): the main window taking the focus back as the message closes does not ask again; the
-        ''' count stays in edit with the text typed.
+        ''' count stays in edit with the text typed, its editor focused for the correction.
         ''' </summary>
         <Fact>
         Public Sub CountTypedOutOfRange_LeavingItIsAskedOnce()
@@ -446,7 +446,7 @@ Namespace QCMobile
                                   Dim activated = Sub()
                                                       wndProc.Invoke(host, {Message.Create(host.Handle, &H6, New IntPtr(1), IntPtr.Zero)})   ' WM_ACTIVATE
                                                       Application.DoEvents()
-                                                      states.Add(asked & If(grid.ActiveCell Is count AndAlso count.IsInEditMode, " in edit: " & count.Text.Replace("_", ""), " left"))
+                                                      states.Add(asked & If(grid.ActiveCell Is count AndAlso count.IsInEditMode, " in edit: " & count.Text.Replace("_", "") & If(editor.Focused, "", " unfocused"), " left"))
                                                   End Sub
                                   ' WM_KEYDOWN Return, through the key handling the message loop gives it first
                                   Dim key = Message.Create(editor.Handle, &H100, New IntPtr(Keys.Return), IntPtr.Zero)
