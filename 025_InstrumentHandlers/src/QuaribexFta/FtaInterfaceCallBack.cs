@@ -1,5 +1,6 @@
 using FtaWcf.Contract;
 using System.ServiceModel;
+using System.Threading;
 
 namespace InstrumentHandlers.QuaribexFta
 {
@@ -11,6 +12,9 @@ namespace InstrumentHandlers.QuaribexFta
     public class FtaInterfaceCallBack : FtaWcf.Contract.IFtaInterfaceCallBack
     {
         private IInstrumentHandler _instrumentHandler;
+        // Captured where the channel is opened (StartFtaWcf, on the dialog's thread): each reading is posted to it, as .NET
+        // Framework does for a callback with UseSynchronizationContext (the default); Mono calls back on a pool thread.
+        private readonly SynchronizationContext _synchronizationContext = SynchronizationContext.Current;
 
         public FtaInterfaceCallBack(IInstrumentHandler instrumentHandler)
         {
@@ -22,7 +26,7 @@ namespace InstrumentHandlers.QuaribexFta
         /// </summary>
         public void OnFirmnessReading(float firmness)
         {
-            _instrumentHandler.OnNewReadingAvailable(firmness);
+            _synchronizationContext.Post(_ => _instrumentHandler.OnNewReadingAvailable(firmness), null);
         }
     }
 }

@@ -589,10 +589,11 @@ Namespace QCMobile
         Public Sub Samples_FtaFirmnessReadingsBecomeSamplesFlaggedAgainstTheLimits()
             Dim port = Path.GetTempFileName()
             Environment.SetEnvironmentVariable("FTA_READINGS", port)
-            Dim f As frmSamplesDialog = Nothing
+            Dim f As frmSamplesDialog = Nothing, offThread As Boolean
             QcSession.Dialogs.Answer(Function(d) False)
             QcSession.Run(Sub()
                               f = SamplesDialog(InstrumentID:=2)
+                              AddHandler f.SamplesDataTable.RowChanged, Sub() offThread = offThread OrElse f.InvokeRequired
                               f.Show()
                               Dim init = DialogDriver.Ctl(Of Panel)(f, "pnlUserInstrumentActions").Controls.Cast(Of Control).Single(Function(c) c.Name = "btnInstrumentUserInitialize")
                               DirectCast(init, Button).PerformClick()
@@ -601,6 +602,7 @@ Namespace QCMobile
                 ' Three fruit pressed on the tester: green, amber (3 to 4 kgf) and red (outside 4 to 9 kgf).
                 File.AppendAllText(port, "6.8" & vbLf & "3.5" & vbLf & "9.6" & vbLf)
                 Assert.True(WaitFor(Function() f.SamplesDataTable.Rows.Count = 3), "three readings arrived; seen: " & String.Join("; ", QcSession.Dialogs.Seen))
+                Assert.False(offThread, "a reading was entered off the dialog's thread")
                 Dim flags = QcSession.Run(Function() f.SamplesDataTable.Rows.Cast(Of DataRow).Select(Function(r) Tuple.Create(CDbl(r("Sample_Numeric")), CInt(r("Recommended_QAFlagID")))).ToList())
                 Assert.Equal({Tuple.Create(6.8, 1), Tuple.Create(3.5, 2), Tuple.Create(9.6, 3)}, flags.Select(Function(t) Tuple.Create(Math.Round(t.Item1, 1), t.Item2)).ToArray())
                 ' Mono's net.tcp channel factory leaves a TransactionScope open on the thread that opens it (025 puts the
