@@ -41,6 +41,8 @@ Public Class frmViewReport
 
             PrintPreview.Refresh()
 
+            ' Mono sizes a tool strip text box by its text, not by its Size (50 in the designer), and leaves the box 1 px wide once laid out empty.
+            txtPage.TextBox.MinimumSize = New Size(40, 0)
             ' Shows the current page as a 1-based number.
             txtPage.Text = ChangePage
             txtPage.ToolTipText = "Total pages: " & MyReport.Report.Page

@@ -84,6 +84,32 @@ Namespace QCCommon
             File.Delete(pdf)
         End Sub
 
+        ''' <summary>A hotsheet of 30 more entries takes two pages: Next in the preview (frmViewReport) shows page 2 in its page box.</summary>
+        <Fact>
+        Public Sub HotsheetReport_NextShowsThePageNumberInThePreviewsPageBox()
+            For i As Integer = 1 To 30 : QcSession.Execute("INSERT INTO tblHotsheet (SupplierID, StockCode) VALUES (1, @p0)", "PAGE" & i) : Next
+            QcSession.Dialogs.Answer(Nothing)
+            Dim shown As String = Nothing
+            Try
+                QcSession.Run(Sub()
+                                  Dim f As New frmPrintHotsheet
+                                  f.Show()
+                                  DialogDriver.Ctl(Of Button)(f, "btnPreview").PerformClick()
+                                  Dim viewer = OpenReport()
+                                  DialogDriver.Ctl(Of ToolStripButton)(viewer, "btnReportNext").PerformClick()
+                                  Application.DoEvents()
+                                  Dim box = DialogDriver.Ctl(Of ToolStripTextBox)(viewer, "txtPage").TextBox
+                                  shown = box.Text & " " & DialogDriver.Ctl(Of ToolStripLabel)(viewer, "lblPageCount").Text & If(box.ClientSize.Width >= TextRenderer.MeasureText(box.Text, box.Font).Width, "", " in a box " & box.Width & " px wide")
+                                  viewer.Close()
+                                  f.Close()
+                              End Sub)
+            Finally
+                QcSession.Execute("DELETE FROM tblHotsheet WHERE StockCode LIKE 'PAGE%'")
+            End Try
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Assert.Equal("2 of 2", shown)
+        End Sub
+
         <Fact>
         Public Sub CorrectiveActionDetailReport_ForAUser()
             Dim id = CorrectiveActionTests.NewCorrectiveAction("Detail report item " & Guid.NewGuid().ToString("N").Substring(0, 6))
