@@ -435,11 +435,11 @@ namespace C1.Win.C1FlexGrid
                     if (covered.Contains(key)) continue;
                     var rect = new Rectangle(cs.Pos, rs.Pos, cs.Size, rs.Size);
                     string text = GetDataDisplay(rs.Index, cs.Index);
-                    // merged cells: equal neighbours to the right, else below
+                    // merged cells: equal neighbours to the right, else below; with Nodes, long text of a node row spills into empty cells to the right
                     if (text.Length > 0)
                     {
                         int ci = dc.IndexOf(cs);
-                        while (ci + 1 < dc.Count && CanMerge(rs.Index, cs.Index, true) && CanMerge(rs.Index, dc[ci + 1].Index, true) && GetDataDisplay(rs.Index, dc[ci + 1].Index) == text)
+                        while (ci + 1 < dc.Count && CanMerge(rs.Index, cs.Index, true) && CanMerge(rs.Index, dc[ci + 1].Index, true) && (AllowMerging == AllowMergingEnum.Nodes ? GetDataDisplay(rs.Index, dc[ci + 1].Index).Length == 0 && MeasureCol(cs.Index, rs.Index, rs.Index, 0, AutoSizeFlags.None) > rect.Width : GetDataDisplay(rs.Index, dc[ci + 1].Index) == text))
                         { ci++; rect.Width += dc[ci].Size; covered.Add(((long)rs.Index << 32) | (uint)dc[ci].Index); }
                         if (rect.Width == cs.Size)
                         {
