@@ -10,6 +10,8 @@ Namespace Procurement
     ''' </summary>
     Public Class ProcurementScenario
         Private Shared ReadOnly rnd As New Random()
+        ' Each scenario takes the next number from a random start: numbers drawn one by one could meet in a run.
+        Private Shared lastId As Integer = 900000 + rnd.Next(1, 90000)
         Public ReadOnly Tag As String
         Public CropCode, DmsUserID, FarmerID, FarmID, FieldID, Ucn, CroppingID, SupplierID, StockCodeID As Integer
         Public ConsignmentID, ConsignmentItemID, CrewA, CrewB As Integer
@@ -18,8 +20,9 @@ Namespace Procurement
 
         Public Sub New(Optional ByVal withAssessment As Boolean = True, Optional ByVal withUcn As Boolean = True)
             Tag = rnd.Next(100000, 999999).ToString()
-            CropCode = 900000 + rnd.Next(1, 99999)
-            DmsUserID = 900000 + rnd.Next(1, 99999)
+            lastId += 1
+            CropCode = lastId
+            DmsUserID = lastId
             ProcurementFixture.Exec("INSERT INTO CW_Crop (CropCode, Crop, Hide) VALUES (@p0, @p1, 0)", CropCode.ToString(), "Crop " & Tag)
             ProcurementFixture.Exec("INSERT INTO DMSData.dbo.PM_Users (UserID, UserName, LastUpdate) VALUES (@p0, @p1, @p2)", DmsUserID, "cw" & Tag, Date.Today.AddDays(-20))
             FarmerID = ProcurementFixture.Insert("INSERT INTO CW_Farmer (FarmerName, FarmerCode, UserID) VALUES (@p0, @p1, @p2)", "Farmer " & Tag, "F" & Tag, DmsUserID)

@@ -13,6 +13,8 @@ Namespace Trace
     ''' </summary>
     Public Class TraceScenario
         Private Shared ReadOnly rnd As New Random()
+        ' Each scenario takes the next crop code from a random start: codes drawn one by one could meet in a run.
+        Private Shared lastCrop As Integer = 800000 + rnd.Next(1, 90000)
         Public ReadOnly Tag As String
         Public FarmerID, FarmID, FieldID, CroppingID, SupplierID, RawCodeID, ProductCodeID As Integer
         Public ConsignmentID, ConsignmentItemID, AllocationID, AllocationItemID, IntakeID, IntakeBatchID, IntakeItemID As Integer
@@ -22,7 +24,8 @@ Namespace Trace
 
         Public Sub New()
             Tag = rnd.Next(100000, 999999).ToString()
-            Dim crop As Integer = 800000 + rnd.Next(1, 99999)
+            lastCrop += 1
+            Dim crop As Integer = lastCrop
             ProcurementFixture.Exec("INSERT INTO CW_Crop (CropCode, Crop, Hide) VALUES (@p0, @p1, 0)", crop, "Crop " & Tag)
             FarmerID = ProcurementFixture.Insert("INSERT INTO CW_Farmer (FarmerName) VALUES (@p0)", "Farmer " & Tag)
             FarmID = ProcurementFixture.Insert("INSERT INTO CW_Farm (PMFarmerID, FarmName) VALUES (@p0, @p1)", FarmerID, "Farm " & Tag)
