@@ -161,8 +161,9 @@ namespace C1.Win.C1FlexGrid
 
         static object Coerce(object value, Type t)
         {
-            if (t == null || value == null || value is DBNull || t.IsInstanceOfType(value)) return value;
-            if (value is string && ((string)value).Trim().Length == 0 && t != typeof(string)) return null;
+            if (t == null || value == null || t.IsInstanceOfType(value)) return value;
+            // DBNull, like a blank text, is no value of the column's type: the cell is left empty, as a bound row's NULL is
+            if (value is DBNull || (value is string && ((string)value).Trim().Length == 0 && t != typeof(string))) return null;
             try { return Convert.ChangeType(value, t, CultureInfo.CurrentCulture); }
             catch (Exception) { return value; }
         }

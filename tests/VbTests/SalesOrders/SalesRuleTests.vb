@@ -209,6 +209,9 @@ Namespace SalesOrders
                        Assert.Equal(New Date(Date.Today.Year, Date.Today.Month, 1), CDate(flex(1, 6)))
                        ' The month's block: accepted value, confirmed, dispatched, accepted, rejected.
                        Assert.Equal({160D, 100D, 100D, 80D, 20D}, {CDec(flex(r, 11)), CDec(flex(r, 13)), CDec(flex(r, 14)), CDec(flex(r, 15)), CDec(flex(r, 16))})
+                       ' Accepted last year was not entered: the fill still ends with no error, and that cell stays empty.
+                       Assert.Empty(ui.Messages)
+                       Assert.Null(flex(r, 17))
                    End Sub)
         End Sub
 
