@@ -551,7 +551,7 @@ namespace Infragistics.Win.UltraWinGrid
         public object Value
         {
             get => Row.Grid.GetCellValue(this);
-            set => Row.Grid.CommitUserValue(this, value);
+            set => Row.Grid.CommitUserValue(this, value, true);
         }
 
         /// <summary>The text shown: the value through the value list or the column's Format.</summary>

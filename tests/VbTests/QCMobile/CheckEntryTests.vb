@@ -420,6 +420,40 @@ Namespace QCMobile
         End Sub
 
         ''' <summary>
+        ''' A supplier typed that is not in the supplier list, corrected by the cell's lookup button: the lookup opens with no
+        ''' question, Greenfield Growers picked there replaces the typed text and is kept, with no question nor error.
+        ''' </summary>
+        <Fact>
+        Public Sub SupplierTypedOffTheList_PickedFromTheCellsLookup_IsKeptWithNoQuestion()
+            Dim lastError = CInt(Query("SELECT COALESCE(MAX(ErrorLogID), 0) FROM tblErrorLog").Rows(0)(0))
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmComboPopup Then Return False
+                                         Dim lookup = DialogDriver.Ctl(Of UltraGrid)(d, "gridLookup")
+                                         lookup.ActiveCell = lookup.Rows.Cast(Of UltraGridRow).Single(Function(r) r.Cells(2).Text = "Greenfield Growers").Cells(2)
+                                         DialogDriver.Ctl(Of Button)(d, "btnClose").PerformClick()
+                                         Return True
+                                     End Function)
+            Dim shown = InHost(Function(host)
+                                   Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
+                                   Dim supplier = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
+                                   DoubleClick(grid, supplier, 1)
+                                   Dim editor = DirectCast(grid, DataGridView).EditingControl
+                                   Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                                   For Each ch In "Zeta"   ' WM_CHAR to the list's text box
+                                       Dim box = If(editor.Controls.OfType(Of TextBoxBase).FirstOrDefault(), editor)
+                                       wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+                                   Next
+                                   Dim popup = grid.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Control).Last()
+                                   GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(popup, {EventArgs.Empty})
+                                   Application.DoEvents()
+                                   Return supplier.Text & If(supplier.IsInEditMode, " in edit", "")
+                               End Function, False)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal("Greenfield Growers", shown)
+            Assert.Empty(Query("SELECT ErrorSource FROM tblErrorLog WHERE ErrorLogID > @p0", lastError).Rows)
+        End Sub
+
+        ''' <summary>
         ''' A fruit count typed out of its range (30; 18 to 24) is asked about once for the Return key, and once for a click on the
         ''' firmness row ("Correct it?", Yes): the main window taking the focus back as the message closes does not ask again; the
         ''' count stays in edit with the text typed, its editor focused for the correction.
