@@ -362,10 +362,18 @@ namespace C1.Win.C1FlexGrid
             if (h && !v) v = totalH > ClientSize.Height - hbar.Height;
             if (vbar.Visible != v) vbar.Visible = v;
             if (hbar.Visible != h) hbar.Visible = h;
-            if (v) { vbar.Minimum = 0; vbar.Maximum = Math.Max(0, sr.Count - 1); vbar.LargeChange = 1; vbar.Value = Math.Min(scrollRow, vbar.Maximum); }
+            if (v) { vbar.Minimum = 0; vbar.Maximum = LastScroll(sr, i => RowHeight(rows[i]), DataHeight - fixedH); vbar.LargeChange = 1; vbar.Value = scrollRow = Math.Min(scrollRow, vbar.Maximum); }
             else scrollRow = 0;
-            if (h) { hbar.Minimum = 0; hbar.Maximum = Math.Max(0, sc.Count - 1); hbar.LargeChange = 1; hbar.Value = Math.Min(scrollCol, hbar.Maximum); }
+            if (h) { hbar.Minimum = 0; hbar.Maximum = LastScroll(sc, i => cols[i].WidthDisplay, DataWidth - fixedW); hbar.LargeChange = 1; hbar.Value = scrollCol = Math.Min(scrollCol, hbar.Maximum); }
             else scrollCol = 0;
+        }
+
+        /// <summary>The largest scroll position: the first of the items from which the rest up to the last fit in the space.</summary>
+        static int LastScroll(List<int> l, Func<int, int> size, int avail)
+        {
+            int k = l.Count;
+            for (int s = 0; k > 0 && s + size(l[k - 1]) <= avail; k--) s += size(l[k - 1]);
+            return Math.Max(0, Math.Min(k, l.Count - 1));
         }
 
         internal int ColumnLeft(int c)
