@@ -363,18 +363,18 @@ namespace C1.Win.C1FlexGrid
             if (h && !v) v = totalH > ClientSize.Height - hbar.Height;
             if (vbar.Visible != v) vbar.Visible = v;
             if (hbar.Visible != h) hbar.Visible = h;
-            if (v) { vbar.Minimum = 0; vbar.Maximum = LastScroll(sr, i => RowHeight(rows[i]), DataHeight - fixedH); vbar.LargeChange = 1; vbar.Value = scrollRow = Math.Min(scrollRow, vbar.Maximum); }
+            if (v) { vbar.Minimum = 0; vbar.Maximum = Math.Min(FirstInView(sr, i => RowHeight(rows[i]), DataHeight - fixedH, sr.Count - 1), Math.Max(0, sr.Count - 1)); vbar.LargeChange = 1; vbar.Value = scrollRow = Math.Min(scrollRow, vbar.Maximum); }
             else scrollRow = 0;
-            if (h) { hbar.Minimum = 0; hbar.Maximum = LastScroll(sc, i => cols[i].WidthDisplay, DataWidth - fixedW); hbar.LargeChange = 1; hbar.Value = scrollCol = Math.Min(scrollCol, hbar.Maximum); }
+            if (h) { hbar.Minimum = 0; hbar.Maximum = Math.Min(FirstInView(sc, i => cols[i].WidthDisplay, DataWidth - fixedW, sc.Count - 1), Math.Max(0, sc.Count - 1)); hbar.LargeChange = 1; hbar.Value = scrollCol = Math.Min(scrollCol, hbar.Maximum); }
             else scrollCol = 0;
         }
 
-        /// <summary>The largest scroll position: the first of the items from which the rest up to the last fit in the space.</summary>
-        static int LastScroll(List<int> l, Func<int, int> size, int avail)
+        /// <summary>The first scroll position from which the items up to l[p] fit in the space (the last one's is the scroll range's end).</summary>
+        static int FirstInView(List<int> l, Func<int, int> size, int avail, int p)
         {
-            int k = l.Count;
-            for (int s = 0; k > 0 && s + size(l[k - 1]) <= avail; k--) s += size(l[k - 1]);
-            return Math.Max(0, Math.Min(k, l.Count - 1));
+            int s = 0, top = p;
+            while (top >= 0 && s + size(l[top]) <= avail) { s += size(l[top]); top--; }
+            return top + 1;
         }
 
         internal int ColumnLeft(int c)
@@ -394,9 +394,7 @@ namespace C1.Win.C1FlexGrid
                 else
                 {
                     int avail = DataHeight; for (int i = 0; i < Math.Min(rows.Fixed, rows.Count); i++) if (rows[i].Visible) avail -= RowHeight(rows[i]);
-                    int h = 0, top = p;
-                    while (top >= 0 && h + RowHeight(rows[sr[top]]) <= avail) { h += RowHeight(rows[sr[top]]); top--; }
-                    if (scrollRow < top + 1) scrollRow = top + 1;
+                    scrollRow = Math.Max(scrollRow, FirstInView(sr, i => RowHeight(rows[i]), avail, p));
                 }
             }
             var sc = ScrollCols(); int q = sc.IndexOf(c);
@@ -404,9 +402,7 @@ namespace C1.Win.C1FlexGrid
             else if (q >= 0)
             {
                 int avail = DataWidth; for (int i = 0; i < Math.Min(cols.Fixed + cols.Frozen, cols.Count); i++) if (cols[i].Visible) avail -= cols[i].WidthDisplay;
-                int w = 0, left = q;
-                while (left >= 0 && w + cols[sc[left]].WidthDisplay <= avail) { w += cols[sc[left]].WidthDisplay; left--; }
-                if (scrollCol < left + 1) scrollCol = left + 1;
+                scrollCol = Math.Max(scrollCol, FirstInView(sc, i => cols[i].WidthDisplay, avail, q));
             }
         }
 
