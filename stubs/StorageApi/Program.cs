@@ -36,7 +36,6 @@ namespace StorageApi
                 server.Start();
                 Console.WriteLine("Storage API stand-in listening on " + server.BaseUrl + " (files in " + server.Folder + ")");
                 var stop = new ManualResetEvent(false);
-                Console.CancelKeyPress += (s, e) => { e.Cancel = true; stop.Set(); };
                 stop.WaitOne();
             }
             return 0;

@@ -83,7 +83,6 @@ namespace SyncServer {
             host.Open();
             Console.WriteLine("LISTENING: " + options["--url"]);
             var stop = new ManualResetEvent(false);
-            Console.CancelKeyPress += (s, e) => { e.Cancel = true; stop.Set(); };
             AppDomain.CurrentDomain.ProcessExit += (s, e) => stop.Set();
             stop.WaitOne();
             host.Close();
