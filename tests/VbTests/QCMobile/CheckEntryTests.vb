@@ -85,6 +85,16 @@ Namespace QCMobile
             Next
         End Sub
 
+        ''' <summary>Types the text into the edited list cell, as WM_CHAR messages to the list's text box.</summary>
+        Private Shared Sub TypeIntoList(grid As UltraGrid, text As String)
+            Dim editor = DirectCast(grid, DataGridView).EditingControl
+            Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+            For Each ch In text
+                Dim box = If(editor.Controls.OfType(Of TextBoxBase).FirstOrDefault(), editor)
+                wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
+            Next
+        End Sub
+
         Private Shared Function RowOf(grid As UltraGrid, key As String, id As Integer) As UltraGridRow
             Return grid.Rows.Cast(Of UltraGridRow).Single(Function(r) CInt(r.Cells(key).Value) = id)
         End Function
@@ -403,12 +413,8 @@ Namespace QCMobile
                                   Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
                                   Dim supplier = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
                                   DoubleClick(grid, supplier, 1)
-                                  Dim editor = DirectCast(grid, DataGridView).EditingControl
+                                  TypeIntoList(grid, "Fresh Farms")
                                   Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-                                  For Each ch In "Fresh Farms"   ' WM_CHAR to the list's text box
-                                      Dim box = If(editor.Controls.OfType(Of TextBoxBase).FirstOrDefault(), editor)
-                                      wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
-                                  Next
                                   DoubleClick(grid, RowOf(grid, "AssessmentHeaderID", 2).Cells("Response"), 1)
                                   wndProc.Invoke(host, {Message.Create(host.Handle, &H6, New IntPtr(1), IntPtr.Zero)})   ' WM_ACTIVATE
                                   Application.DoEvents()
@@ -437,12 +443,7 @@ Namespace QCMobile
                                    Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
                                    Dim supplier = RowOf(grid, "AssessmentHeaderID", 1).Cells("Response")
                                    DoubleClick(grid, supplier, 1)
-                                   Dim editor = DirectCast(grid, DataGridView).EditingControl
-                                   Dim wndProc = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
-                                   For Each ch In "Zeta"   ' WM_CHAR to the list's text box
-                                       Dim box = If(editor.Controls.OfType(Of TextBoxBase).FirstOrDefault(), editor)
-                                       wndProc.Invoke(box, {Message.Create(box.Handle, &H102, New IntPtr(AscW(ch)), IntPtr.Zero)})
-                                   Next
+                                   TypeIntoList(grid, "Zeta")
                                    Dim popup = grid.Controls.OfType(Of FlowLayoutPanel).Single().Controls.Cast(Of Control).Last()
                                    GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic).Invoke(popup, {EventArgs.Empty})
                                    Application.DoEvents()
