@@ -29,7 +29,7 @@ namespace Infragistics.UltraChart.Resources.Appearance
 
 		#region Constants
 
-		private const int DEFAULT_MARGIN = 2;
+		private const int DEFAULT_MARGIN = 6;
 		internal static readonly int[] DEFAULT_INDEXORDER = null;
 		internal const int DEFAULT_SIZEVALUEINDEX = -1;
 		private const string DEFAULT_SIZEVALUELABEL = "SIZE_LABEL";
@@ -130,7 +130,7 @@ namespace Infragistics.UltraChart.Resources.Appearance
 		#region Data members
 
 		/// <summary>
-		/// Field starts at 6 to match DefaultValue(6) on Margin, while DEFAULT_MARGIN is 2;
+		/// Field starts at 6 to match DefaultValue(6) on Margin and DEFAULT_MARGIN;
 		/// ShouldSerializeMargin and Reset use the constant.
 		/// </summary>
 		private int _margin = 6;
@@ -909,12 +909,11 @@ namespace Infragistics.UltraChart.Resources.Appearance
 			// ShowHeadersForUnlabeledPoints are left unchanged.
 			this._colorIntervals = new ArrayList();
 			this.ColorValueIndex = DEFAULT_COLORVALUEINDEX;
-			// Assigns the shared static default objects rather than clones, so later edits to
-			// LabelStyle or StaticLeafPE after Reset modify the defaults every instance compares
-			// against.
-			this.LabelStyle = DEFAULT_LABELSTYLE;
+			// Assigns clones of the shared static defaults, so later edits to LabelStyle or
+			// StaticLeafPE after Reset do not modify the defaults every instance compares against.
+			this.LabelStyle = DEFAULT_LABELSTYLE.Clone();
 			this.IndexOrder = DEFAULT_INDEXORDER;
-			this.StaticLeafPE = DEFAULT_LEAFPE;
+			this.StaticLeafPE = DEFAULT_LEAFPE.Clone();
 			this.Margin = DEFAULT_MARGIN;
 			this.PEs.Clear();
 			this.Rotation = DEFAULT_ROTATION;
