@@ -1561,7 +1561,7 @@ namespace Infragistics.Excel
 		public string ToString( CellReferenceMode cellReferenceMode, bool includeWorksheetName )
 		{
             // Don't give out absolute references
-            return this.ToString( cellReferenceMode, includeWorksheetName, false, false );
+            return this.ToString( cellReferenceMode, includeWorksheetName, true, true );
 		}
 
 
