@@ -54,7 +54,7 @@ namespace RentaRio.Lanvalor.QC.HelpersAndExtensions.Helpers.Attachments
             if (MatchBytes(new byte[] { 0x47, 0x49, 0x46, 0x38 }, attachment)) return true;
 
             // Jpeg check
-            if (MatchBytes(new byte[]{0xFF, 0xD8, 0xFF, 0xE0}, attachment)) return true;
+            if (MatchBytes(new byte[]{0xFF, 0xD8, 0xFF}, attachment)) return true;
 
             // Png check
             if (MatchBytes(new byte[]{0x89, 0x50, 0x4E, 0x47, 0x0D, 0x0A, 0x1A, 0x0A }, attachment)) return true;
