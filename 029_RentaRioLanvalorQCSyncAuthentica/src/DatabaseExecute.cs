@@ -52,8 +52,8 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
         }
 
         /// <summary>
-        /// Clears every parameter value to null so that a property missing from the source object
-        /// leaves its parameter null rather than keeping an earlier value. Failures are logged, not
+        /// Clears every parameter value to DBNull so that a property missing from the source object
+        /// leaves its parameter as database NULL rather than keeping an earlier value. Failures are logged, not
         /// thrown.
         /// </summary>
         public static SqlParameterCollection Reset(this SqlParameterCollection parameters) {
@@ -62,7 +62,7 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
                     return parameters;
                 }
                 foreach (SqlParameter parameter in parameters) {
-                    parameter.Value = null;
+                    parameter.Value = System.DBNull.Value;
                 }
             } catch (System.Exception ex) {
                 WriteToErrLog(ex, "DataFunctions PoplulateParameters parameterName");
@@ -110,7 +110,7 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
                                     property = type.GetProperty(name, System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.IgnoreCase);
                                 }
                                 if ((property != null) && (property.CanWrite)) {
-                                    property.SetValue(destination, parameter.Value, null);
+                                    property.SetValue(destination, parameter.Value == System.DBNull.Value ? null : parameter.Value, null);
                                 }
                             }
                         } catch (System.Exception ex) {
@@ -142,7 +142,7 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
                                 property = type.GetProperty(name, System.Reflection.BindingFlags.Public | System.Reflection.BindingFlags.Instance | System.Reflection.BindingFlags.IgnoreCase);
                             }
                             if ((property != null) && (property.CanRead)) {
-                                parameter.Value = property.GetValue(source, null);
+                                parameter.Value = property.GetValue(source, null) ?? System.DBNull.Value;
                             }
                         } catch (System.Exception ex) {
                             WriteToErrLog(ex, "DataFunctions FillParameters read_parameter");
