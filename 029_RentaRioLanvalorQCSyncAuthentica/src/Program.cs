@@ -132,7 +132,7 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
         static private IEnumerable<string> EnumerateRsaServiceUrlKeys() {
 
             foreach (var f in Directory
-                .GetFiles(".", "RSA-*.ppk")
+                .GetFiles(KeyDirectory(), "RSA-*.ppk")
                 .Select(s => new FileInfo(s).Name)) {
                 // The file name is RSA-<encoded url>.ppk; Substring removes the 4-character prefix
                 // and the 4-character extension, so "RSA-a%3Ab.ppk" gives "a:b".
@@ -142,7 +142,7 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
 
         static private IEnumerable<string> EnumerateMachineKeys() {
             return Directory
-                .GetFiles(".", "RSA-*.ppk")
+                .GetFiles(KeyDirectory(), "RSA-*.ppk")
                 .Select(s => new FileInfo(s).Name);
         }
 
@@ -342,8 +342,7 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
 
         static string Base64PublicKey(string serviceUrl) {
             // The key file sits next to the executable, found through CodeBase, not in the current
-            // directory; listing and deleting use the current directory, so they only agree when
-            // the tool is run from its own folder.
+            // directory; listing and deleting look in the same folder.
             var ppkName = "RSA-" + pathify(serviceUrl) + ".ppk";
             var assembly = new Uri(Assembly.GetExecutingAssembly().CodeBase);
             var assemblyFile = new FileInfo(assembly.LocalPath);
@@ -363,9 +362,13 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
 
         static void DeleteServiceUrlKey(string serviceUrl) {
             var ppkName = "RSA-" + pathify(serviceUrl) + ".ppk";
-            if (File.Exists(ppkName)) {
-                File.Delete(ppkName);
+            if (File.Exists(Path.Combine(KeyDirectory(), ppkName))) {
+                File.Delete(Path.Combine(KeyDirectory(), ppkName));
             }
+        }
+
+        static private string KeyDirectory() {
+            return new FileInfo(new Uri(Assembly.GetExecutingAssembly().CodeBase).LocalPath).DirectoryName;
         }
     }
 }

@@ -9,7 +9,7 @@ namespace CSharpTests
     /// <summary>
     /// Runs the Authenticate program's list and delete on the RSA key file that an authenticate
     /// run leaves beside the program (RSA-&lt;escaped url&gt;.ppk holding the private CSP blob).
-    /// The program lists and deletes in the current directory, so the tests run from its folder.
+    /// The program lists and deletes beside itself too, so the tests run it from another folder.
     /// </summary>
     public class AuthenticateKeyFileTests
     {
@@ -30,7 +30,7 @@ namespace CSharpTests
             try
             {
                 Console.SetOut(output);
-                Directory.SetCurrentDirectory(ProgramFolder);
+                Directory.SetCurrentDirectory(Path.GetTempPath());
                 main.Invoke(null, new object[] { args });
             }
             finally
