@@ -184,7 +184,7 @@ Public Module DataFunctions
 
                             If pi IsNot Nothing Then
                                 If pi.CanWrite Then
-                                    pi.SetValue(destination, p.Value, Nothing)
+                                    pi.SetValue(destination, If(p.Value Is DBNull.Value, Nothing, p.Value), Nothing)
                                 End If
                             End If
 
