@@ -174,10 +174,10 @@ Public Class clsAssessmentTypeCollection
                 Dim tb As DataTable = OpenDataTable(New clsDataLookup(userID).GetQASAssessmentTypeCommand())
                 For Each row As DataRow In tb.Rows
                     Dim id As Integer = row.Item("AssessmentTypeID")
-                    Dim granular As Nullable(Of Boolean) = CType(row.Item("SignOff"), Nullable(Of Boolean))
+                    Dim signOff As Nullable(Of Boolean) = CType(row.Item("SignOff"), Nullable(Of Boolean))
                     Dim at = ByID(userID, id)
                     ' SignOff is set on the instance ByID returns.
-                    at.SignOff = granular
+                    at.SignOff = signOff
                     listAT.Add(at)
                 Next
                 cache(cacheKey) = listAT

@@ -19,7 +19,7 @@ Public Class frmPassword
     End Sub
 
     Private Function ValidateData() As Boolean
-        Dim foo As Boolean = False
+        Dim isValid As Boolean = False
         Try
             ' Only the blank test trims. The match below compares the raw text, so trailing spaces
             ' count.
@@ -43,13 +43,13 @@ Public Class frmPassword
                 Exit Try
             End If
 
-            foo = True
+            isValid = True
 
         Catch ex1 As Exception
             ErrLog.WriteToErrLog(ex1, "frmPassword ValidateData", eErrorLevel.Low, "", False, 0)
         End Try
 
-        Return foo
+        Return isValid
     End Function
 
     Private Sub OK_Button_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnOK.Click
