@@ -652,9 +652,7 @@ Public Module SystemGlobals
     Public Function GetCaption(ByVal resourceAreaName As String, ByVal resourceName As String) As String
 
         If myResources Is Nothing Then myResources = New clsResources(0)
-        Dim strResource As String
-        strResource = myResources.LookupResource(resourceAreaName, resourceName)
-        Return strResource
+        Return myResources.LookupResource(resourceAreaName, resourceName)
 
     End Function
 

@@ -86,7 +86,7 @@ Public Class clsCompany
                         Return _attachmentData.Bytes
                     End If
                 Case Else
-                    Return MyBase.Item(CStr(index))
+                    Return MyBase.Item(index)
             End Select
 
         End Get
@@ -97,7 +97,7 @@ Public Class clsCompany
                     Dim bytes() As Byte = DirectCast(value, Byte())
                     _attachmentData = New clsAttachmentData(bytes)
                 Case Else
-                    MyBase.Item(CStr(index)) = value
+                    MyBase.Item(index) = value
             End Select
         End Set
     End Property

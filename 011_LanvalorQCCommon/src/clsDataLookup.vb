@@ -372,8 +372,7 @@ Public Class clsDataLookup
         Dim result As DataTable = atts.GetAttachments(SystemGlobals.eAttachmentSource.Guidance, CInt(guidanceId))
 
         If result.Rows.Count > 0 Then
-            Dim attachment As Byte() = result.Rows(0)("Attachment")
-            Return attachment
+            Return result.Rows(0)("Attachment")
         Else
             Return Nothing
         End If

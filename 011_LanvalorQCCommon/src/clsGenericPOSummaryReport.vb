@@ -388,9 +388,7 @@ Public Class clsGenericPOSummaryReport
                     ' no type succeeds.
                     If t.Name = segs(1) Then
                         Try
-                            Dim report As clsGenericPOSummaryReport = assy.CreateInstance(t.FullName)
-
-                            Return report
+                            Return assy.CreateInstance(t.FullName)
                         Catch ex As System.Reflection.TargetInvocationException
                             ErrLog.WriteToErrLog(ex, "GetPOSummaryRef TargetInvocationException", eErrorLevel.High, "", False, 0)
                         Catch ex As System.Exception

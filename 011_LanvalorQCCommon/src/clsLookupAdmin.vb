@@ -134,8 +134,7 @@ Public Class clsLookupAdmin
 
     Public Function GetNamedLookupItems(sysLookupName As String) As DataTable
         Try
-            Dim dt = SystemGlobals.MyDb.ExecuteQuery("QRY_CustomLookupItem_NamedList", New With {.SysLookupName = sysLookupName}, 0)
-            Return dt
+            Return SystemGlobals.MyDb.ExecuteQuery("QRY_CustomLookupItem_NamedList", New With {.SysLookupName = sysLookupName}, 0)
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsLookupAdmin GetNamedLookupItems", eErrorLevel.High, "", False, 0)
             Return Nothing

@@ -184,9 +184,7 @@ Partial Public Class clsResponse
         mycommand.Parameters.AddWithValue("@ResponseID", ResponseID)
         mycommand.Parameters.AddWithValue("@SampleNo", intCurrentSampleNo)
 
-        Dim result As Object = mycommand.ExecuteScalar()
-
-        Return result
+        Return mycommand.ExecuteScalar()
 
     End Function
 

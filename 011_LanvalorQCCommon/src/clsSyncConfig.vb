@@ -52,8 +52,7 @@ Public Class clsSyncConfig
             cmd.CommandType = CommandType.StoredProcedure
             cmd.CommandText = "SYNC_Config_Get"
             cmd.Parameters.AddWithValue("@ConfigName", ConfigName)
-            Dim result = cmd.ExecuteScalar
-            Return result
+            Return cmd.ExecuteScalar
         Catch ex As Exception
             SyncLog.SaveErrorLogEntry(ex, "clsSyncConfig GetConfigSetting", eErrorLevel.Medium)
             Return ""

@@ -723,10 +723,7 @@ Public Class clsUser
                  }
             objCmd.Parameters.AddWithValue("@UserID", userID)
 
-            Dim ret As Boolean = CBool(objCmd.ExecuteScalar())
-
-
-            Return ret
+            Return CBool(objCmd.ExecuteScalar())
 
 
         Catch ex As Exception
@@ -751,9 +748,7 @@ Public Class clsUser
             objCmd.CommandText = "QRY_User_GetUserLevelOrder"
             objCmd.Parameters.AddWithValue("@UserID", pUserID)
 
-            Dim order As Integer = CInt(NullToZero(objCmd.ExecuteScalar))
-
-            Return order
+            Return CInt(NullToZero(objCmd.ExecuteScalar))
         Catch ex As Exception
             'ERROR TRAPPING:0040
             GetErrorLog()?.WriteToErrLog(ex, "clsUser GetUserLevel", eErrorLevel.Medium, "", False, 0)
