@@ -745,7 +745,7 @@ Public Class clsAQCMultiCheckApproval
                                     End If
                                 End If
                             End If
-                        Case 9, Enumerators.DataType.CustomLookup
+                        Case Enumerators.DataType.SystemLookup, Enumerators.DataType.CustomLookup
                             If Not SystemGlobals.IsNull(SummaryResponse) Then
                                 ' Response was given
                                 If Not SystemGlobals.IsNull(dr("Constraint_SourceID")) Then

@@ -155,8 +155,8 @@ Partial Public Class clsResponse
 			dr = dt.NewRow
 			dr.Item("DataSource") = "QMS_Response"
 			dr.Item("AttributeText") = SystemGlobals.myResources.LookupResource("CAP_QAFlag")
-			dr.Item("DataTypeID") = 9
-			dr.Item("ResponseRequired") = DataType.ShortText
+			dr.Item("DataTypeID") = DataType.SystemLookup
+			dr.Item("ResponseRequired") = 1
 			dr.Item("Sys_Question") = "Actual_QAFlagID"
 			dt.Rows.Add(dr)
 

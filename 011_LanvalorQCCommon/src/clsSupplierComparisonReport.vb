@@ -170,7 +170,7 @@ Public Class clsSupplierComparisonReport
             ' AndAlso and And bind tighter than OrElse. The test is therefore (filter content with
             ' stock code IDs) or (ReportFilterId = 2 with a FilterId). Clearing keeps the columns,
             ' so the sub-report still binds but shows no rows.
-            If ReportFilterContent IsNot Nothing AndAlso ReportFilterContent.IDs(eReportFilterID.StockCode) IsNot Nothing OrElse ReportFilterId = 2 And FilterId > 0 Then
+            If ReportFilterContent IsNot Nothing AndAlso ReportFilterContent.IDs(eReportFilterID.StockCode) IsNot Nothing OrElse ReportFilterId = eReportFilterID.StockCode And FilterId > 0 Then
                 dtStockCodes.Clear()
             End If
             srStockCode = New clsSubReport(dtStockCodes, "SupplierComparison_SubStockCode")
