@@ -1,4 +1,4 @@
--- Supplier and shelf-life reports no screen opens (issue #11; the office/web side creates them): the supplier comparison
+-- Supplier and shelf-life reports no screen opens (the office/web side creates them): the supplier comparison
 -- (clsSupplierComparisonReport), supplier rejection summary and detail (clsSupplierRejectionReport, the summary's weekly
 -- chart through the supplier benchmark procedures), shelf-life analysis and comparison (clsShelfLifeAnalysis,
 -- clsShelfLifeComparison) and the purchase-order summary Excel export (clsGenericPOSummaryReport).

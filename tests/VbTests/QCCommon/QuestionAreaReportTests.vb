@@ -4,7 +4,7 @@ Imports Xunit
 
 Namespace QCCommon
 
-    ''' <summary>The report classes an outside program creates (issue 11): question performance, question response,
+    ''' <summary>The report classes an outside program creates: question performance, question response,
     ''' supplier question response and area reports, each set up as its caller would and previewed (frmViewReport).
     ''' Each test makes a check type of its own, so only its own checks are counted.</summary>
     <Collection("QC")>

@@ -9,7 +9,7 @@ Imports Xunit
 Namespace QCCommon
 
     ''' <summary>
-    ''' The supplier and shelf-life reports no screen opens (issue #11), each created, set and previewed as the office side
+    ''' The supplier and shelf-life reports no screen opens, each created, set and previewed as the office side
     ''' would: the supplier comparison, the supplier rejection summary and detail, the shelf-life analysis and comparison,
     ''' and the purchase-order summary Excel export (its pictures fetched from the Lanvalor Storage stand-in). The checks of
     ''' each test are dated on a day of their own in the past, so a report of that period holds only them.
