@@ -113,7 +113,7 @@ Partial Public Class frmAssessment
 
                     ' Type 3 stores the response as a short date string. Types 4, 5, 7 and 8 copy
                     ' the raw value. All others copy the displayed text.
-                    Select Case CSng(NullToZero(e.Cell.Row.Cells("DataTypeID").Value))
+                    Select Case NullToZero(e.Cell.Row.Cells("DataTypeID").Value)
                         Case 3
                             e.Cell.Row.Cells("ResponseText").Value = CDate(e.Cell.Row.Cells("Response").Value).ToShortDateString
                         Case 4, 5, 7, 8

@@ -71,7 +71,7 @@ Partial Public Class frmAssessment
                         multiRow.Cells("Response_" & intCheckPostfix).Activation = Activation.NoEdit
                         multiRow.Appearance.ForeColor = Color.WhiteSmoke
                         ' A null QuestionLevel counts as 0, so it gets the darkest background.
-                        If CSng(NullToZero(multiRow.Cells("QuestionLevel").Value)) < 2 Then
+                        If NullToZero(multiRow.Cells("QuestionLevel").Value) < 2 Then
                             multiRow.Appearance.BackColor = SystemColors.ControlDarkDark
                         Else
                             multiRow.Appearance.BackColor = SystemColors.ControlDark
@@ -197,7 +197,7 @@ Partial Public Class frmAssessment
                         btnDown.Appearance = _buttonAppearance
                         numericEditor.ButtonsRight.Add(btnDown)
                         ''If Samples exist add a sample button
-                        If CSng(NullToZero(multiRow.Cells("HasSamples").Value)) = -1 Then
+                        If NullToZero(multiRow.Cells("HasSamples").Value) = -1 Then
                             Dim btnSamples As New EditorButton
                             btnSamples.Text = "S"
                             btnSamples.Key = "Samples"
@@ -245,7 +245,7 @@ Partial Public Class frmAssessment
                             intLookupID = CInt(NullToZero(multiRow.Cells("CustomLookupID").Value))
                         End If
                         ' A zero or null lookup ID leaves the cell with its default editor.
-                        If CInt(intLookupID) > 0 Then
+                        If intLookupID > 0 Then
 
                             ' Date and date-time lookups get a plain date style, with no combo or
                             ' buttons.

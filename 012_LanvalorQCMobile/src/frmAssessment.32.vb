@@ -22,7 +22,7 @@ Partial Public Class frmAssessment
 		Try
 			' Hit-test the click point and keep only a column header under it; clicks on cells or
 			' empty grid space give Nothing and are ignored.
-			Dim header As UltraWinGrid.ColumnHeader = (TryCast(gridMultiCheck.DisplayLayout.UIElement.ElementFromPoint(New Point(e.X, e.Y)), UIElement)).GetContext(GetType(UltraWinGrid.ColumnHeader))
+			Dim header As UltraWinGrid.ColumnHeader = gridMultiCheck.DisplayLayout.UIElement.ElementFromPoint(New Point(e.X, e.Y)).GetContext(GetType(UltraWinGrid.ColumnHeader))
 
 			If header IsNot Nothing Then
 				If header.Caption.Contains("Check") Then

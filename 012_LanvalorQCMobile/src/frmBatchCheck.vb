@@ -244,7 +244,7 @@ Public Class frmBatchCheck
             Try
                 ' This assumes the grid is bound to a DataTable, so ListObject is a DataRowView.
                 ' If not, the cast throws and the row is counted as failed.
-                Dim queryResult As DataRow = DirectCast(DirectCast(row.ListObject, DataRowView).Row, DataRow)
+                Dim queryResult As DataRow = DirectCast(row.ListObject, DataRowView).Row
                 Dim aBatchCheck As New BatchCheckResponse(configuredAssessmentTypeId)
                 aBatchCheck.SetHeadersByDataRow(queryResult)
                 Dim aCheckResponse = aBatchCheck.CreateResponse(SystemGlobals.eQAFlag.ErrorType, 100)
