@@ -175,7 +175,7 @@ Partial Public Class frmAssessment
         Catch ex As Exception
             ' Errors are logged and not rethrown, so a cleanup failure never blocks the form from
             ' closing.
-            ErrLog.WriteToErrLog(ex, "frmAssessment CleanUpMemory", CType(3, eErrorLevel), "", False, 0)
+            ErrLog.WriteToErrLog(ex, "frmAssessment CleanUpMemory", eErrorLevel.High, "", False, 0)
         End Try
     End Sub
 

@@ -169,7 +169,7 @@ Partial Public Class frmAssessment
             ' (3,"Good") and (5,"Poor") give Summary "Good, Poor" with Summary_SourceID -1. A
             ' single distinct pair gives its text, and its key as source ID only for data type 10.
             ' With no pairs, Summary keeps the value set above.
-            If _assessmentFormat = 7 And (NullToZero(row.Cells("DataTypeID").Value) = 10 Or NullToZero(row.Cells("DataTypeID").Value) = 1) Then
+            If _assessmentFormat = eAssessmentFormat.AQCMultiSummary And (NullToZero(row.Cells("DataTypeID").Value) = 10 Or NullToZero(row.Cells("DataTypeID").Value) = 1) Then
                 Dim summaryResponseList As New List(Of KeyValuePair(Of Object, String))
                 For i = 0 To _totalChildChecks - 1
                     If includeInSummaryRow.Length > 0 Then
