@@ -154,9 +154,7 @@ Partial Public Class frmAssessment
             ' empty text.
             Dim value As Single = NullToZero(dr(0).Item("Response"))
             Dim text As String = ConvString(dr(0).Item("ResponseText"))
-            Dim outPair As New KeyValuePair(Of Integer, String)(CInt(value), text)
-            
-            Return outPair
+            Return New KeyValuePair(Of Integer, String)(CInt(value), text)
         Else
             Return New KeyValuePair(Of Integer, string)(0, String.Empty)
         End If

@@ -162,8 +162,7 @@ Partial Public Class frmAssessment
     Private Function GetParentQAFlag(ByVal dtMultiCheck As DataTable)
         Dim uiFlag As eQAFlag = GetUiQaFlag()
         If uiFlag <> eQAFlag.None Then Return uiFlag
-        Dim ParentQAFlag As eQAFlag = GetParentCheckFlagFromChildChecks(dtMultiCheck)
-        Return ParentQAFlag
+        Return GetParentCheckFlagFromChildChecks(dtMultiCheck)
     End Function
 
 
