@@ -79,7 +79,7 @@ Partial Public Class frmAssessment
                 row.Cells("Summary").Appearance.ForeColor = SystemColors.ControlText
             End If
 
-            Dim DontCheckScore As Boolean = False
+            Dim CheckScore As Boolean = False
             If Not IsNull(row.Cells(responseColumn).Value) Then
                 Select Case NullToZero(row.Cells("ScoreCalculationID").Value)
                     Case SystemGlobals.eScoreCalculationTypes.Value
@@ -114,7 +114,7 @@ Partial Public Class frmAssessment
                         End If
                         ' Set even when no sample size was found. The score is then still null,
                         ' and the constraints are tested against that null.
-                        DontCheckScore = True
+                        CheckScore = True
                     Case Else
                         'Do nothing
                 End Select
@@ -127,7 +127,7 @@ Partial Public Class frmAssessment
 
             If AssessmentConstraintsToTest.Length > 0 And Not IsNull(row.Cells("DataTypeID").Value) Then
                 Dim response As Object
-                If DontCheckScore Then
+                If CheckScore Then
                     response = row.Cells(scoreColumn).Value
                 Else
                     response = row.Cells(responseColumn).Value
