@@ -40,9 +40,7 @@ namespace LanvalorStorage.ClientLibrary
 
         private IRestClient CreateClient(string baseServiceAddress)
         {
-            var client = new RestClient(baseServiceAddress);
-
-            return client;
+            return new RestClient(baseServiceAddress);
         }
 
         private IRestRequest BuildDeleteRequest(string fileId, string application, string key, string secret)

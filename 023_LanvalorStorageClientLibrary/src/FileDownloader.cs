@@ -57,9 +57,7 @@ namespace LanvalorStorage.ClientLibrary
 
         private IRestClient CreateClient(string baseServiceAddress)
         {
-            var client = new RestClient(baseServiceAddress);
-
-            return client;
+            return new RestClient(baseServiceAddress);
         }
 
         private IRestRequest BuildDownloadRequest(string fileId, string application, string downloadUser, string downloadIP, string key, string secret, bool getAzureUrl)

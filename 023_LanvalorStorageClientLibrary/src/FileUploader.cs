@@ -50,9 +50,7 @@ namespace LanvalorStorage.ClientLibrary
 
         private IRestClient CreateClient(string baseServiceAddress)
         {
-            var client = new RestClient(baseServiceAddress);
-
-            return client;
+            return new RestClient(baseServiceAddress);
         }
 
         private IRestRequest BuildUploadRequest(string fileName, string application, byte[] fileBytes, string uploadUser, 

@@ -26,9 +26,7 @@ namespace LanvalorStorage.ClientLibrary
         {
             var securityService = new SecurityService();
             var sha256Hash = securityService.GenerateSHA256(secret + Timestamp);
-            var macBase64 = securityService.Base64Encode(Encoding.UTF8.GetBytes(sha256Hash));
-            
-            return macBase64;
+            return securityService.Base64Encode(Encoding.UTF8.GetBytes(sha256Hash));
         }
     }
 }
