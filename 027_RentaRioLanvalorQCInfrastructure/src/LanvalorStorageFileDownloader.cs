@@ -27,15 +27,13 @@ namespace RentaRio.Lanvalor.QC.Infrastructure.Services.LanvalorStorage
         {
             IFileDownloader fileDownloader = new FileDownloader(lanvalorStorageSettings.StorageApiUrl);
 
-            var file = fileDownloader.GetFileUrl(
+            return fileDownloader.GetFileUrl(
                 lanvalorStorageId,
                 Application.QualityControl,
                 downloadingApplicationName,
                 lanvalorStorageSettings.UserIpAddress,
                 lanvalorStorageSettings.ApiKey,
                 lanvalorStorageSettings.GlsSecret);
-
-            return file;
         }
 
         /// <summary>
@@ -46,15 +44,13 @@ namespace RentaRio.Lanvalor.QC.Infrastructure.Services.LanvalorStorage
         {
             IFileDownloader fileDownloader = new FileDownloader(lanvalorStorageSettings.StorageApiUrl);
 
-            var file = fileDownloader.DownloadFile(
+            return fileDownloader.DownloadFile(
                 lanvalorStorageId,
                 Application.QualityControl,
                 downloadingApplicationName,
                 lanvalorStorageSettings.UserIpAddress,
                 lanvalorStorageSettings.ApiKey,
                 lanvalorStorageSettings.GlsSecret);
-
-            return file;
         }
     }
 }

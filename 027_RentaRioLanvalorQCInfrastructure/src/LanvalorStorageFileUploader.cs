@@ -26,7 +26,7 @@ namespace RentaRio.Lanvalor.QC.Infrastructure.Services.LanvalorStorage
             var uploadedById = uploaderIpAddress != null ? uploaderIpAddress.ToString() : "127.0.0.1";
 
             // The value returned is the storage id that the downloader's methods expect.
-            var response = fileUploader.UploadFile(
+            return fileUploader.UploadFile(
                 fileName,
                 Application.QualityControl,
                 fileBytes,
@@ -35,8 +35,6 @@ namespace RentaRio.Lanvalor.QC.Infrastructure.Services.LanvalorStorage
                 uploadedById,
                 lanvalorStorageSettings.ApiKey,
                 lanvalorStorageSettings.GlsSecret);
-
-            return response;
         }
     }
 }
