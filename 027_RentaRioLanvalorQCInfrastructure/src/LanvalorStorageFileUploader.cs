@@ -23,7 +23,7 @@ namespace RentaRio.Lanvalor.QC.Infrastructure.Services.LanvalorStorage
             IFileUploader fileUploader = new FileUploader(lanvalorStorageSettings.StorageApiUrl);
 
             var uploaderIpAddress = Dns.GetHostEntry(Dns.GetHostName()).AddressList.FirstOrDefault(x => x.AddressFamily == System.Net.Sockets.AddressFamily.InterNetwork);
-            var uploadedById = uploaderIpAddress != null ? uploaderIpAddress.ToString() : "127.0.0.1";
+            var uploadedByIp = uploaderIpAddress != null ? uploaderIpAddress.ToString() : "127.0.0.1";
 
             // The value returned is the storage id that the downloader's methods expect.
             return fileUploader.UploadFile(
@@ -32,7 +32,7 @@ namespace RentaRio.Lanvalor.QC.Infrastructure.Services.LanvalorStorage
                 fileBytes,
                 Priority.High,
                 uploadingUsersId,
-                uploadedById,
+                uploadedByIp,
                 lanvalorStorageSettings.ApiKey,
                 lanvalorStorageSettings.GlsSecret);
         }
