@@ -117,7 +117,7 @@ Public Class frmTracePackCode
 
                 If rdoPackCode.Checked = True Then
                     .CommandText = "QRY_Trace_GetDateFromCode"
-                    .Parameters.AddWithValue("@TraceCode", CStr(txtPackCode.Text))
+                    .Parameters.AddWithValue("@TraceCode", txtPackCode.Text)
 
                     ' The pack code resolves to a finish time. The job lines are then matched on
                     ' the trimmed FinishTime, not on the code itself.
