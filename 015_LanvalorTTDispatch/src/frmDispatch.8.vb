@@ -125,7 +125,7 @@ Partial Public Class frmDispatch
                 If intDispatchItemID > 0 Then
                     ' Positions are stored 1-based and the combo is 0-based, so position 3 selects
                     ' index 2. A null position gives -1, which selects nothing.
-                    cboUpdatePosition.SelectedIndex = CSng(SystemFunctions.NullToZero(.GetData(.Row, 1), 0)) - 1
+                    cboUpdatePosition.SelectedIndex = SystemFunctions.NullToZero(.GetData(.Row, 1), 0) - 1
                     grpUpdatePosition.Visible = True
                 End If
             End If

@@ -371,7 +371,7 @@ Partial Public Class frmDispatch
             End Select
             ' For types 4, 5, 7 and 8, dblWeight is still 0 at this point, so the cell is set to 0
             ' after the port has been set up.
-            flexUnits.SetData(1, 3, CSng(dblWeight))
+            flexUnits.SetData(1, 3, dblWeight)
             AfterEdit(3, 1)
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmGoodsIntake lnkGrossWeight_LinkClicked", Lanvalor.TT.Common.eErrorLevel.High, "", False)
