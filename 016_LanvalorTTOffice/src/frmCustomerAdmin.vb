@@ -411,7 +411,7 @@ Reorder:
       ' Row 0 is the caption row. An ID of 0 or NULL is the unsaved blank row, which cannot be
       ' deleted.
       If .Row > 0 And _
-        SystemFunctions.NullToZero(.Item(CType(.Row, Integer), 0)) > 0 Then
+        SystemFunctions.NullToZero(.Item(.Row, 0)) > 0 Then
         If MessageBox.Show(Common.SystemGlobals.myCaptions.ReadCaption("MSG_0006"), SystemGlobals.MyApp, _
                            MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
                            MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
@@ -420,7 +420,7 @@ Reorder:
           ' filters on RecordStatus < 201. Its children keep their ParentCustomerID and reload at
           ' the top level.
           cl.AddFieldValue("RecordStatus", 201, False)
-          cl.ExecuteUpdate(Common.SystemGlobals.PMdb.cnn, "CustomerID = " & .Item(CType(.Row, Integer), 0), True)
+          cl.ExecuteUpdate(Common.SystemGlobals.PMdb.cnn, "CustomerID = " & .Item(.Row, 0), True)
           FillGrid()
         End If
       End If

@@ -278,7 +278,7 @@ Partial Public Class frmStockCodeAdmin
                     ' A new row is inserted only once both StockCode (column 1) and Description
                     ' (column 2) are filled. Until then, edits stay in the grid only.
                     If Not IsNull(.Item(e.Row, 1)) And Not IsNull(.Item(e.Row, 2)) Then
-                        cols.AddFieldValue("StockTypeID", CInt(3))
+                        cols.AddFieldValue("StockTypeID", 3)
                         cols.AddFieldValue("StockCode", .Item(e.Row, 1))
                         cols.AddFieldValue("Description", .Item(e.Row, 2))
                         ' Columns 1 and 2 are already in the insert, so the edited field is added
