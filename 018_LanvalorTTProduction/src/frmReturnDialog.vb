@@ -156,7 +156,7 @@ Private Sub GetProductionInputDetails()
                             ' crates at 1.5 add 6. Other stock adds its net weight.
                             Case 10, 11
                                 Row(2) = dr("Description")
-                                szExpectedQuantity += (CType(SystemFunctions.NullToZero(dr("DefaultWeight"), 0), Single) * dr("Quantity"))
+                                szExpectedQuantity += (SystemFunctions.NullToZero(dr("DefaultWeight"), 0) * dr("Quantity"))
                             Case Else
                                 Row(2) = dr("Description") & " (" & dr("UnitName") & ")"
                                 szExpectedQuantity += dr("NetWeight")
