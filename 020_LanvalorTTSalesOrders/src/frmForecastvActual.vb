@@ -706,8 +706,8 @@ Public Class frmForecastvActual
                                 ' quantity exceeds the demand already in that period. This
                                 ' comparison needs the demand forecast loaded first, which is
                                 ' why the forecast query runs before the orders query.
-                                If rowData(iCol + iDemandCol) < NullToZero(objDR("TotalOrdered"), 0) Then .SetCellStyle(CType(rowData.Index, Integer), CType(iCol, Integer), "Red") ' Do NOT translate
-                                If rowData(iCol + iAvailableCol) < NullToZero(objDR("TotalOrdered"), 0) Then .SetCellStyle(CType(rowData.Index, Integer), CType(iCol + iProgrammedCost, Integer), "Red") ' Do NOT translate
+                                If rowData(iCol + iDemandCol) < NullToZero(objDR("TotalOrdered"), 0) Then .SetCellStyle(rowData.Index, iCol, "Red") ' Do NOT translate
+                                If rowData(iCol + iAvailableCol) < NullToZero(objDR("TotalOrdered"), 0) Then .SetCellStyle(rowData.Index, iCol + iProgrammedCost, "Red") ' Do NOT translate
                             Else
                                 If dteDateRequired < .GetData(1, iCol) Then
                                     Exit For
@@ -874,12 +874,12 @@ Public Class frmForecastvActual
                         If (NullToZero(rowData(iCol + iDemandCol), 0) > 0) Then
                             rowData(iCol + iDemandUptakeCol) = (100 * NullToZero(rowData(iCol + iActualCol), 0)) / NullToZero(rowData(iCol + iDemandCol), 0)
                             If rowData(iCol + iDemandUptakeCol) < 50 Then
-                                .SetCellStyle(CType(rowData.Index, Integer), CType(iCol + iDemandUptakeCol, Integer), "PercRed") ' Do NOT translate
+                                .SetCellStyle(rowData.Index, iCol + iDemandUptakeCol, "PercRed") ' Do NOT translate
                             Else
                                 If rowData(iCol + iDemandUptakeCol) < 80 Then
-                                    .SetCellStyle(CType(rowData.Index, Integer), CType(iCol + iDemandUptakeCol, Integer), "PercAmber") ' Do NOT translate
+                                    .SetCellStyle(rowData.Index, iCol + iDemandUptakeCol, "PercAmber") ' Do NOT translate
                                 Else
-                                    .SetCellStyle(CType(rowData.Index, Integer), CType(iCol + iDemandUptakeCol, Integer), "PercGreen") ' Do NOT translate
+                                    .SetCellStyle(rowData.Index, iCol + iDemandUptakeCol, "PercGreen") ' Do NOT translate
                                 End If
                             End If
 
@@ -888,12 +888,12 @@ Public Class frmForecastvActual
                         If (NullToZero(rowData(iCol + iAvailableCol), 0) > 0) Then
                             rowData(iCol + iAvailUptakeCol) = (100 * NullToZero(rowData(iCol + iActualCol), 0)) / NullToZero(rowData(iCol + iAvailableCol), 0)
                             If rowData(iCol + iAvailUptakeCol) < 50 Then
-                                .SetCellStyle(CType(rowData.Index, Integer), CType(iCol + iAvailUptakeCol, Integer), "PercRed") ' Do NOT translate
+                                .SetCellStyle(rowData.Index, iCol + iAvailUptakeCol, "PercRed") ' Do NOT translate
                             Else
                                 If rowData(iCol + iAvailUptakeCol) < 80 Then
-                                    .SetCellStyle(CType(rowData.Index, Integer), CType(iCol + iAvailUptakeCol, Integer), "PercAmber") ' Do NOT translate
+                                    .SetCellStyle(rowData.Index, iCol + iAvailUptakeCol, "PercAmber") ' Do NOT translate
                                 Else
-                                    .SetCellStyle(CType(rowData.Index, Integer), CType(iCol + iAvailUptakeCol, Integer), "PercGreen") ' Do NOT translate
+                                    .SetCellStyle(rowData.Index, iCol + iAvailUptakeCol, "PercGreen") ' Do NOT translate
                                 End If
                             End If
 
