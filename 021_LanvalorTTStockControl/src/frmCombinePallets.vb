@@ -108,7 +108,7 @@ Public Class frmCombinePallets
     End Sub
     Private Sub AddBarcode()
         If Me.txtBarcode.Text.Trim = "" Then
-            MessageBox.Show(SystemGlobals.myCaptions.ReadCaption(CType(104, Integer)), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            MessageBox.Show(SystemGlobals.myCaptions.ReadCaption(104), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             Me.txtBarcode.Focus()
             Exit Sub
         End If
@@ -117,7 +117,7 @@ Public Class frmCombinePallets
             oPallet = New clsStockBatch
             ' The Closed and StockBatchID checks below read from oPallet after this call.
             If Not oPallet.BatchExists(Me.txtBarcode.Text.Trim.ToUpper) Then
-                MessageBox.Show(SystemGlobals.myCaptions.ReadCaption(CType(104, Integer)), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(SystemGlobals.myCaptions.ReadCaption(104), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Me.txtBarcode.Focus()
                 Exit Sub
             Else
