@@ -56,7 +56,7 @@ Public Class frmCustomerAvailability
 		If blnIsLoading Then Exit Sub
 		If cboCustomer.SelectedIndex = -1 Then Exit Sub
 		' Moving the end week up to the start week keeps intWeeks at 1 or more.
-		If CType(cboWeekFrom.SelectedIndex, Integer) > CType(cboWeekTo.SelectedIndex, Integer) Then cboWeekTo.SelectedIndex = cboWeekFrom.SelectedIndex
+		If cboWeekFrom.SelectedIndex > cboWeekTo.SelectedIndex Then cboWeekTo.SelectedIndex = cboWeekFrom.SelectedIndex
 		flexForecast.Rows.Count = 0
 		Try
 			Dim cmd As SqlCommand

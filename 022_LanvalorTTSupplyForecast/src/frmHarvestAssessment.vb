@@ -892,12 +892,12 @@ Public Class frmHarvestAssessment
                             If Obj.Tag <> "GrowthStage" Then
                                 cls.AddFieldValue(CStr(cbo.Tag), DBNull.Value, False)
                             Else
-                                cls.AddFieldValue(CStr(cbo.Tag), CStr(cbo.Text), False)
+                                cls.AddFieldValue(CStr(cbo.Tag), cbo.Text, False)
                             End If
                         End If
                     ElseIf TypeOf Obj Is DateTimePicker Then
                         Dim dtp As DateTimePicker = CType(Obj, DateTimePicker)
-                        cls.AddFieldValue(CStr(dtp.Tag), CDate(dtp.Value), False)
+                        cls.AddFieldValue(CStr(dtp.Tag), dtp.Value, False)
                     ElseIf TypeOf Obj Is NumericUpDown Then
                         Dim num As NumericUpDown = CType(Obj, NumericUpDown)
                         cls.AddFieldValue(CStr(num.Tag), num.Value, False)
