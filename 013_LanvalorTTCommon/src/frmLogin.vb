@@ -119,7 +119,7 @@ Public Class frmLogin
             End If
 
             Dim f As RentaRio.FlatComboBoxItem = cboUser.SelectedItem
-            Dim lngUserID As Integer = CInt(f.ID)
+            Dim lngUserID As Integer = f.ID
             Dim blnFound As Boolean = False
             Dim intLocaleID As Integer = 0
             Dim strSQL As String = "SELECT * FROM PM_User WHERE (UserID = @UserID)"
