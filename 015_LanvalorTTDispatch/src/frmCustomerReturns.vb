@@ -343,9 +343,9 @@ Public Class frmCustomerReturns
                     SystemFunctions.SelectComboItem(cboOrder, intOrderID, True)
                     SystemFunctions.SelectComboItem(cboStockCode, intSalesItemID, True)
                     For Each sku As StockControl.clsStockItem In batX.StockItems
-                        If sku.StockTypeID = 10 Then
+                        If sku.StockTypeID = StockControl.eStockType.SecondaryPack Then
                             SystemFunctions.SelectComboItem(cboUnitType, sku.StockCodeID, True)
-                        ElseIf sku.StockTypeID = 11 Then
+                        ElseIf sku.StockTypeID = StockControl.eStockType.Pallets Then
                             SystemFunctions.SelectComboItem(cboPalletType, sku.StockCodeID, True)
                         End If
                     Next

@@ -158,10 +158,10 @@ Partial Public Class frmDispatch
                                 If Not myBatch Is Nothing Then
                                     ' Packaging is added to the first type 11 item of the split
                                     ' batch and is not taken off the source item.
-                                    If si.StockTypeID = 11 Then    'Packaging if not in the current batch
+                                    If si.StockTypeID = eStockType.Pallets Then    'Packaging if not in the current batch
                                         Dim pi As clsStockItem
                                         For Each pi In myBatch.StockItems
-                                            If pi.StockTypeID = 11 Then
+                                            If pi.StockTypeID = eStockType.Pallets Then
                                                 pi.AddAdjustment(qty, 0, "From split pallet", eMovementSource.StockAdjustment, 0, "")
                                                 myItem = pi
                                                 Exit For
@@ -261,7 +261,7 @@ Partial Public Class frmDispatch
                                     Exit Sub
                                 End If
 
-                                If si.StockTypeID = 11 Then
+                                If si.StockTypeID = eStockType.Pallets Then
                                     ' A packaging item taken in full at the boundary with a pallet
                                     ' type chosen marks the pallet for closing.
                                     If si.Quantity = qty And chkCloseStock.Checked = False And cboPalletType.SelectedIndex > 0 Then 'Close pallets that are just at scan at boundary
