@@ -781,19 +781,19 @@ Public Class frmProductionIn
                 ' item untouched.
                 For i As Integer = 1 To batch.StockItems.Count
                     Dim item As clsStockItem = batch.StockItems(i)
-                    If item.StockTypeID = 1 Then
+                    If item.StockTypeID = clsStockItem.eStockType.KgOnly Then
                         If myDialog.ReturnQuantity = 0 Then
                             Continue For
                         End If
                         ReturnItemQuantity(item, myDialog.ReturnQuantity)
 
-                    ElseIf item.StockTypeID = 10 Then
+                    ElseIf item.StockTypeID = clsStockItem.eStockType.Units Then
                         If myDialog.CratesQuantity = 0 Then
                             Continue For
                         End If
                         ReturnItemQuantity(item, myDialog.CratesQuantity)
 
-                    ElseIf item.StockTypeID = 11 Then
+                    ElseIf item.StockTypeID = clsStockItem.eStockType.MixedPallet Then
                         If myDialog.PaletteQuantity = 0 Then
                             Continue For
                         End If
