@@ -82,7 +82,7 @@ Public Class frmForecastvActual
 
             ' Decimal places for the quantity and cost column formats. The uptake columns
             ' always show 0 decimals.
-            StockQuantityDecimals = AppGlobals.myConfig.GetSetting(74)
+            StockQuantityDecimals = AppGlobals.myConfig.GetSetting(clsConfig.eOptionID.StockQuantityDecimals)
 
             flexForecast.AllowSorting = AllowSortingEnum.SingleColumn
 
