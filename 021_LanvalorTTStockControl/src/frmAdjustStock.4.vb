@@ -118,7 +118,7 @@ Partial Public Class frmAdjustStock
                         ' Types 10 and 11 are the pallet and pallet wrap rows, as noted at
                         ' flexItems_BeforeEdit. The split gets one unit on the first type 11 item
                         ' only.
-                        If myStockItem.StockTypeID = 11 Then
+                        If myStockItem.StockTypeID = eStockType.Pallets Then
                             myStockItem.AddAdjustment(1, 0, "From split pallet", eMovementSource.StockAdjustment, 0, "")
                             Exit For
                         End If

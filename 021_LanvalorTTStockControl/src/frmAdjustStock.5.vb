@@ -369,7 +369,7 @@ Partial Public Class frmAdjustStock
             ' adds one unit to the new batch's type 11 line.
             If cboSplitPalletType.ID > 0 Then
                 For Each stock In oStockBatchNew.StockItems
-                    If stock.StockTypeID = 11 Then
+                    If stock.StockTypeID = eStockType.Pallets Then
                         stock.AddAdjustment(1, 0, "From split pallet", eMovementSource.StockAdjustment, 0, "")
                         Exit For
                     End If
