@@ -29,8 +29,8 @@ Public Class frmUserCaptions
                 ' The sync stored procedure is not called when the connected database's name
                 ' starts with "DMS".
                 If Not SystemGlobals.PMdb.Database.StartsWith("DMS") Then
-                    Dim cmdSpahm As New SqlCommand("SP_SyncDMSUserCaptions", SystemGlobals.PMdb.cnn)
-                    cmdSpahm.ExecuteNonQuery()
+                    Dim cmdSyncCaptions As New SqlCommand("SP_SyncDMSUserCaptions", SystemGlobals.PMdb.cnn)
+                    cmdSyncCaptions.ExecuteNonQuery()
                 End If
             End If
         Catch ex As Exception
