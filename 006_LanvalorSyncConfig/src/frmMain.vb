@@ -21,7 +21,7 @@ Public Class frmMain
   ''' <summary>
   ''' Only mnuExit sets 3 and only mnuRestore sets 1. A user close in state 1 moves to 2.
   ''' </summary>
-  Public FormState As Integer = 1               'Form state flag - 1 = Visible ; 2 = Hidden in tray; 3 = Terminated
+  Public FormState As Integer = eFormState.Running               'Form state flag - 1 = Visible ; 2 = Hidden in tray; 3 = Terminated
 #Region " Form Events "
   Public WithEvents SyncClient As clsSyncClient
   Private Sub frmMain_FormClosing(ByVal sender As Object, e As FormClosingEventArgs) Handles MyBase.FormClosing
@@ -30,13 +30,13 @@ Public Class frmMain
       ' through and close the form normally.
       If e.CloseReason = CloseReason.UserClosing Then
         Select Case FormState
-          Case 1    'Form is loaded and visible - just hide it!
+          Case eFormState.Running    'Form is loaded and visible - just hide it!
             Me.Visible = False
             Me.ShowInTaskbar = False
             ' Cancelling keeps the form, and with it the tray icon, alive while hidden.
             e.Cancel = True
-            FormState = 2
-          Case 3    'We have previously clicked on Exit - just close it
+            FormState = eFormState.Hidden
+          Case eFormState.Terminated    'We have previously clicked on Exit - just close it
             e.Cancel = False
           Case Else 'Don't close yet!
             Exit Sub
@@ -96,13 +96,13 @@ Public Class frmMain
   End Sub
 
   Private Sub mnuExit_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuExit.Click
-    Me.FormState = 3
+    Me.FormState = eFormState.Terminated
     Me.Close()
   End Sub
 
   Private Sub mnuRestore_Click(ByVal sender As Object, ByVal e As EventArgs) Handles mnuRestore.Click
     Try
-      Me.FormState = 1
+      Me.FormState = eFormState.Running
       Me.Visible = True
       Me.ShowInTaskbar = True
       tbcConfig.SelectedTab = tabStatus     'This should always be visible and is a logical landing tab
@@ -215,13 +215,13 @@ Public Class frmMain
       ' written back as 1.
       If intClientType = Nothing Then
         _syncConfig.SaveConfigSetting("Sync_ClientType", "1")
-        intClientType = 1
+        intClientType = clsRegistry.eClientType.Service
       End If
 
       Select Case intClientType
         Case 0  ' Failed to load
           MessageBox.Show("Sync client type not configured correctly!", SystemGlobals.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
-        Case 2  ' File based sync - we lock the URL parameter
+        Case clsRegistry.eClientType.File  ' File based sync - we lock the URL parameter
           txtServiceURL.Enabled = False
       End Select
 
