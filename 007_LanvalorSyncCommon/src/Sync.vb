@@ -53,8 +53,7 @@ Friend Class MobileCommandProcessor
     Friend Function VerifyCommand(ByVal [command] As String, ByVal securityTag As String) As Boolean
         Dim commandHash() As Byte = SHA1Hash(Encoding.UTF8.GetBytes([command]))
         Dim tagBytes() As Byte = Convert.FromBase64String(securityTag)
-        Dim check As Boolean = VerifyHash(commandHash, tagBytes)
-        Return check
+        Return VerifyHash(commandHash, tagBytes)
     End Function
     ''' <summary>
     ''' Shared result shape: one row of command id and result text, in a table named
