@@ -57,19 +57,19 @@ Partial Public Class frmSearch
                         ' column's DataType unchanged.
                         Select Case Val(GridDataTypes.Item(i + 1))
                             Case 1
-                                CType(.Cols(i), C1.Win.C1FlexGrid.Column).DataType = GetType(Boolean)
+                                .Cols(i).DataType = GetType(Boolean)
                             Case 3
-                                CType(.Cols(i), C1.Win.C1FlexGrid.Column).DataType = GetType(Long)
-                                CType(.Cols(i), C1.Win.C1FlexGrid.Column).Format = "0"
+                                .Cols(i).DataType = GetType(Long)
+                                .Cols(i).Format = "0"
                             Case 5, 6
-                                CType(.Cols(i), C1.Win.C1FlexGrid.Column).DataType = GetType(Double)
-                                CType(.Cols(i), C1.Win.C1FlexGrid.Column).Format = "#,##0.00#"
+                                .Cols(i).DataType = GetType(Double)
+                                .Cols(i).Format = "#,##0.00#"
                             Case 8
-                                CType(.Cols(i), C1.Win.C1FlexGrid.Column).DataType = GetType(Date)
+                                .Cols(i).DataType = GetType(Date)
                             Case 10
-                                CType(.Cols(i), C1.Win.C1FlexGrid.Column).DataType = GetType(String)
+                                .Cols(i).DataType = GetType(String)
                             Case 12
-                                CType(.Cols(i), C1.Win.C1FlexGrid.Column).DataType = GetType(String)
+                                .Cols(i).DataType = GetType(String)
                         End Select
                     Next
 
@@ -227,15 +227,15 @@ Partial Public Class frmSearch
 
                     ' The index order is 0 XYPlot, 1 Pie, 2 Bar, 3 Area, 4 Radar.
                     Select Case cboChartType.SelectedIndex
-                        Case 0 : CType(.ChartGroups.Group0, C1.Win.C1Chart.ChartGroup).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.XYPlot
+                        Case 0 : .ChartGroups.Group0.ChartType = C1.Win.C1Chart.Chart2DTypeEnum.XYPlot
                         Case 1
-                            CType(.ChartGroups.Group0, C1.Win.C1Chart.ChartGroup).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Pie
+                            .ChartGroups.Group0.ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Pie
                             ' The depth and elevation are set for Pie only.
                             .ChartArea.PlotArea.View3D.Depth = 30
                             .ChartArea.PlotArea.View3D.Elevation = 50
-                        Case 2 : CType(.ChartGroups.Group0, C1.Win.C1Chart.ChartGroup).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Bar
-                        Case 3 : CType(.ChartGroups.Group0, C1.Win.C1Chart.ChartGroup).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Area
-                        Case 4 : CType(.ChartGroups.Group0, C1.Win.C1Chart.ChartGroup).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Radar
+                        Case 2 : .ChartGroups.Group0.ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Bar
+                        Case 3 : .ChartGroups.Group0.ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Area
+                        Case 4 : .ChartGroups.Group0.ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Radar
                     End Select
 
                     ' Set the font settings
@@ -300,7 +300,7 @@ Partial Public Class frmSearch
                                     ' Each label is keyed by grid row number j. This matches the X
                                     ' values stored in lVals, so every point sits under its
                                     ' caption.
-                                    .ValueLabels.Add(j, CType(flexResults(j, flag), Object).ToString)
+                                    .ValueLabels.Add(j, flexResults(j, flag).ToString)
                                 End If
                             Next
 
