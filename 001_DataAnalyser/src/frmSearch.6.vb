@@ -115,8 +115,8 @@ Partial Public Class frmSearch
                     Dim rowCount As Integer = 1
                     ' This holds the index of the last grid row. The loop starts at 1 because row
                     ' 0 is the header row.
-                    Dim columnCount As Integer = .Rows.Count - 1
-                    For rowCount = 1 To columnCount
+                    Dim lastRow As Integer = .Rows.Count - 1
+                    For rowCount = 1 To lastRow
                         Dim blnUpdated As Boolean = False
                         Dim strCriteria As String
                         Dim strEquals As String
