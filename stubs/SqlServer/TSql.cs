@@ -345,8 +345,7 @@ namespace SqlServerStandIn
                 case "TOP": return new List<Node> { Call("TOP", kids) };
             }
             bool s = g.Text != null && StringFns.Contains(g.Text) || (u is "COALESCE" or "IFNULL" or null) && kids.Any(n => n.S) && (g.Text != null || kids.Count == 1);
-            var r2 = Call(g.Text, kids, s);
-            return new List<Node> { r2 };
+            return new List<Node> { Call(g.Text, kids, s) };
         }
 
         static (string, List<Node>) TypeOf(List<Node> t)
