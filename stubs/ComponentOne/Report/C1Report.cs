@@ -375,8 +375,7 @@ namespace C1.C1Report
 
         public object Clone()
         {
-            var f = (Field)MemberwiseClone();
-            return f;
+            return (Field)MemberwiseClone();
         }
 
         internal static Field Read(C1Report r, Section s, XmlElement e)
