@@ -175,8 +175,8 @@ Partial Public Class frmAssessment
                 Case Else
             End Select
 
-            Dim minConstraints As Integer = 0
-            Dim lookupGuidance As String = LookupConstraintGuidance(gridAssessment.ActiveRow.Cells("AssessmentQuestionID").Value, dataType, dataLookupID, minConstraints)
+            Dim guidanceAttachmentCount As Integer = 0
+            Dim lookupGuidance As String = LookupConstraintGuidance(gridAssessment.ActiveRow.Cells("AssessmentQuestionID").Value, dataType, dataLookupID, guidanceAttachmentCount)
             Dim constraintGuidance As String = ""
             ' The tag is reset so a row with no guidance does not keep the previous row's URL.
             btnQuestionGuidance.Tag = Nothing 'Reset the attachment info
@@ -247,9 +247,9 @@ Partial Public Class frmAssessment
                 End If
             End If
 
-            ' A positive minConstraints enables the guidance button even without a URL or
-            ' attachments.
-            If minConstraints > 0 Then hasAttachments = True
+            ' Attachments on the constraints' guidance (guidanceAttachmentCount) enable the
+            ' guidance button even without a URL or attachments on the question's own guidance.
+            If guidanceAttachmentCount > 0 Then hasAttachments = True
 
             With btnQuestionGuidance
                 If Not IsNull(.Tag) Or hasAttachments Then

@@ -52,8 +52,8 @@ Partial Public Class frmAssessment
                 Case 10
                     lDataLookupID = NullToZero(gridLabelCheck.ActiveRow.Cells("CustomLookupID").Value)
             End Select
-            Dim FailLevel As Integer = 0
-            Dim constraintGuidance As String = Me.LookupConstraintGuidance(CInt(gridLabelCheck.ActiveRow.Cells("AssessmentQuestionID").Value), lDataTypeID, lDataLookupID, FailLevel)
+            Dim guidanceAttachmentCount As Integer = 0
+            Dim constraintGuidance As String = Me.LookupConstraintGuidance(CInt(gridLabelCheck.ActiveRow.Cells("AssessmentQuestionID").Value), lDataTypeID, lDataLookupID, guidanceAttachmentCount)
 
             If constraintGuidance.Length > 0 Then
                 If txtLabelCheckGuidance.TextLength > 0 Then

@@ -271,8 +271,8 @@ Partial Public Class frmAssessment
                     intDataLookupID = NullToZero(gridShelfLife.ActiveRow.Cells("CustomLookupID").Value)
                 End If
             End If
-            Dim tmpGuidanceID As Integer = 0
-            Dim otherGuidance As String = LookupConstraintGuidance(gridShelfLife.ActiveRow.Cells("AssessmentQuestionID").Value, intDataTypeID, intDataLookupID, tmpGuidanceID)
+            Dim guidanceAttachmentCount As Integer = 0
+            Dim otherGuidance As String = LookupConstraintGuidance(gridShelfLife.ActiveRow.Cells("AssessmentQuestionID").Value, intDataTypeID, intDataLookupID, guidanceAttachmentCount)
             If otherGuidance.Length > 0 Then
                 If txtShelfLifeGuidance.TextLength > 0 Then
                     txtShelfLifeGuidance.Text &= vbNewLine & otherGuidance

@@ -136,9 +136,9 @@ Partial Public Class frmAssessment
   Private Sub ShowCommentIndicator(ByVal row As UltraGridRow, ByVal intCheckPostfix As Integer)
     Try
       '13315 Pop up group comment icon
-      Dim YOURimage As Image = SystemGlobals.myImages.LoadImage("comment")
+      Dim commentImage As Image = SystemGlobals.myImages.LoadImage("comment")
       row.Cells("Response_" & intCheckPostfix).Style = UltraWinGrid.ColumnStyle.Image
-      row.Cells("Response_" & intCheckPostfix).Appearance.Image = YOURimage
+      row.Cells("Response_" & intCheckPostfix).Appearance.Image = commentImage
       row.Cells("Response_" & intCheckPostfix).Appearance.ImageVAlign = VAlign.Middle
       row.Cells("Response_" & intCheckPostfix).Appearance.ImageHAlign = HAlign.Center
     Catch ex As Exception

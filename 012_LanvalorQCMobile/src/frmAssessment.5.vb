@@ -185,8 +185,8 @@ Partial Public Class frmAssessment
             ' are appended in this order: lookup constraints, short guidance, then the guidance
             ' table text.
             Me.txtMultiCheckGuidance.Text = ""
-            Dim countCustomLinks As Integer = 0
-            Dim LookupMultiGuidance As String = LookupConstraintGuidance(NullToZero(gridMultiCheck.ActiveRow.Cells("AssessmentSourceID").Value), Q_DataTypeID, Ckl_DataLookupID, countCustomLinks)
+            Dim guidanceAttachmentCount As Integer = 0
+            Dim LookupMultiGuidance As String = LookupConstraintGuidance(NullToZero(gridMultiCheck.ActiveRow.Cells("AssessmentSourceID").Value), Q_DataTypeID, Ckl_DataLookupID, guidanceAttachmentCount)
             If LookupMultiGuidance.Length > 0 Then
                 If Me.txtMultiCheckGuidance.TextLength > 0 Then
                     Me.txtMultiCheckGuidance.Text = Me.txtMultiCheckGuidance.Text & vbNewLine & LookupMultiGuidance
@@ -229,8 +229,8 @@ Partial Public Class frmAssessment
                 End If
             End If
 
-            ' Custom links found by the constraint lookup also enable the guidance button.
-            If countCustomLinks > 0 Then
+            ' Attachments counted by the constraint guidance lookup also enable the guidance button.
+            If guidanceAttachmentCount > 0 Then
                 guidanceAttachments = True
             End If
 
