@@ -13,7 +13,7 @@ Partial Public Class frmAssessment
 
 #Region " Properties "
 
-    ' Public ReadOnly Property SupplierApprovalMobileAction As Integer  (declared in full in frmAssessment.2.vb)
+    ' Public ReadOnly Property SupplierApprovalMobileAction As Integer  (declared in full in frmAssessment.CachedSettingsAndFormClosing.vb)
 
 #End Region
 
