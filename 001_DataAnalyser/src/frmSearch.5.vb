@@ -190,7 +190,7 @@ Partial Public Class frmSearch
 #Region "CHART"
 
     Private Sub RefreshChart()
-        Dim i, j, flag As Integer
+        Dim i, j, captionCol As Integer
         Dim chrtData As C1.Win.C1Chart.ChartData
         Dim chrtAnno As C1.Win.C1Chart.AttachMethodData
         Dim chrtLabel As C1.Win.C1Chart.Label
@@ -246,11 +246,11 @@ Partial Public Class frmSearch
                     ' Assign the requested columns to variables
                     j = 0
                     ' Columns are matched on the header text in row 0. If a caption appears more
-                    ' than once, the last matching column wins. If nothing matches, flag and i
+                    ' than once, the last matching column wins. If nothing matches, captionCol and i
                     ' keep their default of 0, which is the first column.
                     For j = 0 To flexResults.Cols.Count - 1
                         If flexResults.GetData(0, j) = cboChartCaptions.Text Then
-                            flag = j
+                            captionCol = j
                         End If
                         If flexResults.GetData(0, j) = cboChartValues.Text Then
                             i = j
@@ -271,7 +271,7 @@ Partial Public Class frmSearch
                                 ' Each pie slice is its own single-point series at X = 1. CSng
                                 ' throws on a non-numeric cell, and the outer Catch handles it.
                                 chrtSeries.PointData(0) = New System.Drawing.PointF(1.0, CSng(flexResults.GetData(j, i)))
-                                chrtSeries.Label = flexResults.GetData(j, flag)
+                                chrtSeries.Label = flexResults.GetData(j, captionCol)
 
                                 ' Add a label
                                 chrtLabel = .ChartLabels.LabelsCollection.AddNewLabel()
@@ -300,7 +300,7 @@ Partial Public Class frmSearch
                                     ' Each label is keyed by grid row number j. This matches the X
                                     ' values stored in lVals, so every point sits under its
                                     ' caption.
-                                    .ValueLabels.Add(j, flexResults(j, flag).ToString)
+                                    .ValueLabels.Add(j, flexResults(j, captionCol).ToString)
                                 End If
                             Next
 
