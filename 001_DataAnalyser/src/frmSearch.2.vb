@@ -189,25 +189,25 @@ Partial Public Class frmSearch
 					.AddItem(dSQL)
 
 					If myRS("Major") = True Then
-						.SetCellStyle(.Rows.Count - 1, 0, Me.flexSelect.Styles("MajorRow"))
+						.SetCellStyle(.Rows.Count - 1, SelectOption.FieldName, Me.flexSelect.Styles("MajorRow"))
 					End If
 
 				Loop
 
 				' Hide unwanted columns...
 
-				.Cols(2).Visible = False		'<1.1.001> hide it
-				.Cols(5).Visible = False		' <2.0.009>
-				.Cols(6).Visible = False		' <2.0.010>
-				.Cols(7).Visible = False		' <2.0.010>
+				.Cols(SelectOption.TableFieldName).Visible = False		'<1.1.001> hide it
+				.Cols(SelectOption.FieldDataType).Visible = False		' <2.0.009>
+				.Cols(SelectOption.ListType).Visible = False		' <2.0.010>
+				.Cols(SelectOption.ListSQL).Visible = False		' <2.0.010>
 
 				.Cols.Fixed = 1
-				.Cols(1).DataType = GetType(Boolean)
+				.Cols(SelectOption.Include).DataType = GetType(Boolean)
 
-				.Cols(1).Caption = myCaptions.ReadCaption(27, False)
+				.Cols(SelectOption.Include).Caption = myCaptions.ReadCaption(27, False)
 
 				'... < 2.0.006>
-				.Cols(9).ComboList = myCaptions.ReadCaption(77, False) & "|" & myCaptions.ReadCaption(78, False)
+				.Cols(SelectOption.SortType).ComboList = myCaptions.ReadCaption(77, False) & "|" & myCaptions.ReadCaption(78, False)
 
 				' Capping at half the grid width stops AutoSizeCols from letting long captions or
 				' SQL widen a column past that.
@@ -254,7 +254,7 @@ Partial Public Class frmSearch
 
 			If .Row = 0 Then Exit Sub
 
-			If e.Col = 1 Then
+			If e.Col = SelectOption.Include Then
 
 				If Me.chkFreeze.Checked Then
 					MsgBox(myCaptions.ReadCaption(57, False), MsgBoxStyle.Information, MyApp)
@@ -274,7 +274,7 @@ Partial Public Class frmSearch
 			.ComboList = ""
 			.EditMask = ""
 
-			iDataType = CInt(.GetData(.Row, 5))
+			iDataType = CInt(.GetData(.Row, SelectOption.FieldDataType))
 
 			sNumberComboList = "Count|Sum|Avg|Min|Max"	'... <2.0.006>
 
@@ -286,24 +286,24 @@ Partial Public Class frmSearch
 
 					Select Case .Col
 
-						Case 3
+						Case SelectOption.Criteria
 							' The OR choice is offered only when the row has drop-down SQL to pick
 							' values from.
-							If .GetData(.Row, 7) <> "" Then
+							If .GetData(.Row, SelectOption.ListSQL) <> "" Then
 								.ComboList = "=|<>|Like|Not Like|= {..OR..}|Is Null|Is Not Null|"
 							Else
 								.ComboList = "=|<>|Like|Not Like|Is Null|Is Not Null"
 							End If
 
-						Case 4
-							If .GetData(.Row, 6) <> "" Then
-								If .GetData(.Row, 6) = 1 Then
-									If .GetData(.Row, 3) = "= {..OR..}" Then
+						Case SelectOption.Filter
+							If .GetData(.Row, SelectOption.ListType) <> "" Then
+								If .GetData(.Row, SelectOption.ListType) = 1 Then
+									If .GetData(.Row, SelectOption.Criteria) = "= {..OR..}" Then
 										' With "..." the cell shows a button instead of a list,
 										' and CellButtonClick then opens the multi-select.
 										.ComboList = "..."
 									Else
-										.ComboList = GetComboList(.GetData(.Row, 7))		'...drop down list from the stored sql
+										.ComboList = GetComboList(.GetData(.Row, SelectOption.ListSQL))		'...drop down list from the stored sql
 									End If
 								End If
 							End If
@@ -314,9 +314,9 @@ Partial Public Class frmSearch
 
 					Select Case .Col
 
-						Case 3
+						Case SelectOption.Criteria
 							.ComboList = "="									'...show only operator available
-						Case 4
+						Case SelectOption.Filter
 							.ComboList = "|Yes|No"
 					End Select
 
@@ -324,10 +324,10 @@ Partial Public Class frmSearch
 
 					Select Case .Col
 
-						Case 3
+						Case SelectOption.Criteria
 							.ComboList = "<|>|<=|>=|=|<>"			'...show comparison operators
-						Case 8
-							If .GetData(.Row, 1) = True Then .ComboList = sNumberComboList ' <2.0.006>
+						Case SelectOption.AggregateType
+							If .GetData(.Row, SelectOption.Include) = True Then .ComboList = sNumberComboList ' <2.0.006>
 
 					End Select
 
@@ -335,20 +335,20 @@ Partial Public Class frmSearch
 
 					Select Case .Col
 
-						Case 3
+						Case SelectOption.Criteria
 							.ComboList = "<|>|<=|>=|=|<>|Between|Is Null|Is Not Null"
 							'...show all operators
 
-						Case 4
-							If .GetData(.Row, 3) = "Between" Then
+						Case SelectOption.Filter
+							If .GetData(.Row, SelectOption.Criteria) = "Between" Then
 								' The mask takes two dates joined by a literal AND.
 								.EditMask = DateMask() & " \AND " & DateMask()
 							Else
 								.EditMask = DateMask()
 							End If
 
-						Case 8
-							If .GetData(.Row, 1) = True Then
+						Case SelectOption.AggregateType
+							If .GetData(.Row, SelectOption.Include) = True Then
 								' Dates only support Min and Max, not Count, Sum or Avg.
 								sNumberComboList = "Min|Max"
 								.ComboList = sNumberComboList '... <2.0.006>
@@ -357,14 +357,14 @@ Partial Public Class frmSearch
 					End Select
 				Case Else
 					Select Case .Col
-						Case 3
+						Case SelectOption.Criteria
 							.ComboList = "<|>|<=|>=|=|<>|Like|Not Like"
 							'...show all operators
 					End Select
 			End Select
 
 			'... <2.0.006>
-			If .Col = 8 Then
+			If .Col = SelectOption.AggregateType Then
 				If .ComboList = "" Then
 					e.Cancel = True
 				End If
@@ -432,7 +432,7 @@ Partial Public Class frmSearch
 			.AutoSizeCol(.Col, 2)
 
 			Select Case e.Col
-				Case 9
+				Case SelectOption.SortType
 					' The next sort order is one past the highest numeric value, so with 1 and 2
 					' present the new row gets 3. Blank cells are ignored. Re-editing a row counts
 					' its own order, so that row moves to the end.
@@ -440,13 +440,13 @@ Partial Public Class frmSearch
 					' Check what order is currently highest..
 					For index = 1 To .Rows.Count - 1
 						sRow = .Rows(index)
-						If IsNumeric(sRow(10)) Then
-							If sRow(10) > Highest Then
-								Highest = CInt(sRow(10))
+						If IsNumeric(sRow(SelectOption.SortOrder)) Then
+							If sRow(SelectOption.SortOrder) > Highest Then
+								Highest = CInt(sRow(SelectOption.SortOrder))
 							End If
 						End If
 					Next
-					.SetData(e.Row, 10, Highest + 1)
+					.SetData(e.Row, SelectOption.SortOrder, Highest + 1)
 			End Select
 
 		End With
@@ -459,7 +459,7 @@ Partial Public Class frmSearch
 			With Me.flexSelect
 				Select Case .Col
 
-					Case 1
+					Case SelectOption.Include
 
 						' Column 1 is Boolean, so it is reset to 0 (unchecked) rather than
 						' Nothing.
@@ -468,7 +468,7 @@ Partial Public Class frmSearch
 					Case Else
 
 						.SetData(.Row, .Col, Nothing, True)
-						If .Col = 9 Then
+						If .Col = SelectOption.SortType Then
 							' Clearing a sort type also clears its order, so no orphan order
 							' number is left behind.
 							.SetData(.Row, .Col + 1, Nothing, True)
@@ -486,10 +486,10 @@ Partial Public Class frmSearch
 		With Me.flexSelect
 			If .Rows.Count > 1 Then
 				For i As Integer = 1 To .Rows.Count - 1
-					.SetData(i, 1, 0, True)
-					.SetData(i, 3, Nothing, True)
-					.SetData(i, 4, Nothing, True)
-					.SetData(i, 8, Nothing, True)
+					.SetData(i, SelectOption.Include, 0, True)
+					.SetData(i, SelectOption.Criteria, Nothing, True)
+					.SetData(i, SelectOption.Filter, Nothing, True)
+					.SetData(i, SelectOption.AggregateType, Nothing, True)
 				Next
 			End If
 			.TopRow = 0
@@ -506,11 +506,11 @@ Partial Public Class frmSearch
 		With Me.flexSelect
 			Select Case .Col
 
-				Case 4
+				Case SelectOption.Filter
 
 					' The row's drop-down SQL and current value are passed in, and the returned
 					' selection replaces the cell.
-					gMultiSelect.SelectSQL = .GetData(e.Row, 7)
+					gMultiSelect.SelectSQL = .GetData(e.Row, SelectOption.ListSQL)
 					gMultiSelect.SelectList = .GetData(e.Row, e.Col)				' pass on the existing selection
 					.SetData(e.Row, e.Col, gMultiSelect.GetSelection())
 					.AutoSizeCol(e.Col)

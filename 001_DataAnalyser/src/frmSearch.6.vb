@@ -125,7 +125,7 @@ Partial Public Class frmSearch
                         ' Column 1 is the selected check box, 3 the criteria, 4 the equals value
                         ' and 8 the summary. A row is stored if it is selected or any of the three
                         ' text cells is filled.
-                        If .GetData(rowCount, 1) = True Then
+                        If .GetData(rowCount, SelectOption.Include) = True Then
                             blnUpdated = True
                             rowSelection = 1
                         Else
@@ -133,21 +133,21 @@ Partial Public Class frmSearch
                         End If
                         ' In VB an empty cell and Nothing both compare equal to vbNullString, so
                         ' blank text is treated as unset and stored as DBNull.
-                        If Not .GetData(rowCount, 3) = vbNullString Then
+                        If Not .GetData(rowCount, SelectOption.Criteria) = vbNullString Then
                             blnUpdated = True
-                            strCriteria = Convert.ToString(.GetData(rowCount, 3))
+                            strCriteria = Convert.ToString(.GetData(rowCount, SelectOption.Criteria))
                         Else
                             strCriteria = Nothing
                         End If
-                        If Not .GetData(rowCount, 4) = vbNullString Then
+                        If Not .GetData(rowCount, SelectOption.Filter) = vbNullString Then
                             blnUpdated = True
-                            strEquals = Convert.ToString(.GetData(rowCount, 4))
+                            strEquals = Convert.ToString(.GetData(rowCount, SelectOption.Filter))
                         Else
                             strEquals = Nothing
                         End If
-                        If Not .GetData(rowCount, 8) = vbNullString Then
+                        If Not .GetData(rowCount, SelectOption.AggregateType) = vbNullString Then
                             blnUpdated = True
-                            strSummary = Convert.ToString(.GetData(rowCount, 8))
+                            strSummary = Convert.ToString(.GetData(rowCount, SelectOption.AggregateType))
                         Else
                             strSummary = Nothing
                         End If
@@ -158,7 +158,7 @@ Partial Public Class frmSearch
                             myCommand = New SqlClient.SqlCommand(SQL, cnn)
                             ' Column 2 holds the data field name that identifies the row when the
                             ' search is reloaded.
-                            myCommand.Parameters.AddWithValue("@DataField", Convert.ToString(.GetData(rowCount, 2)))
+                            myCommand.Parameters.AddWithValue("@DataField", Convert.ToString(.GetData(rowCount, SelectOption.TableFieldName)))
                             myCommand.Parameters.AddWithValue("@Criteria", If(strCriteria Is Nothing, CObj(DBNull.Value), strCriteria))
                             myCommand.Parameters.AddWithValue("@Equals", If(strEquals Is Nothing, CObj(DBNull.Value), strEquals))
                             myCommand.Parameters.AddWithValue("@Summary", If(strSummary Is Nothing, CObj(DBNull.Value), strSummary))
