@@ -344,9 +344,7 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
             // The key file sits next to the executable, found through CodeBase, not in the current
             // directory; listing and deleting look in the same folder.
             var ppkName = "RSA-" + pathify(serviceUrl) + ".ppk";
-            var assembly = new Uri(Assembly.GetExecutingAssembly().CodeBase);
-            var assemblyFile = new FileInfo(assembly.LocalPath);
-            var filename = new FileInfo(Path.Combine(assemblyFile.DirectoryName, ppkName)).FullName;
+            var filename = new FileInfo(Path.Combine(KeyDirectory(), ppkName)).FullName;
             var keyByServiceUrl = new RSACryptoServiceProvider();
             if (File.Exists(filename)) {
                 keyByServiceUrl.ImportCspBlob(File.ReadAllBytes(filename));
@@ -362,8 +360,9 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
 
         static void DeleteServiceUrlKey(string serviceUrl) {
             var ppkName = "RSA-" + pathify(serviceUrl) + ".ppk";
-            if (File.Exists(Path.Combine(KeyDirectory(), ppkName))) {
-                File.Delete(Path.Combine(KeyDirectory(), ppkName));
+            var filename = Path.Combine(KeyDirectory(), ppkName);
+            if (File.Exists(filename)) {
+                File.Delete(filename);
             }
         }
 
