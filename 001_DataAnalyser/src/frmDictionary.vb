@@ -175,7 +175,7 @@ Public Class frmDictionary
     ''' </summary>
     Private Sub flexSelect_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles flexSelect.AfterEdit
         With flexSelect
-            .AutoSizeCols(e.Row, e.Col, 2)
+            .AutoSizeCols(e.Col, e.Col, 2)
             'mark record as editted
             .SetData(e.Row, 5, 1)
         End With
