@@ -109,6 +109,7 @@ Partial Public Class frmMultiSelect
                 ' "NO*", which matches "North"; ?, # and [ in the typed text act as Like
                 ' wildcards.
                 c1 = UCase(txtSearch.Text) & "*"
+                Try
                 If .Items.Count > 0 Then
                     For i = 0 To .Items.Count - 1
                         s = UCase(.Items.Item(i))
@@ -119,6 +120,9 @@ Partial Public Class frmMultiSelect
                         End If
                     Next
                 End If
+                Catch ex As ArgumentException
+                    ' A pattern such as an unclosed [ list matches nothing; the selection is left as it was.
+                End Try
             Else
                 .SelectedIndex = -1
             End If
