@@ -79,7 +79,7 @@ Partial Public Class frmSearch
                                 If Not .GetData(i, SelectOption.AggregateType) = Nothing Then
                                     'IF aggregate type is there then sort text needs to be aggregate(field) for like aggregate Select
                                     'for example in SELECT sum(field) then Order by sum(field)
-                                    drSort.Item("FieldName") = UCase(.GetData(i, SelectOption.AggregateType)) & "(" & .GetData(i, SelectOption.TableFieldName) & ")"
+                                    drSort.Item("FieldName") = UCase(.GetData(i, SelectOption.AggregateType)) & "(" & IIf(UCase(.GetData(i, SelectOption.AggregateType)) = "COUNT", "DISTINCT ", "") & .GetData(i, SelectOption.TableFieldName) & ")"
                                 Else
                                     'If no aggregate then FieldName is needed
                                     drSort.Item("FieldName") = .GetData(i, SelectOption.TableFieldName)
@@ -165,7 +165,7 @@ Partial Public Class frmSearch
                                         ' reports the error.
                                         sDateBetween1 = Strings.Left(.GetData(j, SelectOption.Filter), InStr(1, .GetData(j, SelectOption.Filter), " AND ") - 1)
                                         sDateBetween1 = SQLDate(CDate(sDateBetween1))
-                                        sDateBetween2 = Strings.Right(.GetData(j, SelectOption.Filter), InStr(1, .GetData(j, SelectOption.Filter), " AND ") - 1)
+                                        sDateBetween2 = Strings.Mid(.GetData(j, SelectOption.Filter), InStr(1, .GetData(j, SelectOption.Filter), " AND ") + 5)
                                         sDateBetween2 = SQLDate(CDate(sDateBetween2))
                                         sWhere = sWhere & IIf(sWhere = "", "", " AND ") & "(" & .GetData(j, SelectOption.TableFieldName) & " Between " & sDateBetween1 & " AND " & sDateBetween2 & ")"
                                     Else
@@ -195,7 +195,7 @@ Partial Public Class frmSearch
                                 ' Every included field that is not aggregated is grouped. If every
                                 ' included field is aggregated, sGroupFields stays empty and no
                                 ' GROUP BY is added.
-                                If InStr(sGroup, .GetData(j, SelectOption.TableFieldName)) = 0 Then
+                                If InStr(";" & sGroup, ";" & .GetData(j, SelectOption.TableFieldName) & ";") = 0 Then
                                     sGroupFields = IIf(sGroupFields = "", "GROUP BY " & .GetData(j, SelectOption.TableFieldName), sGroupFields & ", " & .GetData(j, SelectOption.TableFieldName))
                                 End If
                             End If
@@ -207,7 +207,7 @@ Partial Public Class frmSearch
                 ' a query from an earlier run.
                 GridSQL = ""
                 If sFilterText <> "" Then
-                    Dim ToolTip1 As New ToolTip()
+                    Static ToolTip1 As New ToolTip()
                     ToolTip1.AutoPopDelay = 5000
                     ToolTip1.InitialDelay = 1000
                     ToolTip1.ReshowDelay = 500
