@@ -170,8 +170,9 @@ Partial Public Class frmSearch
                 MsgBox(myCaptions.ReadCaption("Err_SQLError", False), MsgBoxStyle.Critical, MyApp)
             End If
         Catch Ex
-            ' Other exceptions are only logged. The user sees no message.
+            ' Other exceptions are logged and reported to the user.
             WriteToErrLog(Ex, "frmSearch FillGrid")
+            MsgBox(Ex.Message, MsgBoxStyle.Critical, MyApp)
         Finally
             ' The reader is closed on every path, including after Exit Sub. CleanUpSearch also
             ' always runs.
@@ -420,6 +421,9 @@ Partial Public Class frmSearch
 
             Catch ex As Exception
                 WriteToErrLog(ex, "frmSearch RefreshChart")
+                chartResults.Reset()
+                chartResults.Repaint = True
+                MsgBox(ex.Message, MsgBoxStyle.Critical, MyApp)
             End Try
         End If
 
