@@ -95,10 +95,10 @@ Partial Public Class frmSearch
                 End If
                 myCommand.ExecuteNonQuery()
                 ' A new search's ID is read back by name after the insert, because every
-                ' PM_SavedSearchItems row written below is keyed on it. The first matching row
-                ' supplies the ID.
+                ' PM_SavedSearchItems row written below is keyed on it. The newest matching row
+                ' supplies the ID, newest first so an older search of the same name is not used.
                 If SearchID = 0 Then
-                    SQL = "SELECT SearchID FROM PM_SavedSearch WHERE (SearchName = @SearchName)"
+                    SQL = "SELECT TOP 1 SearchID FROM PM_SavedSearch WHERE (SearchName = @SearchName) ORDER BY SearchID DESC"
                     myCommand = New SqlClient.SqlCommand(SQL, cnn)
                     myCommand.Parameters.AddWithValue("@SearchName", txtSaveName.Text)
                     myReader = myCommand.ExecuteReader()
@@ -179,6 +179,8 @@ Partial Public Class frmSearch
             WriteToErrLog(ex, "frmSearch SaveSearch SqlException")
         Catch ex As Exception
             WriteToErrLog(ex, "frmSearch SaveSearch")
+        Finally
+            Hourglass(False)
         End Try
     End Sub
 
