@@ -11,8 +11,10 @@ Public Class SyncService
     Private WithEvents timerSync As New Timers.Timer()
     Private _syncLog As clsSyncLog
     Private _workstationLocked As Boolean = False
+    Private _stopping As Boolean = False
 
     Protected Overrides Sub OnStart(args() As String)
+        _stopping = False
         Startup()
     End Sub
 
@@ -99,6 +101,7 @@ Public Class SyncService
     End Sub
 
     Protected Overrides Sub OnStop()
+        _stopping = True
         timerSync.Enabled = False
         SystemGlobals.ErrLog.WriteToEventLog("Service stopping...", EventLogEntryType.Information)
         ' myDb stays Nothing when Startup fails before creating it, so it is checked before cnn is
@@ -111,15 +114,17 @@ Public Class SyncService
 
     ''' <summary>
     ''' The timer is stopped first because Timers.Timer raises Elapsed on a pool thread, and a slow
-    ''' uninstall could otherwise overlap the next tick. The Finally block starts it again whether
-    ''' removal succeeded or threw.
+    ''' uninstall could otherwise overlap the next tick. The Finally block starts it again only when
+    ''' removal threw and the service is not stopping.
     ''' </summary>
     Private Sub timerSync_Elapsed(ByVal sender As Object, ByVal e As ElapsedEventArgs) Handles timerSync.Elapsed
         Dim sysConfig = New clsSyncConfig
+        Dim removed As Boolean = False
 
         Try
             timerSync.Stop()
             Me.RemoveThisService()
+            removed = True
             _syncLog.SaveLogEntry("I", "SERVICE: Removed from device.")
             Call sysConfig.SaveConfigSetting("Sync_Windows_Service", "Removed")
         Catch ex As Exception
@@ -128,7 +133,9 @@ Public Class SyncService
             sysConfig.SaveConfigSetting("Sync_Progress", -1)
             Exit Try
         Finally
-            timerSync.Start()
+            If Not removed AndAlso Not _stopping Then
+                timerSync.Start()
+            End If
         End Try
     End Sub
 
