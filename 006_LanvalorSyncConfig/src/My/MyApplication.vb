@@ -89,10 +89,10 @@ Namespace My
 
                 RegSettings = True
                 RegKey = My.Settings.RegistryKey
-                SetupMyDb("Lanvalor Sync Client Config", setup)
+                Dim dbReady = SetupMyDb("Lanvalor Sync Client Config", setup)
                 ' Opens a test connection and closes it again. If it fails, the startup is
                 ' cancelled and the main form never opens.
-                If myDb.OpenConnection(True) Then
+                If dbReady AndAlso myDb.OpenConnection(True) Then
                     myDb.cnn.Close()
                 Else
                     'something went wrong with creating the database object so don't start up
