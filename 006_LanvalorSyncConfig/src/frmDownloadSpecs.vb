@@ -35,6 +35,7 @@ Public Class frmDownloadSpecs
     End Sub
 
     Private Sub btnDownload_Click(sender As Object, e As EventArgs) Handles btnDownload.Click
+        If bwProcess.IsBusy Then Exit Sub
         Hourglass(True)
         WorkerProcess = eProcess.Download
         ' RunWorkerAsync throws InvalidOperationException if the worker is still busy.
@@ -63,8 +64,8 @@ Public Class frmDownloadSpecs
     End Sub
 
     Private Sub bwProcess_DoWork(sender As Object, e As System.ComponentModel.DoWorkEventArgs) Handles bwProcess.DoWork
-        ' This runs on the worker thread. ProcessLog is rebuilt for each run and read by
-        ' ProgressChanged on the UI thread.
+        ' This runs on the worker thread. ProcessLog is rebuilt for each run and a copy of its
+        ' text is passed to ProgressChanged on the UI thread.
         myDb.OpenConnection(True)
         ProcessLog = New StringBuilder
         Select Case WorkerProcess
@@ -82,7 +83,7 @@ Public Class frmDownloadSpecs
     Private Sub bwProcess_ProgressChanged(sender As Object, e As ProgressChangedEventArgs) Handles bwProcess.ProgressChanged
         pbar.Value = e.ProgressPercentage
         pbar.Refresh()
-        txtLog.Text = ProcessLog.ToString
+        txtLog.Text = CStr(e.UserState)
         txtLog.Refresh()
     End Sub
 
@@ -106,7 +107,7 @@ Public Class frmDownloadSpecs
 
                 ProcessLog.AppendLine(dtSpecs.Rows.Count & " specs to download")
                 Dim intRowsDone As Integer = 0
-                bwProcess.ReportProgress(0)
+                bwProcess.ReportProgress(0, ProcessLog.ToString)
 
                 Dim cmdUpdate As New SqlClient.SqlCommand
                 With cmdUpdate
@@ -122,6 +123,7 @@ Public Class frmDownloadSpecs
                 ' "Mtom_Encoding" names the endpoint configuration. The address comes from the
                 ' configured service URL.
                 Dim client As New LanvalorWcfService.SyncServiceClient("Mtom_Encoding", strServiceURL)
+                Try
                 With client
                     For Each rowSpec As DataRow In dtSpecs.Rows
                         Dim bDownload As Boolean = False
@@ -177,9 +179,16 @@ Public Class frmDownloadSpecs
                         ' Integer division here yields a Double, which is rounded to Integer. For
                         ' example, 1 of 3 gives 33.3, reported as 33. With zero rows the loop
                         ' never runs, so nothing divides by zero.
-                        bwProcess.ReportProgress((intRowsDone / dtSpecs.Rows.Count) * 100)
+                        bwProcess.ReportProgress((intRowsDone / dtSpecs.Rows.Count) * 100, ProcessLog.ToString)
                     Next
                 End With
+                Finally
+                    If client.State = CommunicationState.Faulted Then
+                        client.Abort()
+                    Else
+                        client.Close()
+                    End If
+                End Try
                 ProcessLog.AppendLine("Spec download complete!")
             Else
                 ProcessLog.AppendLine("ERROR: Unable to ping sync service")
@@ -188,13 +197,13 @@ Public Class frmDownloadSpecs
             ProcessLog.AppendLine("ERROR: " & ex.Message & " in " & ex.StackTrace)
             SyncLog.SaveErrorLogEntry(ex, "frmDownloadSpecs DownloadSpecs", eErrorLevel.ErrorMessage, True)
         Finally
-            bwProcess.ReportProgress(100)
+            bwProcess.ReportProgress(100, ProcessLog.ToString)
         End Try
     End Sub
 
     Private Sub PackageSpecs()
         Try
-            bwProcess.ReportProgress(0)
+            bwProcess.ReportProgress(0, ProcessLog.ToString)
 
             ProcessLog.AppendLine("Get specs to package...")
             Dim cmdDownload As SqlClient.SqlCommand = New clsOfflineSpec(1).GetSpecStockCodeStatusCommand
@@ -282,7 +291,7 @@ Public Class frmDownloadSpecs
                 If intRowsPackaged / 100 = Math.Ceiling(intRowsPackaged / 100) Then
                     ProcessLog.AppendLine(intRowsPackaged & " specs packaged...")
                 End If
-                bwProcess.ReportProgress((intRowsPackaged / dtSpecs.Rows.Count) * 100)
+                bwProcess.ReportProgress((intRowsPackaged / dtSpecs.Rows.Count) * 100, ProcessLog.ToString)
             Next
 
             ProcessLog.AppendLine("Spec packging complete! " & intRowsPackaged & " specs packaged")
@@ -290,7 +299,7 @@ Public Class frmDownloadSpecs
             ProcessLog.AppendLine("ERROR: " & ex.Message & " in " & ex.StackTrace)
             SyncLog.SaveErrorLogEntry(ex, "frmDownloadSpecs PackageSpecs", eErrorLevel.ErrorMessage, True)
         Finally
-            bwProcess.ReportProgress(100)
+            bwProcess.ReportProgress(100, ProcessLog.ToString)
         End Try
     End Sub
 
@@ -300,7 +309,12 @@ Public Class frmDownloadSpecs
     ''' </summary>
     Private Sub bwProcess_RunWorkerCompleted(sender As Object, e As System.ComponentModel.RunWorkerCompletedEventArgs) Handles bwProcess.RunWorkerCompleted
         Hourglass(False)
-        MessageBox.Show("Process completed", ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        If e.Error IsNot Nothing Then
+            SyncLog.SaveErrorLogEntry(e.Error, "frmDownloadSpecs bwProcess_DoWork", eErrorLevel.ErrorMessage)
+            MessageBox.Show("ERROR: " & e.Error.Message, ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Else
+            MessageBox.Show("Process completed", ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
     End Sub
 
 End Class
