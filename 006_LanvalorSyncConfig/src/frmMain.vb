@@ -440,8 +440,9 @@ Public Class frmMain
   End Sub
   Private Sub btnMobileSync_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnMobileSync.Click
     ' Runs a manual trigger of sync
-    Dim specSync As New frmSync
-    specSync.ShowDialog()
+    Using specSync As New frmSync
+      specSync.ShowDialog()
+    End Using
 
   End Sub
 
@@ -531,8 +532,9 @@ Public Class frmMain
   End Sub
 
   Private Sub btnPackageSpecs_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPackageSpecs.Click
-    Dim frmSpecDownload As New frmDownloadSpecs
-    frmSpecDownload.ShowDialog()
+    Using frmSpecDownload As New frmDownloadSpecs
+      frmSpecDownload.ShowDialog()
+    End Using
   End Sub
 
   Private Sub btnRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnrefresh.Click
