@@ -324,7 +324,11 @@ Public Module SyncGlobals
             ' Appending "" turns a missing setting into an empty string.
             ServiceURL = SyncConfig.GetConfigSetting("Sync_ServiceURL", SystemGlobals.myReg) & ""
         Catch ex As Exception
-            SyncLog.SaveErrorLogEntry(ex, "SyncGlobals InitialiseModule", eErrorLevel.CriticalError, "", False, 0)
+            If SyncLog IsNot Nothing Then
+                SyncLog.SaveErrorLogEntry(ex, "SyncGlobals InitialiseModule", eErrorLevel.CriticalError, "", False, 0)
+            Else
+                SystemGlobals.ErrLog.WriteToEventLog("ERROR in SyncGlobals InitialiseModule:" & vbNewLine & ex.Message, EventLogEntryType.Error)
+            End If
         End Try
 
         _initialised = True
@@ -343,7 +347,7 @@ Public Module SyncGlobals
             Return False
         Catch ex As Exception
             SyncLog.SaveErrorLogEntry(ex, "SyncGlobals DownloadOfflineSpec", eErrorLevel.CriticalError, "", False, 0)
-            Return True
+            Return False
         End Try
     End Function
 
