@@ -214,7 +214,7 @@ Public Class frmTraceBarcode
 
     End Sub
 
-    Private Sub txtBarcode_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtBarcode.KeyUp
+    Private Sub txtBarcode_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtBarcode.KeyDown
         If e.KeyCode = Keys.Enter Then TraceBarcode()
     End Sub
 
