@@ -254,8 +254,13 @@ Public Class frmTraceConsignment
 
             If blnTraceOK Then
                 ' Index 1 is whichever trace tab comes first after module tabs were removed.
-                ' Setting it fires SelectedIndexChanged, which loads that grid.
-                tbcTrace.SelectedIndex = 1
+                ' Setting it fires SelectedIndexChanged, which loads that grid. If it is already
+                ' selected, the handler is called directly.
+                If tbcTrace.SelectedIndex = 1 Then
+                    tbcTrace_SelectedIndexChanged(tbcTrace, EventArgs.Empty)
+                Else
+                    tbcTrace.SelectedIndex = 1
+                End If
             Else
                 MessageBox.Show(myCaptions.ReadCaption("MSG_0024"), MyApp, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
             End If
