@@ -73,6 +73,7 @@ Public Class frmTracePackCode
     End Sub
 
     Private Sub FillStockCodeCombo()
+        Dim dr As SqlDataReader = Nothing
         Try
             ClearCombo(cboStockCode, True)
             With cboStockCode
@@ -83,7 +84,7 @@ Public Class frmTracePackCode
                 Dim cmd As New SqlCommand(strSQL, SystemGlobals.PMdb.cnn)
                 cmd.CommandType = CommandType.StoredProcedure
 
-                Dim dr As SqlDataReader = cmd.ExecuteReader
+                dr = cmd.ExecuteReader
 
                 Do While dr.Read
                     item = New FlatComboBoxItem(CStr(dr("DisplayTextUnit")), "", "", "", CInt(dr("StockCodeID")))
@@ -96,6 +97,10 @@ Public Class frmTracePackCode
             SystemGlobals.ErrLog.WriteToErrLog(myerror, "frmTracePackCode FillStockCodeCombo SqlException", eErrorLevel.Med)
         Catch myerror As Exception
             SystemGlobals.ErrLog.WriteToErrLog(myerror, "frmTracePackCode FillStockCodeCombo", eErrorLevel.Med)
+        Finally
+            If Not dr Is Nothing Then
+                If Not dr.IsClosed Then dr.Close()
+            End If
         End Try
     End Sub
 
