@@ -104,7 +104,7 @@ Public Class frmTraceSalesOrder
                                         "(OrderStatus >= 2) AND (CustomerID = @CustomerID) ORDER BY OrderDate DESC"
                     Dim cmdSelect As New SqlCommand(strSelect, PMdb.cnn)
                     cmdSelect.Parameters.AddWithValue("@CustomerID", cboCustomer.ID)
-                    Dim datOutput As SqlDataReader = cmdSelect.ExecuteReader
+                    Using datOutput As SqlDataReader = cmdSelect.ExecuteReader
 
                     Do While datOutput.Read
                         ' The item text is "OrderRef / OrderNo (OrderDate)", or just "OrderNo
@@ -114,6 +114,7 @@ Public Class frmTraceSalesOrder
                     Loop
 
                     datOutput.Close()
+                    End Using
                 End If
 
             End With
@@ -534,6 +535,7 @@ Public Class frmTraceSalesOrder
             btnTrace_Click(Nothing, Nothing)
 
         Catch ex As Exception
+            ErrLog.WriteToErrLog(ex, "frmTraceSalesOrder Trace", eErrorLevel.StandardError, "", False)
         End Try
     End Sub
 
