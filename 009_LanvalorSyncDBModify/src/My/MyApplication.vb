@@ -52,7 +52,11 @@ Namespace My
                     e.Cancel = True
                 End If
             Catch ex As Exception
-                modGlobals.SyncLog.SaveErrorLogEntry(ex, "MyApplication_Startup", eErrorLevel.Critical, "", False, 0)
+                If modGlobals.SyncLog IsNot Nothing Then
+                    modGlobals.SyncLog.SaveErrorLogEntry(ex, "MyApplication_Startup", eErrorLevel.Critical, "", False, 0)
+                Else
+                    SystemGlobals.ErrLog.WriteToErrLog(ex, "MyApplication_Startup", eErrorLevel.Critical, "", False, 0)
+                End If
             End Try
             SystemGlobals.Hourglass(False)
         End Sub
@@ -60,7 +64,11 @@ Namespace My
         Private Sub MyApplication_UnhandledException(sender As Object, e As Microsoft.VisualBasic.ApplicationServices.UnhandledExceptionEventArgs) Handles Me.UnhandledException
             If SystemGlobals.ErrLog IsNot Nothing Then
                 SystemGlobals.ErrLog.WriteToEventLog("ERROR in MyApplication_UnhandledException:" & vbCrLf & e.Exception.Message, EventLogEntryType.Error)
-                modGlobals.SyncLog.SaveErrorLogEntry(e.Exception, "MyApplication_UnhandledException", eErrorLevel.Information, "", False, 0)
+                If modGlobals.SyncLog IsNot Nothing Then
+                    modGlobals.SyncLog.SaveErrorLogEntry(e.Exception, "MyApplication_UnhandledException", eErrorLevel.Information, "", False, 0)
+                Else
+                    SystemGlobals.ErrLog.WriteToErrLog(e.Exception, "MyApplication_UnhandledException", eErrorLevel.Information, "", False, 0)
+                End If
             Else
                 MessageBox.Show("An unhandled application error has occured!" & vbCrLf & e.Exception.Message & e.Exception.StackTrace, SystemGlobals.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Hand)
             End If
