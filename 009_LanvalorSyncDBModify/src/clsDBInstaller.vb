@@ -108,9 +108,13 @@ Public Class clsDBInstaller
 
 					s = Script.BreakIntoChunks(strScript)
 					For Each strEntry In s
-						If Not Script.ExecuteScript(strEntry) Then Exit Sub
+						If Not Script.ExecuteScript(strEntry) Then
+							cnn.Close()
+							Exit Try
+						End If
 					Next
 					SystemGlobals.ErrLog.WriteToEventLog("LanvalorQC_Mobile database created", EventLogEntryType.Information)
+					cnn.Close()
 
 					cnnString.InitialCatalog = "LanvalorQC_Mobile"
 					cnn = New SqlConnection(cnnString.ConnectionString)
@@ -150,6 +154,7 @@ Public Class clsDBInstaller
 					SystemGlobals.myReg.SetValue("ConnectionTimeout", 10, True)
 					SystemGlobals.myReg.SetValue("ServerInitialised", True, True)
 					SystemGlobals.ErrLog.WriteToEventLog("LanvalorQC_Mobile logins created", EventLogEntryType.Information)
+					cnn.Close()
 
 					cnnString.InitialCatalog = "master"
 					cnn = New SqlConnection(cnnString.ConnectionString)
@@ -160,6 +165,7 @@ Public Class clsDBInstaller
 					For Each strEntry In s
 						Script.ExecuteScript(strEntry)
 					Next
+					cnn.Close()
 					SystemGlobals.ErrLog.WriteToEventLog("LanvalorQC_Mobile recovery model set", EventLogEntryType.Information)
 
 				End If
