@@ -170,7 +170,7 @@ Public Class frmMain
 
                     ' Read once. It is 0 when the procedure returns null or fails.
                     Dim lngBaseAnchor As Long = GetLastReceivedAnchor("QMS_Attachment")
-                    Dim lngNewAnchor As Integer
+                    Dim lngNewAnchor As Long
                     Dim intTotalAdded As Integer
                     Dim intTotalUpdated As Integer
                     Dim intRowsProcessed As Integer
@@ -348,15 +348,19 @@ Public Class frmMain
                     Exit Function
                 End If
             Next
-            myZip.Entries.ExtractFolder(strSpecLocation)
-            For Each zipEntry As C1ZipEntry In myZip.Entries
-                ' The first .xml entry is used. Any others are extracted but not read.
-                If zipEntry.FileName.ToLower.EndsWith(".xml") Then
-                    Me.strAttachmentXML = strSpecLocation & zipEntry.FileName
-                    SyncLog.SaveLogEntry("I", "Spec XML file located: " & Me.strAttachmentXML)
-                    Exit For
-                End If
-            Next
+            Try
+                myZip.Entries.ExtractFolder(strSpecLocation)
+                For Each zipEntry As C1ZipEntry In myZip.Entries
+                    ' The first .xml entry is used. Any others are extracted but not read.
+                    If zipEntry.FileName.ToLower.EndsWith(".xml") Then
+                        Me.strAttachmentXML = strSpecLocation & zipEntry.FileName
+                        SyncLog.SaveLogEntry("I", "Spec XML file located: " & Me.strAttachmentXML)
+                        Exit For
+                    End If
+                Next
+            Finally
+                myZip.Close()
+            End Try
 
             Dim dsImport As DataSet = New DataSet
             dsImport.ReadXml(Me.strAttachmentXML)
