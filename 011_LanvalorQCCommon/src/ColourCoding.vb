@@ -13,8 +13,8 @@ Public Class ColourCoding
     Private Shared _allStoredKeys As New Dictionary(Of String, ColourCoding)
 
     Public Shared Function FromString(ByVal key As String) As ColourCoding
-        ' Commas and spaces both become separators, so "Red, White" becomes "Red;;White" and its
-        ' second part is empty. A Nothing key throws here.
+        ' Commas and spaces both become separators, so "Red, White" becomes "Red;;White"; empty
+        ' parts are skipped when splitting. A Nothing key throws here.
         key = key.Trim.Replace(",", ";").Replace(" ", ";")
         If _allStoredKeys.ContainsKey(key) Then
             Return _allStoredKeys(key)
@@ -24,7 +24,7 @@ Public Class ColourCoding
 
             If Not String.IsNullOrEmpty(key) Then
                 If key.Contains(";") Then
-                    Dim colourNames() As String = key.Split(";")
+                    Dim colourNames() As String = key.Split(New Char() {";"c}, StringSplitOptions.RemoveEmptyEntries)
                     If colourNames.Count >= 2 Then
                         retVal.BackgroundColour = ColorFromKey(colourNames(0))
                         retVal.ForegroundColour = ColorFromKey(colourNames(1))
