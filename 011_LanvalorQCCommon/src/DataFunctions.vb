@@ -434,11 +434,11 @@ Public Module DataFunctions
         Dim allowIfStartWith() As String = {"APP_", "SAVE_", "INT_", "QAS_APP_", "QAS_SAVE_", "SP_", "SYNC_", "sys_"}
 
         'Safety net for edge case #5283
-        If prohibitedIfStartWith.Any(Function(prefix) cmd.CommandText.StartsWith(prefix, StringComparison.CurrentCultureIgnoreCase)) Then Return True
+        If prohibitedIfStartWith.Any(Function(prefix) cmd.CommandText.StartsWith(prefix, StringComparison.CurrentCultureIgnoreCase)) Then Return False
 
-        ' Returns False for text starting with any of these prefixes (case-insensitive) and True
+        ' Returns True for text starting with any of these prefixes (case-insensitive) and False
         ' for all other text. A False result sets the retry limit to zero.
-        Return Not allowIfStartWith.Any(Function(prefix) cmd.CommandText.StartsWith(prefix, StringComparison.CurrentCultureIgnoreCase))
+        Return allowIfStartWith.Any(Function(prefix) cmd.CommandText.StartsWith(prefix, StringComparison.CurrentCultureIgnoreCase))
     End Function
 
     ''' <summary>
