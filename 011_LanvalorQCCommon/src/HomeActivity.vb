@@ -41,7 +41,7 @@ Public Class HomeActivity
                 .ActivityName = ActivityName,
                 .ActivityGroup = ActivityGroup,
                 .DisplayText = DisplayText,
-                .ColourCode = ColourCoding.FromString(ColourCode.Key),
+                .ColourCode = If(ColourCode Is Nothing, Nothing, ColourCoding.FromString(ColourCode.Key)),
                 .EventDate = EventDate,
                 .Hide = Hide
                 }
