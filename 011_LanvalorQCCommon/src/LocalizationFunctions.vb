@@ -117,9 +117,8 @@ Public Module LocalizationFunctions
     ''' </summary>
     Public Function CurrentDateTime() As Date
         Try
-            Dim oCmd As SqlClient.SqlCommand
             Dim oDate As Object
-            oCmd = New SqlClient.SqlCommand
+            Using oCmd As New SqlClient.SqlCommand
             ' The shared connection is used as it is and never opened here, so it must already be
             ' open; otherwise the catch falls back to local time.
             oCmd.Connection = myDb.cnn
@@ -131,6 +130,7 @@ Public Module LocalizationFunctions
             Else
                 CurrentDateTime = CDate(oDate)
             End If
+            End Using
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "modGlobals CurrentDateTime", eErrorLevel.Medium, "", False, 0)
@@ -338,8 +338,8 @@ Public Module LocalizationFunctions
         Dim newDt As DataTable = this.Clone
 
         For Each row As DataRow In this.Rows
-            ' Keeps rows whose first column, converted with CInt, is in IDs.
-            If lstIDs.Contains(CInt(row(0))) Then
+            ' Keeps rows whose UniqueIDColumn (or first column if none is given), converted with CInt, is in IDs.
+            If lstIDs.Contains(CInt(If(UniqueIDColumn Is Nothing, row(0), row(UniqueIDColumn)))) Then
                 newDt.ImportRow(row)
             End If
         Next
