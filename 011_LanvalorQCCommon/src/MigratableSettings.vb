@@ -93,7 +93,7 @@ Public Class MigratableSettings
         Dim re As New Regex("\s*?<setting name=""" & key & """ serializeAs=""String"">\s*?<value>(.*?)</value>\s*?</setting>", RegexOptions.Multiline)
         Dim m As Match = re.Match(content)
         If m.Success Then
-            Return m.Groups(1).Value
+            Return System.Net.WebUtility.HtmlDecode(m.Groups(1).Value)
         End If
         Return String.Empty
 
