@@ -94,7 +94,7 @@ Public MustInherit Class QCReport
     End Property
 
     ''' <summary>
-    ''' The first assignment copies any assessment type IDs and filter text that were set
+    ''' The first non-Nothing assignment copies any assessment type IDs and filter text that were set
     ''' earlier into the new content, so values set before the content existed are kept. Later
     ''' assignments carry nothing over from the previous content. The flag is set even when the
     ''' value is Nothing.
@@ -106,7 +106,7 @@ Public MustInherit Class QCReport
         Set(value As clsReportFilterContent)
             _reportFilterContentHasBeenSet = True
 
-            If _reportFilterContent Is Nothing Then
+            If _reportFilterContent Is Nothing AndAlso value IsNot Nothing Then
                 ' These are read before the field is assigned because both getters switch
                 ' their source once _reportFilterContent is not Nothing.
                 Dim existingAssessmentTypeIds = AssessmentTypeIDs
@@ -851,6 +851,8 @@ Public MustInherit Class QCReport
         properImage.Save(newStream, img.RawFormat)
         Dim resizedAttachment = newStream.ToArray
 
+        properImage.Dispose()
+        img.Dispose()
         ms.Dispose()
         newStream.Dispose()
 
