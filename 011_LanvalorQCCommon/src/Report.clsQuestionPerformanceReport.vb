@@ -157,7 +157,7 @@ Public Class clsQuestionPerformanceReport
       dtTopThree.DefaultView.Sort = String.Format("[{0}] DESC, [{1}] DESC, [{2}] DESC", r1, r2, r3)
       Dim dtTable As DataTable = dtTopThree.DefaultView.ToTable
 
-      Dim win As New Infragistics.Win.UltraWinChart.UltraChart
+      Using win As New Infragistics.Win.UltraWinChart.UltraChart
       FormatWinChart(win)
 
       If dtTopThree.Rows.Count = 0 Then
@@ -201,7 +201,7 @@ Public Class clsQuestionPerformanceReport
 
             For I = 0 To dtTable.Rows.Count - 1
               Dim total As Integer = dtTable.Rows(I).Item(1) + dtTable.Rows(I).Item(2) + dtTable.Rows(I).Item(3)
-              Dim percent As Integer = (dtTable.Rows(I).Item(x + 1) / total) * 100
+              Dim percent As Integer = If(total = 0, 0, (dtTable.Rows(I).Item(x + 1) / total) * 100)
 
               Dim cta As New Infragistics.UltraChart.Resources.Appearance.ChartTextAppearance
               cta.Row = I
@@ -231,8 +231,8 @@ Public Class clsQuestionPerformanceReport
           .Axis.Y.Labels.SeriesLabels.Orientation = TextOrientation.VerticalLeftFacing
           .Axis.Y.Extent = 300
 
-          ' The cast throws InvalidCastException unless BarChart holds a BarChart3DAppearance.
-          DirectCast(win.BarChart, Infragistics.UltraChart.Resources.Appearance.BarChart3DAppearance).BarSpacing = 1
+          ' Sets the spacing between the bars of the stacked bar chart.
+          win.BarChart.BarSpacing = 1
 
           ' make tooltips use the large font
           .Tooltips.Font = lgfont
@@ -254,6 +254,10 @@ Public Class clsQuestionPerformanceReport
         fldChart.CanGrow = False
         fldChart.Picture = ImageViaStream(win)
       End If
+      win.TitleTop.Font.Dispose()
+      win.TitleBottom.Font.Dispose()
+      win.Legend.Font.Dispose()
+      End Using
 
     Catch ex As Exception
       ' Besides logging, the error is copied into OutputInfo so the caller can report it.
