@@ -78,6 +78,7 @@ Public Class clsResponseActionReport
 
     Catch ex As Exception
       SystemGlobals.ErrLog.WriteToErrLog(ex, "clsResponseActionReport InitialiseReport", eErrorLevel.High)
+      Throw
     End Try
   End Sub
 
