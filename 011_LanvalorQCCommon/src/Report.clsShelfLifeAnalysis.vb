@@ -106,7 +106,6 @@ Public Class clsShelfLifeAnalysis
       Dim dtGraph As DataTable = OpenDataTable(cmd)
       If dtGraph.Rows.Count = 0 Then
         _chartShelfLife.DataSource = Nothing
-        Exit Sub
       Else
         ' The tallest stacked column sets the Y axis maximum. Example: green 10, amber 3, red 2
         ' gives 15.
