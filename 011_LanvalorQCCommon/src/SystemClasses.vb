@@ -38,17 +38,17 @@ Public Module SystemClasses
             ' Stays Nothing when the lookup fails, so callers must allow for a Nothing image.
             Dim ret As Object = Nothing
             Try
-                If _allImages.ContainsKey(ResName) Then
-                    ret = _allImages(ResName)
-                Else
-                    SyncLock _lockObject
+                SyncLock _lockObject
+                    If _allImages.ContainsKey(ResName) Then
+                        ret = _allImages(ResName)
+                    Else
                         ' A name the resource file lacks still gets cached as Nothing, and later
                         ' calls return that Nothing without looking again.
                         Dim newOne As Object = rm.GetObject(ResName)
                         _allImages.Add(ResName, newOne)
                         ret = newOne
-                    End SyncLock
-                End If
+                    End If
+                End SyncLock
             Catch ex As Exception
                 ' Failures are logged at Low level and swallowed rather than passed to the caller.
                 ErrLog.WriteToErrLog(ex, "clsImages LoadImage", eErrorLevel.Low, "", False, 0)
