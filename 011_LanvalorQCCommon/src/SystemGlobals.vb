@@ -1097,8 +1097,7 @@ Public Module SystemGlobals
                 strMessage = strText
             End If
 
-            Dim frmDynamicMessageBox As New frmMessageBox
-            Dim font As New Font("Verdana", CSng(QMSSettings("FontSize")))
+            Using font As New Font("Verdana", CSng(QMSSettings("FontSize"))), frmDynamicMessageBox As New frmMessageBox
             frmDynamicMessageBox.Font = font
 
             frmDynamicMessageBox.Title = If(strCaption, ApplicationName)
@@ -1120,6 +1119,7 @@ Public Module SystemGlobals
             ' On any failure the function falls through and returns DialogResult.None, so
             ' callers must not treat that as a button choice.
             Return frmDynamicMessageBox.ShowDialog(myForms.AppMDIForm)
+            End Using
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "SystemGlobals CustomMessageBox", eErrorLevel.Low)
@@ -1545,8 +1545,8 @@ Public Module SystemGlobals
 
 
         Catch ex As SqlClient.SqlException
-            Select Case ex.ErrorCode
-                Case -2146232060
+            Select Case ex.Number
+                Case 208
                     'table doesn't exist
                 Case Else
                     ErrLog.WriteToErrLog(ex, "modGlobals SyncEnabled", eErrorLevel.Medium, "", True)
@@ -1565,7 +1565,7 @@ Public Module SystemGlobals
         If IsNumeric(objResponse) Then
             ' Numbers get a dot as the decimal separator, so the formula sees 3.5 rather than
             ' 3,5. Anything else becomes a quoted literal: abc becomes "abc".
-            objResponse = objResponse.Replace(",", ".")
+            objResponse = objResponse.ToString.Replace(",", ".")
             Return objResponse
         Else
 
@@ -1648,15 +1648,15 @@ Public Module SystemGlobals
                             Case Else
                         End Select
 
-                        Dim bmpImage As New Bitmap(fi.FullName)
+                        Using bmpImage As New Bitmap(fi.FullName)
 
                         ' Calculate the percentage size the image will be in comparison to it's original size
                         Dim fltPercentageRatio As Single = CSng((1024 * lngMaxFileSize) / fi.Length)
 
                         ' Setup the image to be resized, this will contain the JPEG to be created
-                        Dim bmpResized As New Bitmap(CInt(bmpImage.Width * fltPercentageRatio), CInt(bmpImage.Height * fltPercentageRatio))
+                        Using bmpResized As New Bitmap(CInt(bmpImage.Width * fltPercentageRatio), CInt(bmpImage.Height * fltPercentageRatio))
                         ' Used to resize the original image
-                        Dim imgResize As Graphics = Graphics.FromImage(bmpResized)
+                        Using imgResize As Graphics = Graphics.FromImage(bmpResized)
                         ' We need a raw format in order to create a JPEG since a JPEG is just RAW image data
                         imgResize.DrawImage(bmpImage, 0, 0, bmpResized.Width + 1, bmpResized.Height + 1)
                         ' Save the new image to a file
@@ -1665,6 +1665,9 @@ Public Module SystemGlobals
                         bmpImage.Dispose()
                         bmpResized.Dispose()
                         imgResize.Dispose()
+                        End Using
+                        End Using
+                        End Using
                     End If
 
                 End If
