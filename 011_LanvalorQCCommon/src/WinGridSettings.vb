@@ -21,6 +21,7 @@ Public Module WinGridSettings
     End Enum
     'Sets a grid up, with scrollbars hidden, correct appearances etc
     Private CurrentGrid As UltraGrid
+    Private LastContextMenu As ContextMenuStrip
     ''' <summary>
     ''' Each call attaches the click, print-preview and filter-dialog handlers again, so call this
     ''' once per grid.
@@ -140,7 +141,9 @@ Public Module WinGridSettings
             ' The menu appears only for a right-click on a grid with at least one row. A new menu
             ' is built on every such click.
             If CurrentGrid.Rows.Count > 0 AndAlso e.Button = MouseButtons.Right Then
+                If LastContextMenu IsNot Nothing Then LastContextMenu.Dispose()
                 Dim ctxMnu As New ContextMenuStrip
+                LastContextMenu = ctxMnu
                 Dim mnuItem As New ToolStripMenuItem(myResources.LookupResource("CAP_ExportToExcel"), myImages.LoadImage("Excel_16"))
                 ctxMnu.Items.Add(mnuItem)
                 AddHandler mnuItem.Click, AddressOf ExportGridToExcel
@@ -254,18 +257,18 @@ Public Module WinGridSettings
 
     End Sub
     ''' <summary>
-    ''' Commits the active row and leaves edit mode first, so pending cell edits count as changes.
+    ''' Leaves edit mode and then commits the active row, so pending cell edits count as changes.
     ''' Returns False when there is no data source or an exception occurs.
     ''' </summary>
     Public Function IsGridModified(ByVal grid As UltraGrid) As Boolean
         Dim blnModified As Boolean = False
         Try
-            'Update the current cell if changed
-            If grid.ActiveRow IsNot Nothing Then grid.ActiveRow.Update()
             'Ensure the grid is not in an edit state
             If grid.ActiveCell IsNot Nothing Then
                 If grid.ActiveCell.IsInEditMode Then grid.PerformAction(UltraGridAction.ExitEditMode)
             End If
+            'Update the current cell if changed
+            If grid.ActiveRow IsNot Nothing Then grid.ActiveRow.Update()
             'Get the modified status of the underlying datatable
             If grid.DataSource IsNot Nothing Then blnModified = IsDataTableModified(grid.DataSource)
         Catch ex As Exception
