@@ -28,6 +28,7 @@ Public Class clsAQCMultiCheckApproval
 
     Public Sub New(UserID As Integer, ResponseIDs As List(Of Integer))
 
+        Me.UserID = UserID
         AssessmentResponse = New clsResponse(UserID)
 
         Me.ResponseIDs = ResponseIDs
@@ -365,7 +366,7 @@ Public Class clsAQCMultiCheckApproval
                 ' Only positive flag IDs take part, and the highest ID is taken as the most
                 ' lenient, so flags 2, 3, 3 give 3. If no flag was found, SummaryQAFlag stays
                 ' at its default of 0.
-                SummaryQAFlag = ListOfQAFlags.Where(Function(i) i > 0).OrderByDescending(Function(i) i).Select(Function(i) i).First
+                SummaryQAFlag = ListOfQAFlags.Where(Function(i) i > 0).OrderByDescending(Function(i) i).Select(Function(i) i).FirstOrDefault
             End If
 
 
@@ -374,6 +375,7 @@ Public Class clsAQCMultiCheckApproval
 
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsAQCMultiCheckApproval GetApprovedAQCChecks_Multi", eErrorLevel.Medium, , , 0)
+            Return False
         End Try
 
         Return True
@@ -402,7 +404,7 @@ Public Class clsAQCMultiCheckApproval
             If dtValidate.Rows.Count = 1 Then
                 ' _assessmentID feeds the question list and the constraint lookups in later
                 ' steps.
-                _assessmentID = dtValidate(0).Item("AssessmentID")
+                _assessmentID = dtValidate.Rows(0).Item("AssessmentID")
                 Return True
             End If
             Return False
