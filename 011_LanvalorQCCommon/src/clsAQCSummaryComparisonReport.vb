@@ -56,10 +56,13 @@ Public Class clsAQCSummaryComparisonReport
                 .Parameters.AddWithValue("@DateFrom", DateFrom)
                 .Parameters.AddWithValue("@DateTo", DateTo)
             End With
-            _rpt.ReportDataTable = OpenDataTable(cmdToExecute)
+            Dim queryError As Exception = Nothing
+            _rpt.ReportDataTable = OpenDataTable(cmdToExecute, queryError)
+            If queryError IsNot Nothing Then Throw queryError
             _rpt.ReportName = "SummaryAQCComparisonReport"
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsAQCSummaryComparisonReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
     End Sub
     Sub ViewReport(ByVal sourceForm As System.Windows.Forms.Form)
