@@ -612,6 +612,8 @@ Public Class clsActiveAlert
                                 ' A failed export skips this supplier without queueing anything.
                                 If Not report.ExportToPDF(sAttachment) Then Continue For
 
+                                Message = "QC Report attached"
+
                             Else
                                 Dim rep As New clsResponseReport(0)
                                 rep.ShowCa = False
@@ -1853,13 +1855,13 @@ Public Class clsActiveAlert
 
             If CreateAlert() Then
                 myReg.SetValue("Alert_LastUserMetric", Date.Now, True)
-                If IO.File.Exists(sreport) Then
-                    Try
-                        IO.File.Delete(sreport)
-                    Catch ex As Exception
-                        ErrLog.WriteToErrLog(ex, "clsActiveAlert CreateUserMetricReport Delete attachment", eErrorLevel.Low, "", True)
-                    End Try
-                End If
+            End If
+            If IO.File.Exists(sreport) Then
+                Try
+                    IO.File.Delete(sreport)
+                Catch ex As Exception
+                    ErrLog.WriteToErrLog(ex, "clsActiveAlert CreateUserMetricReport Delete attachment", eErrorLevel.Low, "", True)
+                End Try
             End If
 
             Attachments.Clear()
@@ -2154,6 +2156,7 @@ Public Class clsActiveAlert
                 For Each dr As DataRow In dt.Rows
                     dtStart = Date.Now
                     strErrText = ""
+                    blnCompleted = False
 
                     sb.AppendLine("Running task: " & dr.Item("TaskDescription") & ", started at: " & dtStart)
 
