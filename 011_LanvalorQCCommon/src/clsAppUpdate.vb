@@ -173,8 +173,12 @@ Public Class clsAppUpdate
             If File.Exists(LocalFile) Then
                 If LocalFile.EndsWith(".zip") Then
                     Dim workingZip As New C1ZipFile
-                    workingZip.Open(LocalFile)
-                    workingZip.Entries.ExtractFolder(LocalDir.FullName)
+                    Try
+                        workingZip.Open(LocalFile)
+                        workingZip.Entries.ExtractFolder(LocalDir.FullName)
+                    Finally
+                        workingZip.Close()
+                    End Try
                 End If
                 Return True
             End If
