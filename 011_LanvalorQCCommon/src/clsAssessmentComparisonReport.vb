@@ -20,7 +20,8 @@ Public Class clsAssessmentComparisonReport
                 .Parameters.AddWithValue("@UserID", UserID)
                 .Parameters.AddWithValue("@AssessmentID", AssessmentId)
             End With
-            _rpt.ReportDataTable = OpenDataTable(cmdToExecute)
+            Dim queryError As Exception = Nothing
+            _rpt.ReportDataTable = OpenDataTable(cmdToExecute, queryError)
             _rpt.ReportName = "AssessmentComparisonReport"
             ' A new command is made for each query so that parameters from the previous one don't
             ' carry over.
@@ -33,7 +34,7 @@ Public Class clsAssessmentComparisonReport
                 .Parameters.AddWithValue("@UserID", UserID)
             End With
 
-            Dim s As New clsSubReport(OpenDataTable(cmdToExecute), "AssessmentComparisonReport_SubHeader")
+            Dim s As New clsSubReport(OpenDataTable(cmdToExecute, queryError), "AssessmentComparisonReport_SubHeader")
             _rpt.SubReports.Add(s)
 
             cmdToExecute = New SqlCommand
@@ -44,14 +45,16 @@ Public Class clsAssessmentComparisonReport
                 .Parameters.AddWithValue("@UserID", UserID)
                 .Parameters.AddWithValue("@AssessmentID", AssessmentId)
             End With
-            s = New clsSubReport(OpenDataTable(cmdToExecute), "AssessmentComparisonReport_SubQuestions")
+            s = New clsSubReport(OpenDataTable(cmdToExecute, queryError), "AssessmentComparisonReport_SubQuestions")
+            If queryError IsNot Nothing Then Throw queryError
 
             _rpt.SubReports.Add(s)
 
         Catch ex As Exception
-            ' Failures are logged, not rethrown, so the report is shown with whatever was loaded
-            ' before the error.
+            ' Failures are logged and rethrown, so the report is not shown or exported with only
+            ' part of the data.
             ErrLog.WriteToErrLog(ex, "clsAssessmentComparisonReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
     End Sub
     Sub ViewReport(ByVal sourceForm As System.Windows.Forms.Form)
