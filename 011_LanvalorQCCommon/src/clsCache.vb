@@ -97,7 +97,7 @@ Public Class clsCache(Of T)
     Public ReadOnly Property Values() As IEnumerable(Of T)
         Get
             ' Select is deferred, so the cast runs during enumeration and can throw there.
-            Return _base.Values.[Select](Function(x) CType(x.Value, T))
+            Return _base.Values.[Select](Function(x) CType(x, T))
         End Get
     End Property
 
