@@ -191,7 +191,7 @@ Public Class clsCompany
 
         Try
             Errors = Nothing
-            If Me("CompanyName") Is Nothing Then AddError(New Exception("CompanyName cannot be left blank"))
+            If IsNull(Me("CompanyName")) OrElse CStr(Me("CompanyName")) = "" Then AddError(New Exception("CompanyName cannot be left blank"))
 
             IsValid = True
 
@@ -211,6 +211,7 @@ Public Class clsCompany
             ' The company row is saved first, so a new company has its CompanyID before the logo's
             ' SourceObjectID is set from it.
             If CompanyAdmin.Save(DataStore) Then
+                If Not IsNull(Me("CompanyID")) Then _companyID = CInt(Me("CompanyID"))
                 Dim attachmentID As Integer? = Nothing
                 If Not IsNull(Me("AttachmentID")) Then attachmentID = CInt(Me("AttachmentID"))
 
