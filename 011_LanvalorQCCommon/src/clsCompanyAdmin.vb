@@ -103,6 +103,8 @@ Public Class clsCompanyAdmin
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, MethodBase.GetCurrentMethod.Name, eErrorLevel.Medium, "", False, 0)
             Return False
+        Finally
+            cmd.Dispose()
         End Try
         Return True
     End Function
@@ -112,8 +114,14 @@ Public Class clsCompanyAdmin
         Dim Result As Boolean = True
         ' Unchanged rows are skipped. A failed row does not stop the rest, and the result is False
         ' if any row failed.
-        For Each dr As DataRow In dt.Rows
-            If dr.RowState <> DataRowState.Unchanged Then
+        For Each dr As DataRow In dt.Select(Nothing, Nothing, DataViewRowState.CurrentRows Or DataViewRowState.Deleted)
+            If dr.RowState = DataRowState.Deleted Then
+                If Delete(CInt(dr("CompanyID", DataRowVersion.Original))) Then
+                    dr.AcceptChanges()
+                Else
+                    Result = False
+                End If
+            ElseIf dr.RowState <> DataRowState.Unchanged Then
                 If Not Save(dr) Then
                     Result = False
                 End If
