@@ -553,7 +553,7 @@ Public Class clsConfig
 	
 	''' <summary>
 	''' The cache belongs to this instance and is filled per option on first read. Updates through
-	''' UpdateSetting do not change it.
+	''' UpdateSetting store the saved text for that option.
 	''' </summary>
 	Private ReadOnly _configSettings As New clsCache(Of Object)("Config", Nothing) ' list of cached values so that we don't have to constantly re-open the database
 	Private ReadOnly _connection As SqlConnection
@@ -833,6 +833,7 @@ Public Class clsConfig
 			'_configsettings is a cache! Needs a total reload on update
 			
 			GetDatabaseExecute().NonQuery("SAVE_Config", New With {.OptionID = CInt(pOptionID), .OptionValue = NewValue.ToString}, 0)
+			_configSettings(pOptionID.ToString) = NewValue.ToString
 			Return True
 		Catch ex As Exception
 			GetErrorLog()?.WriteToErrLog(ex, "clsConfig.UpdateSetting", eErrorLevel.Medium, "", False, 0)
@@ -842,10 +843,10 @@ Public Class clsConfig
 
 	Public Function LastWarehouseBuildDate() As Date?
 		Try
-			' UseReportWarehouse is listed as IsBoolean in eOptionType, but here only a stored
-			' value that parses as an integer above 0 turns the query on. "And" does not
+			' UseReportWarehouse is listed as IsBoolean in eOptionType, so a stored value that
+			' converts to True turns the query on. "And" does not
 			' short-circuit, so SystemGlobals.IsOffline is always evaluated.
-			If GetIntegerSetting(eOptionID.UseReportWarehouse, 0) > 0 And Not SystemGlobals.IsOffline Then
+			If GetBooleanSetting(eOptionID.UseReportWarehouse) And Not SystemGlobals.IsOffline Then
 				' This command runs on the shared connection without opening it, so the connection
 				' must already be open. Otherwise ExecuteScalar throws and the result is Nothing.
 				Dim aCmd As New SqlClient.SqlCommand With {.Connection = GetSqlConnection(), .CommandType = CommandType.StoredProcedure, .CommandText = "RPT_Warehouse_GetBuildDate"}
