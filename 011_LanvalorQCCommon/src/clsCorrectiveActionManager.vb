@@ -168,6 +168,7 @@ Public Class clsCorrectiveActionManager
             End If
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsCorrectiveActionManager GetLookupDataCommand", eErrorLevel.Medium, "", False, 0)
+            mySqlCmd = Nothing
         End Try
 
         Return mySqlCmd
