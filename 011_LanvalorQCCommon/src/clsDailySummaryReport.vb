@@ -25,6 +25,12 @@ Public Class clsDailySummaryReport
     ''' <remarks>Obsolete</remarks>
     Private _reportFiltersText As List(Of String)
 
+    ''' <summary>
+    ''' The specific text in the ReportFilterId2
+    ''' </summary>
+    ''' <remarks>Obsolete</remarks>
+    Private _reportFilters2Text As List(Of String)
+
     Public Property ReportFilterIdFilterBy As Integer
         <Obsolete("Use: rpt.ReportFilterContent = uxFilter.FilterContent.SetProperties()")>
         Set(ByVal value As Integer)
@@ -81,10 +87,11 @@ Public Class clsDailySummaryReport
     Public Property ReportFilters2Text As List(Of String)
         <Obsolete("Use: rpt.ReportFilterContent = uxFilter.FilterContent.SetProperties()")>
         Set(ByVal value As List(Of String))
+            _reportFilters2Text = value
         End Set
         Get
-            If _reportFiltersText IsNot Nothing Then
-                Return _reportFiltersText
+            If _reportFilters2Text IsNot Nothing Then
+                Return _reportFilters2Text
             Else
                 Return Me.ReportFilterContent.Detail(2).Texts()
             End If
