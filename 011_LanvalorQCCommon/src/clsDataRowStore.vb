@@ -111,6 +111,7 @@ Public Class clsDataRowStore
                 End If
             Catch ex As Exception
                 ' register column name missing exception
+                Throw
             End Try
         End Set
     End Property
