@@ -118,6 +118,7 @@ Public Class clsDatabase
                 If blnShowSettings And Not SystemGlobals.IsService Then
                     Dim x As New frmServer
                     x.ShowDialog()
+                    x.Dispose()
 
                 End If
             End If
@@ -148,6 +149,7 @@ Public Class clsDatabase
             .ExitApplicationOnExitOrClose = False
         }
         Dim res = serverFrm.ShowDialog()
+        serverFrm.Dispose()
         ' Both OK and Yes count as the user confirming the settings.
         Return (res = DialogResult.OK Or res = DialogResult.Yes)
     End Function
@@ -301,6 +303,7 @@ Public Class clsDatabase
                         x.blnOfflineServer = True
                     End If
                     x.ShowDialog()
+                    x.Dispose()
                     x = Nothing
                     ' Retries from the top of the loop, and GenerateConnectionString runs again,
                     ' so values edited in the dialog take effect.
