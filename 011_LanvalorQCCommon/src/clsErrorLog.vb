@@ -123,6 +123,7 @@ Public Class clsErrorLog
     ''' </summary>
     Public Sub WriteToErrLog(ByVal err As Exception, ByVal sSource As String, Optional ByVal ErrorLevel As eErrorLevel = eErrorLevel.Medium, Optional ByVal sMessage As String = "", Optional ByVal blnSuppressMsg As Boolean = False, Optional ByVal innerDepth As Integer = 0)
 
+        Dim fs As StreamWriter = Nothing
         Try
 
             ' The recursion runs before this call opens its own writer. Each nested call has
@@ -131,7 +132,6 @@ Public Class clsErrorLog
             If (Not (err) Is Nothing AndAlso Not (err.InnerException) Is Nothing) And innerDepth < 5 Then
                 WriteToErrLog(err.InnerException, sSource, ErrorLevel, sMessage, blnSuppressMsg, innerDepth + 1)
             End If
-            Dim fs As StreamWriter = Nothing
             If (Me.CanLogToFile) Then
                 fs = New StreamWriter(strErrorLog, True)
             End If
@@ -172,11 +172,15 @@ Public Class clsErrorLog
                 If (Me.CanLogToEventLog) Then WriteToEventLog(sSource & vbCrLf & err.Message & vbCrLf & stracert, EventLogEntryType.Error)
                 If (blnShowMsg) Then SystemGlobals.CustomMessageBox(SystemGlobals.myResources.LookupResource("MSG_GenericSomethingWentWrong") & vbCrLf + vbCrLf + My.Resources.EL_Severity & ": " & strSev & vbCrLf & err.Message, SystemGlobals.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 200, 0)
             End If
-            If (Not fs Is Nothing) Then
-                fs.Close()
-            End If
         Catch ex As Exception
             '!error logging should never crash the application.
+        Finally
+            If (Not fs Is Nothing) Then
+                Try
+                    fs.Close()
+                Catch
+                End Try
+            End If
         End Try
 
     End Sub
@@ -326,6 +330,7 @@ Public Class clsErrorLog
                 AppLog.WriteEntry(strMessage, t)
             End If
         Catch ex As Exception
+            LogToEventLog = False
             WriteToErrLog(ex, "clsErrorLog WriteToEventLog", eErrorLevel.Medium)
         End Try
     End Sub
