@@ -299,8 +299,8 @@ Public Class clsExportData
 
             ' Row 0 of the options must exist; otherwise the exception is logged and False is
             ' returned.
-            GetPrerequisiteCommandsFromDR(dt.Rows(0))
-            For Each element In PrerequisiteCommands
+            Dim prerequisites As List(Of String) = GetPrerequisiteCommandsFromDR(dt.Rows(0))
+            For Each element In prerequisites
                 Dim cmdi As New SqlCommand
                 With cmdi
                     .Connection = SystemGlobals.myDb.cnn
