@@ -261,6 +261,7 @@ Public Class clsForms
                 ForceClose = True
                 ' ForceClose is set first so it is already True while the form closes.
                 Me.AppMDIForm.Close()
+                Exit Sub
             End If
 
             ' Only ToolStripMenuItemID items are wired to this handler in BuildToolStrip.
