@@ -192,6 +192,9 @@ Public Class clsFormulaBuilder
     Public Function Validate(ByVal userFormula) As FormulaResult
         Dim newformula = ConvertToDBFormula(userFormula)
         Dim issueList = Issues(newformula)
+        If String.IsNullOrEmpty(newformula) AndAlso Not "".Equals(userFormula) Then
+            issueList.Add("The formula could not be converted.")
+        End If
         Dim isValid As Boolean = (issueList.Count = 0)
         Return New FormulaResult With {
                 .IsValid = isValid,
@@ -257,11 +260,11 @@ Public Class clsFormulaBuilder
         Dim formula As String = databaseFormula
         Dim reps = GetHeaderReplacements(assessmentTypeID)
         For Each replacement In reps
-            ' The presence test reads the unchanged input and ignores case, but Replace uses
-            ' its default binary comparison, so only exact-case occurrences change.
+            ' The presence test reads the working formula and ignores case, and Replace uses
+            ' a text comparison, so occurrences in any case change.
             If replacement.original <> replacement.replacement And
-                LocalizationFunctions.Contains(databaseFormula, replacement.original, StringComparison.CurrentCultureIgnoreCase) Then
-                formula = Replace(formula, replacement.original, replacement.replacement)
+                LocalizationFunctions.Contains(formula, replacement.original, StringComparison.CurrentCultureIgnoreCase) Then
+                formula = Replace(formula, replacement.original, replacement.replacement, 1, -1, CompareMethod.Text)
             End If
         Next
 
