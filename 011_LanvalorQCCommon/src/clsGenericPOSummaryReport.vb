@@ -119,7 +119,7 @@ Public Class clsGenericPOSummaryReport
                         spreadsheet.SetCellStyle(currentRow + i + 1, column.Ordinal + 1, dateStyle)
                     ElseIf column.DataType Is GetType(Boolean) Then
                         ' Boolean cells are overwritten with YES or NO text.
-                        If dt.Rows(i)(column) = True Then
+                        If dt.Rows(i)(column) IsNot DBNull.Value AndAlso CBool(dt.Rows(i)(column)) Then
                             spreadsheet.SetCellValue(currentRow + i + 1, column.Ordinal + 1, "YES")
                         Else
                             spreadsheet.SetCellValue(currentRow + i + 1, column.Ordinal + 1, "NO")
@@ -152,7 +152,7 @@ Public Class clsGenericPOSummaryReport
                     If column.DataType Is GetType(DateTime) Then
                         spreadsheet.SetCellStyle(currentRow + i + 1, column.Ordinal + 1, dateStyle)
                     ElseIf column.DataType Is GetType(Boolean) Then
-                        If dt.Rows(i)(column) = True Then
+                        If dt.Rows(i)(column) IsNot DBNull.Value AndAlso CBool(dt.Rows(i)(column)) Then
                             spreadsheet.SetCellValue(currentRow + i + 1, column.Ordinal + 1, "YES")
                         Else
                             spreadsheet.SetCellValue(currentRow + i + 1, column.Ordinal + 1, "NO")
@@ -200,7 +200,7 @@ Public Class clsGenericPOSummaryReport
                     If column.DataType Is GetType(DateTime) Then
                         spreadsheet.SetCellStyle(currentRow + i + 1, column.Ordinal + 1, dateStyle)
                     ElseIf column.DataType Is GetType(Boolean) Then
-                        If dt.Rows(i)(column) = True Then
+                        If dt.Rows(i)(column) IsNot DBNull.Value AndAlso CBool(dt.Rows(i)(column)) Then
                             spreadsheet.SetCellValue(currentRow + i + 1, column.Ordinal + 1, "YES")
                         Else
                             spreadsheet.SetCellValue(currentRow + i + 1, column.Ordinal + 1, "NO")
