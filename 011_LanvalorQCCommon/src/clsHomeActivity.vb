@@ -246,7 +246,7 @@ Public Class clsHomeActivity
                 ' ... for now though - sigh...
                 If usei18n Then
                   ' apply the translations in the UI
-                  r = "[[[" + colValue + "]]]"
+                  r = "[[[" & colValue & "]]]"
                 Else
                   r = colValue
                 End If
