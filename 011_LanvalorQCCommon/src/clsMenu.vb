@@ -80,7 +80,10 @@ Public Class clsMenu
             Return menuIDs
         End If
 
-        menuIDs = (From dr As DataRow In GetMenu_User(userID, appID) Select CInt(NullToZero(dr("MenuID")))).ToList()
+        Dim dt As DataTable = GetMenu_User(userID, appID)
+        If dt Is Nothing Then Return New List(Of Integer)
+
+        menuIDs = (From dr As DataRow In dt Select CInt(NullToZero(dr("MenuID")))).ToList()
 
         If menuIDs IsNot Nothing Then _menuCache(key) = menuIDs
 
