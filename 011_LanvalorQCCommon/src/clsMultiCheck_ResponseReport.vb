@@ -381,6 +381,7 @@ Public Class clsMultiCheck_ResponseReport
                 dr.Item("Question") = "Include In Summary"
 
                 Dim apprRowList() As DataRow = questionData.Select("ResponseID = " & child.Value)
+                If apprRowList.Count = 0 Then Continue For
                 Dim apprStatus As Integer
                 If apprRowList.Count > 0 Then apprStatus = apprRowList(0).Item("RecordStatus")
 
