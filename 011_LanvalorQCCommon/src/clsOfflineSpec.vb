@@ -122,9 +122,8 @@ Public Class clsOfflineSpec
 
     Public Function RequestNewSpec(intAssessmentID As Integer) As Boolean
         Try
-            ' The lookup runs only when IsNull reports the field empty. Otherwise the GUID from an
-            ' earlier call is used and intAssessmentID is not read.
-            If IsNull(AssessmentGUID) Then SetAssessmentGUID(intAssessmentID)
+            ' The GUID is always looked up again here, so the field follows intAssessmentID.
+            SetAssessmentGUID(intAssessmentID)
 
             Dim cmdSyncAssessment As New SqlClient.SqlCommand
             With cmdSyncAssessment
@@ -146,7 +145,7 @@ Public Class clsOfflineSpec
     Public Function DownloadNewSpec(intAssessmentID As Integer, strSpecFile As String) As Boolean
 
         Try
-            If IsNull(AssessmentGUID) Then SetAssessmentGUID(intAssessmentID)
+            SetAssessmentGUID(intAssessmentID)
 
             'Call the SyncGlobals.DownloadOfflineSpec(AssessmentGUID, SpecFile) function
             Dim funcParams() As Object = New Object(1) {}
