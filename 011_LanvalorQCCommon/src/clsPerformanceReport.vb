@@ -94,7 +94,7 @@ Public Class clsPerformanceReport
                 .Parameters.AddWithValue("@GroupBy", ReportFilterIdGroupBy)
                 .Parameters.AddWithValue("@SortBy", CInt(SortBy))
                 .Parameters.AddWithValue("@SortHighToLow", SortHighToLow)
-                .Parameters.AddWithValue("@AssessmentTypeID", ReportFilterContent.AssessmentTypeIDs(0))
+                .Parameters.AddWithValue("@AssessmentTypeID", ReportFilterContent.AssessmentTypeIDs.FirstOrDefault)
             End With
 
             Dim perfdt As DataTable = OpenDataTable(cmd)
@@ -145,6 +145,7 @@ Public Class clsPerformanceReport
                     ' Adds one text label per row per stack segment. Segment col shows the value
                     ' in column col + 3, with null shown as 0. For example, row 2, segment 1 shows
                     ' column 4 of row 2.
+                    .BarChart.ChartText.Clear()
                     For Each r As DataRow In ChartData.Rows
                         For col As Integer = 0 To 2
                             'Only fill the data for the stack of the right level for the row
