@@ -186,7 +186,7 @@ Public Class clsProductProfileReport
 			'-----------------------------------------------------------------------------------------------------------------------------------------
 			' Create a new chart here so we can check if there is a chart to show or hide....
 
-			Dim chart As New UltraChart
+			Using chart As New UltraChart
 			FormatWinChart(chart)
 
 			' With no chart rows, this returns before Rpt.InitialiseReport runs and before the
@@ -205,7 +205,7 @@ Public Class clsProductProfileReport
 			End If
 
 			Dim chartField = Rpt.Report.Fields("fldChart")
-			Dim f As Font = New Font("Arial", 28)
+			Using f As Font = New Font("Arial", 28)
 			chart.DoughnutChart.Labels.Font = f
 			' Zero keeps every slice separate instead of merging small ones into an "Others"
 			' slice.
@@ -220,6 +220,8 @@ Public Class clsProductProfileReport
 			chart.DoughnutChart.InnerRadius = 99
 
 			chartField.Picture = ImageViaStream(chart)
+			End Using
+			End Using
 
 		Catch ex As Exception
 			' Errors are logged and swallowed, so the caller may receive a partly built report.
