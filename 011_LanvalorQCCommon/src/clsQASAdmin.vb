@@ -803,6 +803,7 @@ ExitFunction:
                      bmpThumb = New Bitmap(CType(bmpFile.Width * scale, Integer), CType(bmpFile.Height * scale, Integer))
                      gfx = Graphics.FromImage(bmpThumb)
                      gfx.DrawImage(bmpFile, 0, 0, bmpThumb.Width + 1, bmpThumb.Height + 1)
+                     gfx.Dispose()
                      bmpThumb.Save(strThumbFile, ifSave)
                      bmpThumb.Dispose()
                   End If
