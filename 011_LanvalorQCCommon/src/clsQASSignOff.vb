@@ -181,7 +181,7 @@ Public Class clsQASSignOff
         ' attribute names are listed, not their values.
         If Not SystemGlobals.IsNull(prevAssessmentId) Then
             Dim versionChanges As DataTable = Me.GetVersionChanges(assessmentID, CInt(prevAssessmentId))
-            For Each r As DataRow In versionChanges.Rows
+            For Each r As DataRow In If(versionChanges, New DataTable).Rows
                 sbRecentChanges.AppendLine(SystemGlobals.ConvString(r("Attribute")))
             Next
         End If
@@ -514,11 +514,11 @@ Public Class clsQASSignOff
             If Not Me.previous_attachment_contents Is Nothing Then
                 myPrevious_attachment_contents = previous_attachment_contents
             End If
-            ' Added and removed are net differences between the two list sizes, so at most one of
-            ' them is positive. For example, 3 current and 1 previous attachment report "2
+            ' Added and removed count the AttachmentIDs found in only one of the two lists. For
+            ' example, 3 current and 1 previous attachment sharing one ID report "2
             ' attachments added" and nothing removed.
-            Dim added As Integer = myAttachment_contents.Count - myPrevious_attachment_contents.Count
-            Dim removed As Integer = myPrevious_attachment_contents.Count - myAttachment_contents.Count
+            Dim added As Integer = myAttachment_contents.Keys.Where(Function(k) Not myPrevious_attachment_contents.ContainsKey(k)).Count()
+            Dim removed As Integer = myPrevious_attachment_contents.Keys.Where(Function(k) Not myAttachment_contents.ContainsKey(k)).Count()
             If added > 1 Then
                 results.Add(added & " attachments added")
             ElseIf added = 1 Then
