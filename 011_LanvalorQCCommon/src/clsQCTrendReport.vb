@@ -203,6 +203,7 @@ Partial Public Class clsQCTrendReport
             ' The stream is not disposed, because GDI+ needs the source stream for the life of an
             ' Image loaded from it.
             chart.SaveTo(imgStream, ImageFormat.Png)
+            chart.Dispose()
             Return Image.FromStream(imgStream)
         Else
             Return Nothing
@@ -588,6 +589,7 @@ Partial Public Class clsQCTrendReport
     Private INTERNAL_MULTIPLIER As Integer = 10000
     Public Function ShowOnChart(ByVal assessmentTypes As IEnumerable(Of Integer), ByVal questions As IEnumerable(Of Integer), ByVal headers As IEnumerable(Of Integer)) As DataTable
         Dim dt As New DataTable
+        Dim MaximumQuestionID As Integer = 0
         Try
             Dim _assessmentTypes As List(Of Integer) = assessmentTypes.ToList
             Dim _questions As List(Of Integer) = questions.ToList
@@ -606,7 +608,6 @@ Partial Public Class clsQCTrendReport
             ' the UniqueID label is actually incorrect because QuestionID are 0 for the headers
             dt.Columns.Add("UniqueID", GetType(Integer), String.Concat("(AssessmentHeaderID * ", INTERNAL_MULTIPLIER.ToString, ") + QuestionID")).SetOrdinal(0)
 
-            Dim MaximumQuestionID As Integer = 0
 
             For Each drQ As DataRow In DBQuestions
                 Dim dr As DataRow = dt.NewRow
@@ -630,14 +631,14 @@ Partial Public Class clsQCTrendReport
 
             dt.AcceptChanges()
 
-            ' A question ID of 10000 or more would carry into the header part of UniqueID. The
-            ' check runs only after all rows are added, and the exception is caught and logged
-            ' below, so the table is still returned.
-            If MaximumQuestionID >= INTERNAL_MULTIPLIER Then Throw New Exception("Cannot uniquely define ShowOnChart rows. Please redesign.")
-
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, System.Reflection.MethodBase.GetCurrentMethod.Name, eErrorLevel.Medium, "", False, 0)
         End Try
+
+        ' A question ID of 10000 or more would carry into the header part of UniqueID. The
+        ' check runs only after all rows are added, and the exception reaches the caller, so
+        ' no table is returned.
+        If MaximumQuestionID >= INTERNAL_MULTIPLIER Then Throw New Exception("Cannot uniquely define ShowOnChart rows. Please redesign.")
         Return dt
     End Function
 
