@@ -18,7 +18,7 @@ Partial Public Class clsResponse
         'This can be called to add a new single response, or update an existing single response
         Dim nextResponseNo As Integer
         Dim cmd As SqlCommand
-        Dim dr As SqlDataReader
+        Dim dr As SqlDataReader = Nothing
         Dim outputOk As Boolean
         Dim tmpResponseId As Integer
         Try
@@ -227,6 +227,7 @@ Partial Public Class clsResponse
                 outputOk = True
             End If
         Catch ex As Exception
+            If dr IsNot Nothing AndAlso Not dr.IsClosed Then dr.Close()
             ' Errors are logged and swallowed, so the caller only sees False. Parent and child
             ' rows saved before the error remain saved.
             ErrLog.WriteToErrLog(ex, "clsResponse SaveResponse_Multi", eErrorLevel.High, "", False, 0)
