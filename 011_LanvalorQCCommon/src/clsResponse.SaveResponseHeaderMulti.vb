@@ -106,7 +106,7 @@ Partial Public Class clsResponse
                 DataFunctions.Reset(cmd.Parameters)
                 If Not _responseHeaderIds Is Nothing Then
                     cmd.Parameters("@ResponseHeaderID").Value = (From x In _responseHeaderIds
-                                                                          Where x.Key = row.Item("Postfix")
+                                                                          Where x.Key = row.Item("Postfix") & "," & row.Item("AssessmentHeaderID")
                                                                           Select x.Value).ElementAtOrDefault(0)
                 End If
 
