@@ -80,9 +80,9 @@ Partial Public Class clsResponse
                     myMultiReadingValue = NullToZero(dr("Response_Numeric"))
 
                     mySum += myMultiReadingValue
-                    ' A minimum of zero counts as not yet set, so any reading replaces a current
-                    ' minimum of 0.
-                    If myMinValue = 0 Or myMultiReadingValue < myMinValue Then myMinValue = myMultiReadingValue
+                    ' checkCount = 1 makes the first included reading the minimum, so a reading of
+                    ' 0 is kept as a true minimum.
+                    If myMultiReadingValue < myMinValue Or checkCount = 1 Then myMinValue = myMultiReadingValue
                     ' checkCount = 1 makes the first included reading the maximum, so all-negative
                     ' readings still give a true maximum.
                     If myMultiReadingValue > myMaxValue Or checkCount = 1 Then myMaxValue = myMultiReadingValue
@@ -254,7 +254,7 @@ Partial Public Class clsResponse
                 Next
 
                 ' For example, included scores 4 and 6 out of three child checks average to 5.
-                avg = sum / validatedChildChecks.Count
+                If validatedChildChecks.Count > 0 Then avg = sum / validatedChildChecks.Count
 
             Else
 
