@@ -318,8 +318,32 @@ Partial Public Class clsResponse
                             ' The most recent check, the first table, always overwrites. Its
                             ' numeric answer is rounded to a whole number with Math.Round's
                             ' default to-even rule, so 2.5 becomes 2 and 3.5 becomes 4.
-                            myRows(0)("Response") = Math.Round(myResp("Response_Numeric"), 0)
-                            myRows(0)("ResponseText") = Math.Round(myResp("Response_Numeric"), 0)
+                            If Not IsNull(myResp("Response_Numeric")) Then
+                                myRows(0)("Response") = Math.Round(myResp("Response_Numeric"), 0)
+                                myRows(0)("ResponseText") = Math.Round(myResp("Response_Numeric"), 0)
+                            Else
+                                ' No numeric answer, so store the value typed by the question's data type
+                                Select Case NullToZero(myRows(0)("DataTypeID"))
+                                    Case 2
+                                        ' Yes/No - Store DB Response as Integer
+                                        If Not IsNull(myResp("Response_Boolean")) Then
+                                            If myResp("Response_Boolean") = True Then
+                                                myRows(0)("Response") = 1
+                                            Else
+                                                myRows(0)("Response") = 0
+                                            End If
+                                        End If
+                                    Case 3, 4, 5
+                                        ' Date
+                                        myRows(0)("Response") = myResp("Response_Date")
+                                    Case 9, 10
+                                        ' Query SourceID
+                                        myRows(0)("Response") = myResp("Response_SourceID")
+                                    Case Is > 0
+                                        myRows(0)("Response") = myResp("Response_Text")
+                                End Select
+                                myRows(0)("ResponseText") = myResp("Response_Text")
+                            End If
                             myRows(0)("Score") = myResp("Score")
                             myRows(0)("Recommended_QAFlagID") = myResp("Recommended_QAFlagID")
                             ' The assessments table must already have an OverallComment column;
