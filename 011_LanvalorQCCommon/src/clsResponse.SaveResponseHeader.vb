@@ -14,9 +14,9 @@ Partial Public Class clsResponse
     Public Function SaveResponse(ByVal comments As String, ByVal actualScore As Integer, ByVal actualQaFlag As SystemGlobals.eQAFlag, Optional ByVal qtyAccepted As Integer = 0, Optional ByVal qtyRejected As Integer = 0, Optional ByVal qtyReplaced As Integer = 0) As Object
         Dim savedResponseId As Integer
         Dim returnVal As Object = False
+        Dim rsReader As SqlDataReader = Nothing
         Try
             Dim cmd As New SqlCommand
-            Dim rsReader As SqlDataReader
 
             cmd.Connection = SystemGlobals.myDb.cnn
             cmd.CommandType = CommandType.StoredProcedure
@@ -75,6 +75,7 @@ Partial Public Class clsResponse
             End If
 
         Catch ex As Exception
+            If rsReader IsNot Nothing AndAlso Not rsReader.IsClosed Then rsReader.Close()
             ErrLog.WriteToErrLog(ex, "clsResponse SaveResponse", eErrorLevel.High, "", False, 0)
         End Try
 
