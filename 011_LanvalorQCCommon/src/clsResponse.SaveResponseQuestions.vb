@@ -173,9 +173,7 @@ Partial Public Class clsResponse
 
             ' Samples are saved after all questions, so each one already carries the
             ' ResponseQuestionID set in the loop above.
-            SaveResponseSamples(samples)
-
-            result = True
+            result = SaveResponseSamples(samples)
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsResponse SaveResponseQuestions", eErrorLevel.High, "", False, 0)
         End Try
@@ -282,8 +280,8 @@ Partial Public Class clsResponse
 
                 cmdSave.Parameters("@ResponseID").Value = ResponseID
                 cmdSave.Parameters("@UserID").Value = _userId
+                fFoundText = False
                 For Each col As DataColumn In responseFooters.Columns
-                    fFoundText = False
                     Select Case col.ColumnName
                         Case "ResponseRequired", "DataLookupID", "Response", "SourceObjectColumn", "CustomLookupID", "Lookup_DataTypeID", "ClearForNewCheck", "IsCombo"
                             'Do nothing, don't save 
