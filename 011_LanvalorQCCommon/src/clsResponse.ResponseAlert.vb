@@ -77,7 +77,7 @@ Partial Public Class clsResponse
                                 AssessmentContactTbl = rst.Tables(1)
                             End If
 
-                            If setNotifyAssessor And rst.Tables.Count >= 2 Then
+                            If setNotifyAssessor And rst.Tables.Count >= 3 Then
                                 For Each alertToAssessorRecip As DataRow In rst.Tables(2).Rows
                                     ' Apostrophes are doubled because DataTable.Select uses
                                     ' quoted string literals. Only addresses not already in
@@ -489,7 +489,7 @@ Partial Public Class clsResponse
                     zipFile.Close()
                     zipPdf = True
                     Dim fi As New IO.FileInfo(_myAlert.GetTempDir() & "\" & zipAttachName)
-                    bt = New Byte(CInt(fi.Length())) {}
+                    bt = New Byte(CInt(fi.Length()) - 1) {}
                     fs = fi.OpenRead()
                     fs.Read(bt, 0, bt.Length)
                     fs.Close()
@@ -531,7 +531,7 @@ Partial Public Class clsResponse
 
                         'Attach zip file - fix for C1 closing file.
                         Dim fi1 As New System.IO.FileInfo(_myAlert.GetTempDir() & "\" & zipAttachName)
-                        Dim bt1 = New Byte(CInt(fi1.Length())) {}
+                        Dim bt1 = New Byte(CInt(fi1.Length()) - 1) {}
                         Dim fs2 = fi1.OpenRead()
                         fs2.Read(bt1, 0, bt1.Length)
                         fs2.Close()
@@ -564,7 +564,7 @@ Partial Public Class clsResponse
 
                             'Attach zip file - fix for C1 closing file.
                             Dim fi1 As New System.IO.FileInfo(_myAlert.GetTempDir() & "\" & zipAttachName)
-                            Dim bt1 = New Byte(CInt(fi1.Length())) {}
+                            Dim bt1 = New Byte(CInt(fi1.Length()) - 1) {}
                             Dim fs2 = fi1.OpenRead()
                             fs2.Read(bt1, 0, bt1.Length)
                             fs2.Close()
