@@ -20,7 +20,7 @@ Partial Public Class clsResponse
 
     Private _myConfig As New clsConfig
     Private _myAlert As New clsActiveAlert
-    Private ReadOnly _myAssessmentAdmin As New clsAssessmentAdmin(_userId)
+    Private ReadOnly _myAssessmentAdmin As clsAssessmentAdmin
 
     Public ResponseActionID As Integer
 
@@ -87,10 +87,12 @@ Partial Public Class clsResponse
 
     Public Sub New(userId As Integer)
         _userId = userId
+        _myAssessmentAdmin = New clsAssessmentAdmin(_userId)
     End Sub
 
     Public Sub New()
         _userId = Myuser.UserID
+        _myAssessmentAdmin = New clsAssessmentAdmin(_userId)
     End Sub
 
     Public Function GetAssessmentFormat() As SystemGlobals.eAssessmentFormat
