@@ -39,13 +39,14 @@ Public Class clsResponseAQCReport
 
     ''' <summary>
     ''' All three stored procedures take only the user id. PopulateReportData must run first for
-    ''' that user, or the report shows whatever selection was stored before. Errors are logged,
-    ''' and the report may then lack its data or subreports.
+    ''' that user, or the report shows whatever selection was stored before. Errors are logged
+    ''' and raised to the caller.
     ''' </summary>
     Private Sub InitialiseReport(ByVal userIdentifier As Integer, sqlConnection As SqlConnection)
 
         Try
 
+            _rpt = New clsReport()
             _rpt.LoadReportXmlFile("Lanvalor.QC.Common.dll", "CommonReports.xml")
 
             Dim cmd As New SqlClient.SqlCommand
@@ -78,6 +79,7 @@ Public Class clsResponseAQCReport
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsResponseAQCReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
 
     End Sub
