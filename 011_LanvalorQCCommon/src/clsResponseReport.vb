@@ -257,12 +257,12 @@ Public Class clsResponseReport
                         ' DefaultValue affects only rows added later, so rows already in the
                         ' table are back-filled with 0 by hand. That way every sample has a
                         ' value for each charted question.
-                        dtShelfLifeChart.Columns.Add(thisQuestion, GetType(Integer))
+                        dtShelfLifeChart.Columns.Add(thisQuestion, GetType(Double))
                         dtShelfLifeChart.Columns(thisQuestion).DefaultValue = 0
                         For Each cr As DataRow In dtShelfLifeChart.Rows()
                             cr.Item(thisQuestion) = 0
                         Next
-                        If Not _shelfLifeChartDataY.Contains(thisQuestion) Then
+                        If Not _shelfLifeChartDataY.Contains("[" & thisQuestion & "]") Then
                             If Not IsNull(_shelfLifeChartDataY) Then _shelfLifeChartDataY &= ";"
                             ' DataY ends up as bracketed column names joined by ";". Questions
                             ' "pH" then "Temp" give "[pH];[Temp]".
