@@ -120,10 +120,10 @@ Public Class clsShelfLifeComparison
                 ' establish maximum Average Days out of Spec
                 Dim iMaxAverageDaysOutOfSpec As Integer = 0
 
-                ' CInt rounds to nearest, with halves going to even, so 2.5 becomes 2 and 3.6
+                ' Each value is rounded up to a whole day, so 2.5 becomes 3 and 3.4
                 ' becomes 4. The result becomes the Y axis maximum.
                 For Each r As DataRow In ReportTable.Rows
-                    Dim iAverageDaysOutOfSpec As Integer = CInt(SystemGlobals.NullToZero(r.Item("AvgDaysOutOfSpec")))
+                    Dim iAverageDaysOutOfSpec As Integer = CInt(Math.Ceiling(CDbl(SystemGlobals.NullToZero(r.Item("AvgDaysOutOfSpec")))))
                     If iAverageDaysOutOfSpec > iMaxAverageDaysOutOfSpec Then
                         iMaxAverageDaysOutOfSpec = iAverageDaysOutOfSpec
                     End If
@@ -142,8 +142,7 @@ Public Class clsShelfLifeComparison
                 Dim dtDateFromLocal As Date = DateFrom.Date
 
                 ' The loop body runs at least once, so one column exists even when DateTo is
-                ' before DateFrom. For Week, starting on the 1st up to the 20th gives columns for
-                ' the 1st, 8th and 15th.
+                ' before DateFrom. Columns continue until the period containing DateTo has one.
                 Do
                     ' Names built here must equal those built from CheckDate below. A CheckDate
                     ' with no matching column makes the assignment throw, and the report is
@@ -168,7 +167,7 @@ Public Class clsShelfLifeComparison
                             dtDateFromLocal = dtDateFromLocal.AddMonths(1)
                     End Select
                     'until at or past the required end date
-                Loop While dtDateFromLocal <= DateTo
+                Loop While PeriodStart(ReportBy, dtDateFromLocal) <= DateTo
 
 
 
@@ -287,6 +286,17 @@ Public Class clsShelfLifeComparison
                 Return DatePart(DateInterval.WeekOfYear, checkDate) & "/" & SystemGlobals.GetYearNo(checkDate)
             Case Else
                 Return checkDate.ToString("MMMM") & "/" & SystemGlobals.GetYearNo(checkDate)
+        End Select
+    End Function
+
+    Private Function PeriodStart(period As eReportBy, d As Date) As Date
+        Select Case period
+            Case eReportBy.Week
+                Return d.AddDays(1 - Weekday(d))
+            Case eReportBy.Month
+                Return New Date(d.Year, d.Month, 1)
+            Case Else
+                Return d
         End Select
     End Function
 
