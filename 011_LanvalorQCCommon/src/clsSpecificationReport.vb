@@ -79,9 +79,9 @@ Public Class clsSpecificationReport
             Rpt.ReportLogoFile = ReportLogoFile
 
         Catch ex As Exception
-            ' Errors are only logged. The report may then lack its data or some subreports,
-            ' and the caller is not told.
+            ' Errors are logged and then passed on to the caller.
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsSpecificationReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
     End Sub
 
