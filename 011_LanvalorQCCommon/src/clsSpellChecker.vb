@@ -9,6 +9,7 @@ Public Class clsSpellChecker
     Private SpellChecker As Infragistics.Win.UltraWinSpellChecker.UltraSpellChecker
     Private SpellingError As Infragistics.Win.UltraWinSpellChecker.Error
     Private CurrentTextBox As TextBox
+    Private SpellMenu As ContextMenuStrip
 
 
     Public Sub New(pWinSpellChecker As Infragistics.Win.UltraWinSpellChecker.UltraSpellChecker)
@@ -94,7 +95,8 @@ Public Class clsSpellChecker
                 If SpellingError Is Nothing Then
                     CurrentTextBox.ContextMenuStrip = Nothing
                 Else
-                    Dim mnu As New ContextMenuStrip
+                    If SpellMenu Is Nothing Then SpellMenu = New ContextMenuStrip
+                    Dim mnu As ContextMenuStrip = SpellMenu
 
                     PopulateContextMenuStrip(mnu)
                     ' Mono's text box has a shortcut menu of its own (ContextMenu), shown in place of a ContextMenuStrip.
