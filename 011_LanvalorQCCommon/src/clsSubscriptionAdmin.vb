@@ -53,19 +53,22 @@ Public Class clsSubscriptionAdmin
             Dim cmd As SqlCommand = lookup.GetCommand("SYNC_Subscription_Save")
             ' Only added or modified rows are saved. Unchanged and deleted rows are skipped.
             For Each dr In From x As DataRow In dt.Select() Where x.RowState = DataRowState.Added Or x.RowState = DataRowState.Modified
+                Dim encPw As Object = Nothing
                 If dr("Password") IsNot DBNull.Value Then
                     'for new records always encrypt the pw
                     'for other records encrypt the pw if it is being changed (ie the new value in the DS is different than what database contains)
                     If dr.RowState = DataRowState.Added OrElse dr.RowState = DataRowState.Modified AndAlso dr("Password", DataRowVersion.Current) IsNot dr("Password", DataRowVersion.Original) Then
 
-                        ' The encrypted value replaces the typed password in the row itself,
-                        ' so the caller's table holds ciphertext afterwards.
-                        dr("Password") = SystemGlobals.enc.EncryptW(SystemGlobals.encPassword, dr("Password"))
+                        ' The encrypted value is sent to the command only; the row keeps the
+                        ' typed password.
+                        encPw = SystemGlobals.enc.EncryptW(SystemGlobals.encPassword, dr("Password"))
                     End If
                 End If
                 ' One command is reused for every row. Parameters with no matching column keep
                 ' whatever value they already had.
-                Dim retVal = UpdateCmdWithRows(cmd, dr).ExecuteScalar
+                UpdateCmdWithRows(cmd, dr)
+                If encPw IsNot Nothing AndAlso cmd.Parameters.Contains("@Password") Then cmd.Parameters("@Password").Value = encPw
+                Dim retVal = cmd.ExecuteScalar
                 ' A zero result stops the loop with False, and the rows after it are not sent.
                 If retVal = 0 Then
                     Return False
