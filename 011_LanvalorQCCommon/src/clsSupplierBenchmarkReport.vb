@@ -228,10 +228,15 @@ Public Class clsSupplierBenchmarkReport
 
                         dtCurrentWeek = CDate(drData("CheckWeek"))
                         ' Moves the previous year's week to the same week number in the current
-                        ' year, so both years' bars fall in the same columns.
-                        Dim yoyWeekNumber = GetWeekNo(dtCurrentWeek)
-                        Dim yoyWeekStart = GetWeekStart(yoyWeekNumber, dtCurrentWeek.AddYears(1).Year)
-                        strCurColName = yoyWeekStart.ToShortDateString
+                        ' year, and a previous-year day to the same date in the current year, so
+                        ' both years' bars fall in the same columns.
+                        If eGroup = GroupBy.Day Then
+                            strCurColName = dtCurrentWeek.AddYears(1).ToShortDateString
+                        Else
+                            Dim yoyWeekNumber = GetWeekNo(dtCurrentWeek)
+                            Dim yoyWeekStart = GetWeekStart(yoyWeekNumber, dtCurrentWeek.AddYears(1).Year)
+                            strCurColName = yoyWeekStart.ToShortDateString
+                        End If
 
                         ' Previous-year periods that map to no generated column are dropped
                         ' instead of failing.
@@ -264,13 +269,11 @@ Public Class clsSupplierBenchmarkReport
 
             ' Additional formatting for this specific chart
             With _chartBenchmark
-                ' The first five cases replace the axis title, and the Amber and Reject cases
-                ' append to whatever title text is already there. RedCount has no case and leaves
-                ' the title unchanged.
+                ' Every case replaces the axis title.
                 Select Case SortBy
                     Case eSortBy.RedPer
                         .TitleLeft.Text = myResources.LookupResource("CAP_RejectPer")
-                    Case eSortBy.RejectCount
+                    Case eSortBy.RedCount, eSortBy.RejectCount
                         .TitleLeft.Text = myResources.LookupResource("CAP_RejectCount")
                     Case eSortBy.AveScore
                         .TitleLeft.Text = myResources.LookupResource("CAP_AveScore")
@@ -279,19 +282,19 @@ Public Class clsSupplierBenchmarkReport
                     Case eSortBy.RedVolumePer
                         .TitleLeft.Text = myResources.LookupResource("CAP_RejectByVolume")
                     Case eSortBy.AmberPer
-                        .TitleLeft.Text += myResources.LookupResource("CAP_AmberPerByCount").ToUpper
+                        .TitleLeft.Text = myResources.LookupResource("CAP_AmberPerByCount").ToUpper
                     Case eSortBy.AmberCount
-                        .TitleLeft.Text += myResources.LookupResource("CAP_TotalAmberCount").ToUpper
+                        .TitleLeft.Text = myResources.LookupResource("CAP_TotalAmberCount").ToUpper
                     Case eSortBy.AmberVolumePer
-                        .TitleLeft.Text += myResources.LookupResource("CAP_AmberPerByVolume").ToUpper
+                        .TitleLeft.Text = myResources.LookupResource("CAP_AmberPerByVolume").ToUpper
                     Case eSortBy.AmberVolume
-                        .TitleLeft.Text += myResources.LookupResource("CAP_TotalAmberVolume").ToUpper
+                        .TitleLeft.Text = myResources.LookupResource("CAP_TotalAmberVolume").ToUpper
                     Case eSortBy.RejectPer
-                        .TitleLeft.Text += myResources.LookupResource("CAP_RejectPerByCount").ToUpper
+                        .TitleLeft.Text = myResources.LookupResource("CAP_RejectPerByCount").ToUpper
                     Case eSortBy.RejectVolumePer
-                        .TitleLeft.Text += myResources.LookupResource("CAP_RejectPerByVolume").ToUpper
+                        .TitleLeft.Text = myResources.LookupResource("CAP_RejectPerByVolume").ToUpper
                     Case eSortBy.RejectVolume
-                        .TitleLeft.Text += myResources.LookupResource("CAP_TotalRejectVolume").ToUpper
+                        .TitleLeft.Text = myResources.LookupResource("CAP_TotalRejectVolume").ToUpper
                 End Select
 
                 .TitleLeft.Visible = True
@@ -360,9 +363,10 @@ Public Class clsSupplierBenchmarkReport
             End If
 
         Catch ex As Exception
-            ' Errors are logged and swallowed, so ViewReport and ExportToPDF still go on to show
-            ' or save the report.
+            ' Errors are logged and passed on, so ViewReport, ExportToPDF and FillChart do not
+            ' go on as if the report were complete.
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsSupplierBenchmarkReport InitialiseReport", eErrorLevel.High, String.Empty, False, 0)
+            Throw
         End Try
 
     End Sub
@@ -463,8 +467,8 @@ Public Class clsSupplierBenchmarkReport
     End Function
 
     ''' <summary>
-    ''' The caller's chart replaces any chart held from before. Returns True whenever
-    ''' InitialiseReport returns, because that method logs its own errors.
+    ''' The caller's chart replaces any chart held from before. Returns True when
+    ''' InitialiseReport completes, and False when it throws.
     ''' </summary>
     Public Function FillChart(chart As Infragistics.Win.UltraWinChart.UltraChart) As Boolean
         Try
