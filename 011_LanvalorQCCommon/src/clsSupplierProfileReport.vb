@@ -98,14 +98,13 @@ Public Class clsSupplierProfileReport
             Dim rptInnerChart As New UltraChart
             modWinChart.FormatWinChart(rptInnerChart)
 
-            ' With no chart rows the chart keeps no data source and the method returns here.
+            ' With no chart rows the chart keeps no data source and is drawn empty.
             If objChartData.Rows.Count = 0 Then 'Create empty chart 
                 rptInnerChart.DataSource = Nothing
-                Exit Sub
+            Else
+                ' QAFlag values become the doughnut slices, sized by NumChecks.
+                modWinChart.FillChartFromTable(objChartData, rptInnerChart, ChartType.DoughnutChart, "QAFlag", "NumChecks", 0)
             End If
-
-            ' QAFlag values become the doughnut slices, sized by NumChecks.
-            modWinChart.FillChartFromTable(objChartData, rptInnerChart, ChartType.DoughnutChart, "QAFlag", "NumChecks", 0)
 
             'Load report and fill chart and image
 
