@@ -95,6 +95,7 @@ Public Class clsSupplierRejectionReport
 
                     Dim objSubO As New clsSubReport(objData2, "SupplierRejectionSummaryReport_SubChart")
                     Rpt.SubReports.Add(objSubO)
+                    Rpt.ReportLogoFile = ReportLogoFile
                     If Rpt.InitialiseReport() Then
                         Dim MyFieldO = Rpt.Report.Fields("SupplierRejectionSummaryReport_SubChart")
                         MyFieldO.Visible = False
