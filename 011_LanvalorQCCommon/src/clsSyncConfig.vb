@@ -68,14 +68,14 @@ Public Class clsSyncConfig
             Dim result = GetConfigSetting(ConfigName)
             If result Is DBNull.Value Then
                 ' try registry
-                GetConfigSetting = SystemGlobals.myReg.GetValue(ConfigName)
+                GetConfigSetting = Reg.GetValue(ConfigName)
                 ' save in database
                 If Not GetConfigSetting Is Nothing Then
                     SaveConfigSetting(ConfigName, GetConfigSetting)
                 End If
             ElseIf result Is Nothing Then
                 ' try registry
-                GetConfigSetting = SystemGlobals.myReg.GetValue(ConfigName)
+                GetConfigSetting = Reg.GetValue(ConfigName)
                 ' save in database
                 If Not GetConfigSetting Is Nothing Then
                     SaveConfigSetting(ConfigName, GetConfigSetting)
@@ -222,7 +222,9 @@ Public Class clsSyncConfig
     ''' contacted.
     ''' </summary>
     Public Function IsSyncAuthenticated(serviceUrl As Object) As Boolean
-        Return (GetLocalAes(serviceUrl) IsNot Nothing)
+        Using localAes = GetLocalAes(serviceUrl)
+            Return (localAes IsNot Nothing)
+        End Using
     End Function
 
     ''' <summary>
