@@ -105,12 +105,12 @@ Public Class clsSyncLog
     ''' </summary>
     Public Sub SaveErrorLogEntry(err As Exception, sSource As String, Optional iSeverity As eErrorLevel = eErrorLevel.Medium, Optional sMessage As String = "", Optional blnSuppressMsg As Boolean = False, Optional innerDepth As Integer = 0)
         Try
-            If err.InnerException IsNot Nothing And innerDepth < 5 Then
+            If err IsNot Nothing AndAlso err.InnerException IsNot Nothing AndAlso innerDepth < 5 Then
                 SaveErrorLogEntry(err.InnerException, sSource, iSeverity, sMessage, blnSuppressMsg, innerDepth + 1)
             End If
 
 
-            Dim stackTrace As String = err.StackTrace & Chr(13) & Chr(10)
+            Dim stackTrace As String = If(err IsNot Nothing, err.StackTrace, "") & Chr(13) & Chr(10)
             stackTrace &= "*** ERROR LOGGED ***" & Chr(13) & Chr(10)
             ' Skips this method's frame and adds file and line data where symbols exist.
             stackTrace &= (New System.Diagnostics.StackTrace(1, True)).ToString()
