@@ -59,7 +59,7 @@ Public Class clsTask
             If cmd.Parameters.Contains("@" & dc.ColumnName) Then
                 Dim prm As SqlClient.SqlParameter = cmd.Parameters("@" & dc.ColumnName)
                 prm.Value = CurrentTask(dc.ColumnName)
-                If TypeOf prm.Value Is String AndAlso prm.Size < prm.Value.Length Then
+                If TypeOf prm.Value Is String AndAlso prm.Size > 0 AndAlso prm.Size < prm.Value.Length Then
                     lstIssues.Add(New ValidationIssue(GetDBCaption(dc.ColumnName) & " would be truncated. Maximum length allowed is " & prm.Size & ".", dc.ColumnName))
                 End If
             End If
