@@ -554,7 +554,7 @@ Public Class clsUserAdmin
     If strPassword Like "*[A-Z]*" Then intScore += 1
     If strPassword Like "*[a-z]*" Then intScore += 1
     If strPassword Like "*[0-9]*" Then intScore += 1
-    If strPassword Like "*[£$%^&()-+=;:@'~#<,>.?/`¬¦|\!_]*" Then intScore += 1
+    If strPassword Like "*[£$%^&()*+=;:@'~#<,>.?/`¬¦|\!_-]*" Then intScore += 1
     If Len(strPassword) < 7 Then
       'If the password is less than 7 characters, then make the maximum score 2 = ('Moderate')
       Return IIf(intScore >= 2, 2, intScore)
@@ -581,7 +581,7 @@ Public Class clsUserAdmin
         If strPassword Like "*[A-Z]*" Then intStrength = intStrength + 1
         If strPassword Like "*[a-z]*" Then intStrength = intStrength + 1
         If strPassword Like "*[0-9]*" Then intStrength = intStrength + 1
-        If strPassword Like "*[£$%^&()-+=;:@'~#<,>.?/`¬¦|\!_]*" Then intStrength = intStrength + 1
+        If strPassword Like "*[£$%^&()*+=;:@'~#<,>.?/`¬¦|\!_-]*" Then intStrength = intStrength + 1
 
         'A password must have at least three strength rules applied
         'Otherwise, provide an error message...
