@@ -169,7 +169,10 @@ Public Class clsUserScorecardReport
                 Case eReportBy.Region
                     field.Text = myResources.LookupResource("CAP_Region").ToUpper & " " & field.Text
                 Case Else
-                    field.Text = ReportByName().ToUpper & " " & field.Text
+                    Dim byName = ReportByName()
+                    If byName IsNot Nothing Then
+                        field.Text = byName.ToUpper & " " & field.Text
+                    End If
             End Select
 
             ' ExistingField may return Nothing when the layout lacks the field, so each label is
