@@ -42,15 +42,15 @@ Partial Public Class ctlReportFilter
             End If
         End Get
         Set(ByVal value As ReportFilterType)
-            ' Reacts only to a real change. It drops the cached filter-by table and refills tier
-            ' 1, keeping its selection if it is still listed.
+            ' Reacts only to a real change. It drops the cached filter-by table and, once loaded,
+            ' refills tier 1, keeping its selection if it is still listed.
             If _filterReportType <> value Then
                 _filterReportType = value
                 _fullDatatableForFilterBy = Nothing
                 If Not _report Is Nothing Then
                     _report.ReportFilterType = value
+                    FillFilterByComboForTier(1, True)
                 End If
-                FillFilterByComboForTier(1, True)
             End If
         End Set
     End Property
@@ -320,12 +320,20 @@ Partial Public Class ctlReportFilter
         For Each itm As Infragistics.Win.ValueListItem In cbo.Items
             ' Late-bound VB equality. If nothing matches, the selection is left unchanged. The
             ' combo itself is returned in both cases.
-            If itm.DataValue = value Then
+            If ValuesMatch(itm.DataValue, value) Then
                 cbo.SelectedItem = itm
                 Return cbo
             End If
         Next
         Return cbo
+    End Function
+
+    Private Function ValuesMatch(ByVal a As Object, ByVal b As Object) As Boolean
+        Try
+            Return a = b
+        Catch ex As InvalidCastException
+            Return False
+        End Try
     End Function
 
     Private Function SetValues(ByVal cbo As Infragistics.Win.UltraWinEditors.UltraComboEditor, ByVal values As IEnumerable(Of Object)) As Object
@@ -743,6 +751,7 @@ Partial Public Class ctlReportFilter
             Dim cbo As UltraComboEditor = Me.UIFilterForControlFromTier(Tier)
             If cbo.CheckedListSettings.CheckBoxStyle = CheckStyle.CheckBox Then
                 Dim totalCheck As Integer = 0
+                Dim checkedBefore As Integer = cbo.CheckedItems.Count
                 'using for to benefit from ValueListItem data reference as well
                 For Each itm As ValueListItem In cbo.Items
                     If itm.CheckState = CheckState.Checked Then
@@ -756,7 +765,7 @@ Partial Public Class ctlReportFilter
                         End If
                     End If
                 Next
-                If cbo.CheckedItems.Count > MaxSelectableItems Then
+                If checkedBefore > MaxSelectableItems Then
                     Me.uxMaxCheckWarning.Text = "You can only check " & MaxSelectableItems & " items"
                 End If
 
@@ -932,7 +941,7 @@ Partial Public Class ctlReportFilter
 
         'Handle Changing (Even Clearing!) available values from source when selection changed
         For i As Integer = Tier + 1 To NumberOfTiers
-            Dim CurrentSelectedValue As String = String.Empty
+            Dim CurrentSelectedValue As Object = Nothing
             If Not Me.UIFilterByComboFromTier(i).SelectedItem Is Nothing Then
                 CurrentSelectedValue = Me.UIFilterByComboFromTier(i).SelectedItem.DataValue
             End If
