@@ -192,7 +192,8 @@ Public Class frmAttachments
                                             'Resize image and save to temp file in temp directory
                                             Dim newFile As String = My.Computer.FileSystem.SpecialDirectories.Temp & "\" & .SafeFileNames(x)
                                             If Not ResizeImage(oFileInfo.FullName, newFile) Then
-                                                Exit Select
+                                                row.CancelUpdate()
+                                                Continue For
                                             Else
                                                 ' From here on, the type check and the read use the
                                                 ' resized temp copy, not the original.
