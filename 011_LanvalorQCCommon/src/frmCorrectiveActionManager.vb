@@ -12,6 +12,7 @@ Public Class frmCorrectiveActionManager
     ''' </summary>
     Private CAM As New clsCorrectiveActionManager
     Private Filter As New clsReportFilter
+    Private mblnDateFilter As Boolean = False
 
 #Region " Form Events "
 
@@ -52,6 +53,7 @@ Public Class frmCorrectiveActionManager
             ' The chosen view decides whether the date range applies. FillGrid runs even when this
             ' lookup fails, because it sits outside the Try.
             Dim blnDateFilter As Boolean = CAM.GetEnableDateFilter(CType(cboView.Value, Integer))
+            mblnDateFilter = blnDateFilter
 
             lblFrom.Visible = blnDateFilter
             lblTo.Visible = blnDateFilter
@@ -78,14 +80,14 @@ Public Class frmCorrectiveActionManager
                 CAM.ReportFilterID = CInt(cboFilterBy.Value)
                 ' IIf evaluates both branches. A value-type criteria value goes into FilterID (12
                 ' gives 12); any other value gives 0, and only the text goes through FilterText.
-                CAM.FilterID = CInt(IIf(cboFilterCriteria.Value.GetType.IsValueType, cboFilterCriteria.Value, 0))
+                CAM.FilterID = CInt(IIf(cboFilterCriteria.Value IsNot Nothing AndAlso cboFilterCriteria.Value.GetType.IsValueType, cboFilterCriteria.Value, 0))
                 CAM.FilterText = cboFilterCriteria.Text
             End If
 
-            ' lblFrom.Visible stands in for "this view uses a date range"; cboView_ValueChanged
-            ' sets it. Control.Visible also reads False while the form itself is not shown, so the
-            ' fill triggered from Load gets no date range.
-            If lblFrom.Visible Then
+            ' mblnDateFilter records "this view uses a date range"; cboView_ValueChanged
+            ' sets it. It does not depend on whether the form is shown yet, so the fills
+            ' triggered from Load also get the date range.
+            If mblnDateFilter Then
                 CAM.DateFrom = dtpFrom.Value
                 CAM.DateTo = dtpTo.Value.EndOfDate
             End If
