@@ -71,15 +71,15 @@ Public Class frmDiagnostics
                 strFileName = dlgFileLog.FileName
 
                 If tcboLog.SelectedIndex <= 0 Then
-                    ' True opens the file for append, so choosing an existing file adds to its
-                    ' content rather than replacing it.
-                    sw = New IO.StreamWriter(strFileName, True)
+                    ' False opens the file for overwrite, so choosing an existing file replaces
+                    ' its content.
+                    sw = New IO.StreamWriter(strFileName, False)
                     ' The window runs seven days back from the current time of day, not from
                     ' midnight.
                     sw.WriteLine(ErrLog.GetLog(DateAdd(DateInterval.Day, -7, Now)).ToString)
                     sw.Close()
                 Else
-                    sw = New IO.StreamWriter(strFileName, True)
+                    sw = New IO.StreamWriter(strFileName, False)
                     sw.WriteLine(SyncLog.GetLogString(DateAdd(DateInterval.Day, -7, Now)).ToString)
                     sw.Close()
                 End If
