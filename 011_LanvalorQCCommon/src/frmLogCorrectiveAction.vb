@@ -665,7 +665,7 @@ Public Class frmLogCorrectiveAction
                 ' Don't save placeholder assessment records. We must have an existing SourceObjectID
                 If CASource = SystemGlobals.eCorrectiveActionSource.AdHoc _
                 Or CorrectiveActionID > 0 _
-                Or (CASource = SystemGlobals.eCorrectiveActionSource.Assessment And Not IsNull(CASourceObjectID)) Then
+                Or (CASource = SystemGlobals.eCorrectiveActionSource.Assessment And CASourceObjectID > 0) Then
                     If Not CorrectiveAction.SaveCorrectiveActions(CorrectiveActionDataTable, Nothing) Then Exit Function
 
                     'Take care of linking tempid attachments to new CA's now that they are db-assigned.
@@ -1049,8 +1049,8 @@ Public Class frmLogCorrectiveAction
     End Function
     Private Sub tbtnNew_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbtnNew.Click
         Try
-            'To have completed deleted rows, we must have a row and we must be in an assessment question.
-            If rowAction IsNot Nothing AndAlso rowAction.RowState = DataRowState.Deleted Then
+            'To save pending changes, we must have a row that has not been deleted.
+            If rowAction IsNot Nothing AndAlso rowAction.RowState <> DataRowState.Deleted Then
                 'Are we sure we want to clear?
                 If CustomMessageBox(myResources.LookupResource("MSG_SaveChanges"), _
                                     ApplicationName, _
