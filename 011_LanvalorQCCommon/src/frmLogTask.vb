@@ -24,11 +24,11 @@ Public Class frmLogTask
             'resize form
             If Me.Owner IsNot Nothing Then
                 ' Worked example: an owner of 1000 x 800 gives a dialog of 800 x 640 placed at
-                ' 100, 80. Left and Top are taken from the owner's size, not from its position.
+                ' 100, 80 from the owner's top-left corner. Left and Top are offset from its position.
                 Me.Width = Owner.Width * 0.8
-                Me.Left = Owner.Width * 0.1
+                Me.Left = Owner.Left + Owner.Width * 0.1
                 Me.Height = Owner.Height * 0.8
-                Me.Top = Owner.Height * 0.1
+                Me.Top = Owner.Top + Owner.Height * 0.1
             End If
 
             FillUltraComboCmd(cboAssignTo, Lookup.GetNotificationGroupsCommand(), "", Nothing)
@@ -165,7 +165,7 @@ Public Class frmLogTask
 
             'Check deadline dateTimePicker
             If cboStatus.Value < 4 Then
-                If dtpDeadline.Value < Date.Now Then
+                If dtpDeadline.Checked AndAlso dtpDeadline.Value < Date.Now Then
                     CustomMessageBox(myResources.LookupResource("MSG_DateFuture"), ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1, 0, 0)
                     dtpDeadline.Focus()
                     Exit Function
@@ -204,6 +204,8 @@ Public Class frmLogTask
                     Task.CurrentTask("Logged_MachineName") = My.Computer.Name
                 End If
 
+                Dim WasCompleted As Boolean = (NullToZero(Task.CurrentTask("CAStatusID")) = 4)
+
                 For Each ctl As Control In tlpTask.Controls
                     If ctl.Tag <> "" Then
                         If TypeOf (ctl) Is TextBox Then
@@ -234,9 +236,9 @@ Public Class frmLogTask
                     End If
                 Next
 
-                ' This runs on every save while the status is 4, so re-saving a completed task
-                ' overwrites its completion time, user and machine.
-                If cboStatus.Value = 4 Then
+                ' This runs only when the status becomes 4, so re-saving a completed task
+                ' keeps its completion time, user and machine.
+                If cboStatus.Value = 4 AndAlso Not WasCompleted Then
                     Task.CurrentTask("DateCompleted") = Date.Now
                     Task.CurrentTask("Completed_UserID") = myUser.UserID
                     Task.CurrentTask("Completed_MachineName") = My.Computer.Name
