@@ -5,7 +5,7 @@ Public Class frmPassword
     Private Sub frmPassword_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         FormatControls(Me)
 
-        If intCallingForm > 0 Then
+        If intCallingForm = 1 Then
             txtPassword.Text = ""
         Else
             txtPassword.Text = Password
