@@ -12,8 +12,8 @@ Public Class frmPrintAQCSummaryComparison
     Dim Lookup As New clsDataLookup
 
     Private Sub frmPrintAQCSummaryComparison_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        ' The hourglass is switched off only in FillGrid's Finally, which the selection and date
-        ' changes below trigger.
+        ' The hourglass is switched off in FillGrid's Finally, which the selection and date
+        ' changes below trigger, or in the Catch below if loading fails.
         SystemGlobals.Hourglass(True)
         Response.AssessmentTypeID = 16
 
@@ -34,6 +34,7 @@ Public Class frmPrintAQCSummaryComparison
 
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "frmPrintAQCSummaryComparison Load", eErrorLevel.Medium, "", False, 0)
+            SystemGlobals.Hourglass(False)
         End Try
     End Sub
 
