@@ -52,7 +52,7 @@ Partial Class frmPrintCADetail
         Me.tlpReport.Controls.Add(Me.dtpFrom, 1, 0)
         Me.tlpReport.Controls.Add(Me.lblDateFrom, 0, 0)
         Me.tlpReport.Controls.Add(Me.btnPreview, 3, 0)
-        Me.tlpReport.Controls.Add(Me.btnClose, 4, 2)
+        Me.tlpReport.Controls.Add(Me.btnClose, 3, 2)
         Me.tlpReport.Controls.Add(Me.lblDateTo, 0, 1)
         Me.tlpReport.Controls.Add(Me.dtpTo, 1, 1)
         Me.tlpReport.Controls.Add(Me.radGroup, 1, 2)
