@@ -42,7 +42,7 @@ Partial Class frmPrintHotsheet
         Me.tlpReport.ColumnStyles.Add(New System.Windows.Forms.ColumnStyle(System.Windows.Forms.SizeType.Percent, 25.0!))
         Me.tlpReport.Controls.Add(Me.dtpHotsheet, 1, 1)
         Me.tlpReport.Controls.Add(Me.btnPreview, 2, 0)
-        Me.tlpReport.Controls.Add(Me.btnClose, 3, 2)
+        Me.tlpReport.Controls.Add(Me.btnClose, 2, 2)
         Me.tlpReport.Controls.Add(Me.lblDate, 0, 1)
         Me.tlpReport.Controls.Add(Me.uxReportFilter, 0, 4)
         Me.tlpReport.Dock = System.Windows.Forms.DockStyle.Fill
