@@ -55,7 +55,7 @@ Partial Class frmPrintSupplierProfile
         Me.tlpReport.Controls.Add(Me.lblDateFrom, 0, 0)
         Me.tlpReport.Controls.Add(Me.cboSupplier, 1, 2)
         Me.tlpReport.Controls.Add(Me.btnPreview, 2, 0)
-        Me.tlpReport.Controls.Add(Me.btnClose, 3, 2)
+        Me.tlpReport.Controls.Add(Me.btnClose, 2, 2)
         Me.tlpReport.Controls.Add(Me.lblSupplier, 0, 2)
         Me.tlpReport.Controls.Add(Me.lblDateTo, 0, 1)
         Me.tlpReport.Controls.Add(Me.dtpTo, 1, 1)
