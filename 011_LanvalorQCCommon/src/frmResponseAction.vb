@@ -655,7 +655,7 @@ Public Class frmResponseAction
                             If row.Cells("IsCombo").Value = True Then
                                 Dim cbo As UltraWinEditors.UltraComboEditor = CType(row.Cells("Response").EditorComponent, UltraWinEditors.UltraComboEditor)
                                 ' A combo with a single item gets that item chosen automatically.
-                                If cbo.Items.Count = 1 Then
+                                If cbo IsNot Nothing AndAlso cbo.Items.Count = 1 Then
                                     row.Cells("Response").Value = cbo.Items.Item(0).DataValue
                                 End If
                             End If
