@@ -152,7 +152,7 @@ Public Class frmSyncStockCodeSpecs
 
                     If iStockCodeLevel > 0 Then
 
-                        If rw("StockCodeSubGroup") <> nodGroup.Text Then
+                        If rw("StockCodeSubGroup") <> nodGroup.Text OrElse nodGroup.Parent IsNot nodBusinessGroup Then
                             nodGroup = New TreeNodeID
                             nodGroup.Tag = "G_" & rw("StockCodeSubGroup")
                             nodGroup.Text = CStr(rw("StockCodeSubGroup"))
