@@ -29,16 +29,16 @@ Public Class frmViewGuidance
 
             If Not Me.Owner Is Nothing Then
                 Me.Width = Me.Owner.Width * 0.9
-                Me.Left = Me.Owner.Width * 0.05
+                Me.Left = Me.Owner.Left + Me.Owner.Width * 0.05
                 ' Text pane gets a quarter of the width, e.g. owner 1000 wide gives form 900 and
                 ' splitter 225.
                 splGuidance.SplitterDistance = Me.Width / 4
                 If Not splGuidance.Panel2Collapsed Then
                     Me.Height = Me.Owner.Height * 0.9
-                    Me.Top = Me.Owner.Height * 0.05
+                    Me.Top = Me.Owner.Top + Me.Owner.Height * 0.05
                 Else
                     Me.Height = Me.Owner.Height * 0.5
-                    Me.Top = Me.Owner.Height * 0.25
+                    Me.Top = Me.Owner.Top + Me.Owner.Height * 0.25
                 End If
             End If
         Catch ex As Exception
