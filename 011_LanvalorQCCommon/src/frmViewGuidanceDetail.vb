@@ -20,11 +20,11 @@ Public Class frmViewGuidanceDetail
             'Position the form in the center of the owner
             If Not Owner Is Nothing Then
                 ' The form is 90% of the owner's size. Example: an owner of 1000 x 800 gives 900 x
-                ' 720 at 50, 40.
+                ' 720 at 50, 40 from the owner's top-left corner.
                 Me.Width = CInt(Owner.Width * 0.9)
-                Me.Left = CInt(Owner.Width * 0.05)
+                Me.Left = Owner.Left + CInt(Owner.Width * 0.05)
                 Me.Height = CInt(Owner.Height * 0.9)
-                Me.Top = CInt(Owner.Height * 0.05)
+                Me.Top = Owner.Top + CInt(Owner.Height * 0.05)
             End If
 
             Call FormatWinGrid(Me.gridGuidance, False, False)
@@ -57,7 +57,7 @@ Public Class frmViewGuidanceDetail
                 If Not IsNull(dr.Item("AttachmentFileName")) Then
                     ' The extension runs from the last dot and includes it, so "plan.v2.PNG" gives
                     ' ".PNG".
-                    Dim ext As String = dr.Item("AttachmentFileName").ToString.Substring(dr.Item("AttachmentFileName").ToString.LastIndexOf("."))
+                    Dim ext As String = If(dr.Item("AttachmentFileName").ToString.LastIndexOf(".") < 0, "", dr.Item("AttachmentFileName").ToString.Substring(dr.Item("AttachmentFileName").ToString.LastIndexOf(".")))
 
                     'Check the image format first
                     Dim imFormat As ImageFormat = Nothing
@@ -83,7 +83,6 @@ Public Class frmViewGuidanceDetail
                         ms.Write(bytes, 0, bytes.Length)
                         ms.Position = 0
                         Dim bm As New Bitmap(ms)
-                        ms.Close()
 
                         'Now create a thumbnail image
                         Dim tn As New Bitmap(imageSize, imageSize)
@@ -111,6 +110,9 @@ Public Class frmViewGuidanceDetail
 
                             gr.DrawImage(bm, borderX, borderY, tn.Width - (borderX * 2) + 1, tn.Height - (borderY * 2) + 1)
                         End If
+                        gr.Dispose()
+                        bm.Dispose()
+                        ms.Close()
 
                         'Add the image to the collection
                         GuidanceImages.Images.Add(CStr(dr.Item("AttachmentFileName")), tn)
