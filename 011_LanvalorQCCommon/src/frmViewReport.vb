@@ -183,7 +183,7 @@ Public Class frmViewReport
         ChangePage = PrintPreview.StartPage - 1
     End Sub
     Private Sub btnReportLast_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReportLast.Click
-        ChangePage = MyReport.Report.Page
+        ChangePage = MyReport.Report.Page - 1
     End Sub
 
     Private Sub btnReportSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReportSetup.Click
@@ -279,6 +279,7 @@ Public Class frmViewReport
 
             If input = "" Then
                 MessageBox.Show(myResources.LookupResource("MSG_SendEmailCancel"), ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
+                If System.IO.File.Exists(myAttach) Then System.IO.File.Delete(myAttach)
                 Exit Sub
             End If
 
