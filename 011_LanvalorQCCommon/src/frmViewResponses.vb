@@ -132,12 +132,12 @@ Public Class frmViewResponses
 
                     Dim [myClass] As New clsAttachment
                     Dim dt As DataTable = [myClass].GetAttachments(eAttachmentSource.AssessmentResponse, CInt(e.Cell.Row.Cells("ResponseID").Value))
-                    Dim myForm As New frmAttachments
-                    myForm.AttachmentDataTable = dt
-                    myForm.ShowDialog(myForms.AppMDIForm)
+                    Using myForm As New frmAttachments
+                        myForm.AttachmentDataTable = dt
+                        myForm.ShowDialog(myForms.AppMDIForm)
+                    End Using
                     ' Attachments are saved only when the dialog changed the table.
                     If IsDataTableModified(dt) Then [myClass].SaveAttachments(dt)
-                    myForm.Dispose()
                 Catch ex As Exception
                     ErrLog.WriteToErrLog(ex, "frmViewResponses gridResponses_DoubleClickCell", eErrorLevel.Medium, "", False, 0)
                 End Try
