@@ -93,23 +93,12 @@ Public Module modExtensions
 
     Public Function RemoveSquareBracketsFromColumns(ByVal sourceDataTable As DataTable, ParamArray columnsToInclude As String()) As DataTable
 
-        ' Names are checked against the columns before the renaming below.
+        ' Names not in the table are ignored.
         Dim columnNameList As New List(Of String)
         For Each column As String In columnsToInclude
             If sourceDataTable.Columns.Contains(column) Then
                 columnNameList.Add(column)
             End If
-        Next
-
-        ' Every column name is wrapped, not only the listed ones.
-        For Each column As DataColumn In sourceDataTable.Columns
-            Dim value As String = column.ColumnName
-            If Not value.Equals(System.DBNull.Value) AndAlso
-                    Not String.IsNullOrEmpty(value) AndAlso
-                    value.GetType Is GetType(String) Then
-                sourceDataTable.Columns(column.ColumnName).ColumnName = "[[[" & value & "]]]"
-            End If
-
         Next
 
         For Each row As DataRow In sourceDataTable.Rows
@@ -118,7 +107,10 @@ Public Module modExtensions
                 If Not value.Equals(System.DBNull.Value) AndAlso
                     Not String.IsNullOrEmpty(value) AndAlso
                     value.GetType Is GetType(String) Then
-                    row(columnToInclude) = "[[[" & value.ToString & "]]]"
+                    Dim text As String = value.ToString
+                    If text.StartsWith("[[[") AndAlso text.EndsWith("]]]") Then
+                        row(columnToInclude) = text.Substring(3, text.Length - 6)
+                    End If
                 End If
             Next
 
