@@ -12,6 +12,11 @@ Public Module modWinChart
     Private CurrentChart As UltraChart
 
     ''' <summary>
+    ''' This holds the context menu that was last built, so it can be released when the next one is built.
+    ''' </summary>
+    Private CurrentMenu As ContextMenuStrip
+
+    ''' <summary>
     ''' Each read builds a new sequence of 56 colours. Their order is the order in which series take
     ''' colours, because scaling is turned off below.
     ''' </summary>
@@ -119,10 +124,10 @@ Public Module modWinChart
                     ' iTotMax.
                     Dim iMax As Integer = 0
                     For Each dr As DataRow In dtChart.Rows
-                        ' CInt rounds fractional values to the nearest whole number, so the axis
-                        ' limits are whole numbers.
-                        If NullToZero(dr.Item(sLeftAxis(i))) < iTotMin Then iTotMin = CInt(NullToZero(dr.Item(sLeftAxis(i))))
-                        If NullToZero(dr.Item(sLeftAxis(i))) > iMax Then iMax = CInt(NullToZero(dr.Item(sLeftAxis(i))))
+                        ' Fractional values are rounded outward to whole numbers, so the axis
+                        ' limits are whole numbers that still contain the data.
+                        If NullToZero(dr.Item(sLeftAxis(i))) < iTotMin Then iTotMin = CInt(Math.Floor(CDbl(NullToZero(dr.Item(sLeftAxis(i))))))
+                        If NullToZero(dr.Item(sLeftAxis(i))) > iMax Then iMax = CInt(Math.Ceiling(CDbl(NullToZero(dr.Item(sLeftAxis(i))))))
                     Next
                     iTotMax += iMax
                 Next
@@ -141,7 +146,7 @@ Public Module modWinChart
                     ' the whole row takes the flag colour.
                     thisOverride.Column = -2
                     thisOverride.Row = iRow
-                    Dim val As Object = dtChart.Rows(iRow).Item("QAFlag")
+                    Dim val As Object = Convert.ToString(dtChart.Rows(iRow).Item("QAFlag"))
 
                     ' Anything that is neither the English word nor the QAFlagText form gets the
                     ' Unknown colour, so every row still receives an override.
@@ -380,7 +385,9 @@ Public Module modWinChart
             ' on an unbound chart.
             If CurrentChart.DataSource IsNot Nothing Then
                 If e.Button = Windows.Forms.MouseButtons.Right Then
+                    If CurrentMenu IsNot Nothing Then CurrentMenu.Dispose()
                     Dim myMenu As New ContextMenuStrip
+                    CurrentMenu = myMenu
 
                     ' Each right-click builds a new menu. Both items share one variable, but each
                     ' handler is attached to its own item.
