@@ -90,11 +90,14 @@ Namespace My
                     If Not Common.SystemGlobals.myUser.ShowLogin(False) Then
                         e.Cancel = True : Exit Sub
                     End If
+                Else
+                    e.Cancel = True : Exit Sub
                 End If
             Catch ex As Exception
-                ' Exceptions are logged and startup still completes, so the main form opens
+                ' Exceptions are logged and startup is cancelled, so the main form does not open
                 ' without a signed-in user.
                 Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "MyApplication_Startup", Common.eErrorLevel.High, "", False, 0)
+                e.Cancel = True
             End Try
             Lanvalor.QC.Common.SystemGlobals.Hourglass(False)
         End Sub
