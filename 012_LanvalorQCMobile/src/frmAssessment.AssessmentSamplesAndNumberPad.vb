@@ -42,7 +42,7 @@ Partial Public Class frmAssessment
     ' Rows without an ID get their 1-based position, for example the third row gets 3. Setting the
     ' primary key below requires every ID to be unique and non-null.
     For i = 0 To _assessmentSamples.Rows.Count - 1
-      If IsNull(_assessmentSamples.Rows(i)("ID")) Then
+      If _assessmentSamples.Rows(i).RowState <> DataRowState.Deleted AndAlso IsNull(_assessmentSamples.Rows(i)("ID")) Then
         _assessmentSamples.Rows(i)("ID") = i + 1
       End If
     Next
@@ -63,7 +63,7 @@ Partial Public Class frmAssessment
       Dim filteredAssessmentSampleDataTable As DataTable = _assessmentSamples.Clone
       ' Object.Equals against a boxed Integer never matches a Postfix stored as another numeric
       ' type.
-      Dim rows As DataRow() = (From dr In _assessmentSamples Where dr("Postfix").Equals(currentCheckPostfix)).ToArray()
+      Dim rows As DataRow() = (From dr In _assessmentSamples Where dr.RowState <> DataRowState.Deleted Where dr("Postfix").Equals(currentCheckPostfix)).ToArray()
       For Each row As DataRow In rows
         filteredAssessmentSampleDataTable.ImportRow(row)
       Next
