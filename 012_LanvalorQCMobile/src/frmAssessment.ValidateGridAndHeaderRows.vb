@@ -242,7 +242,12 @@ Partial Public Class frmAssessment
                             ' minimum depends on the received quantity and on whether the current
                             ' QA flag is a rejection. The command uses the shared myDb.cnn
                             ' connection, which must already be open.
-                            Dim iMinQtyChecked As Integer = CType(NullToZero(command.ExecuteScalar), Integer)
+                            Dim iMinQtyChecked As Integer
+                            Try
+                                iMinQtyChecked = CType(NullToZero(command.ExecuteScalar), Integer)
+                            Finally
+                                command.Dispose()
+                            End Try
                             command = Nothing
 
                             ' For example, a minimum of 8 with a response of 5 turns the cell red.
@@ -313,7 +318,12 @@ Partial Public Class frmAssessment
                                 command.Parameters.AddWithValue("@Reject", False)
                             End If
 
-                            Dim iMinQtyChecked As Integer = CType(NullToZero(command.ExecuteScalar), Integer)
+                            Dim iMinQtyChecked As Integer
+                            Try
+                                iMinQtyChecked = CType(NullToZero(command.ExecuteScalar), Integer)
+                            Finally
+                                command.Dispose()
+                            End Try
                             command = Nothing
 
                             If NullToZero(headerRow.Cells("Response").Value) < iMinQtyChecked Then
