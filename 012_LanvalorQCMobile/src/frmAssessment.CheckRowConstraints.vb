@@ -72,9 +72,9 @@ Partial Public Class frmAssessment
             ' calculation and no constraint applies, they stay null.
             row.Cells(qaFlagColumn).Value = DBNull.Value
             row.Cells(scoreColumn).Value = DBNull.Value
-            ' Summary colours are reset only in MultiCheck format, though the summary is also
-            ' checked in MultiCheckSummary.
-            If _assessmentFormat = SystemGlobals.eAssessmentFormat.MultiCheck Then
+            ' Summary colours are reset in both multi-check formats, as the summary is checked in
+            ' each.
+            If _assessmentFormat = SystemGlobals.eAssessmentFormat.MultiCheck OrElse _assessmentFormat = SystemGlobals.eAssessmentFormat.MultiCheckSummary Then
                 row.Cells("Summary").Appearance.BackColor = row.Cells(sourceColumn).Appearance.BackColor
                 row.Cells("Summary").Appearance.ForeColor = SystemColors.ControlText
             End If

@@ -113,6 +113,7 @@ Partial Public Class frmAssessment
                         ' FormatNumber rounds to decimalPlaces, e.g. 3.456 with 2 places gives
                         ' "3.46".
                         gridRow.Cells("Summary").Value = FormatNumber(gridRow.Cells("Summary").Value, decimalPlaces)
+                        gridRow.Cells("Summary_QAFlagID").Value = DBNull.Value
                         CheckRowConstraints(gridRow, gridUpdate, False)
                     End If
                 End If

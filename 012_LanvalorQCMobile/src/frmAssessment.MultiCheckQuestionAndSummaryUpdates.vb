@@ -167,6 +167,7 @@ Partial Public Class frmAssessment
                 e.Cell.Row.Cells("Summary").Value = _response.GetMultiSummaryFromSampleSummary(sampleSummaryId, dtMultiCheck, False)
                 If Not IsNull(e.Cell.Row.Cells("Summary").Value) Then
                     e.Cell.Row.Cells("Summary").Value = FormatNumber(e.Cell.Row.Cells("Summary").Value, decimalPlaces)
+                    e.Cell.Row.Cells("Summary_QAFlagID").Value = DBNull.Value
                     Call CheckRowConstraints(e.Cell.Row, gridUpdate, False)
                 End If
             End If

@@ -103,6 +103,7 @@ Partial Public Class frmAssessment
                         row.Cells("Summary").Value = _response.GetMultiSummaryFromSampleSummary(sampleSummaryID, dtSampleSummary, False)
                         If IsNull(row.Cells("Summary").Value) = False Then
                             row.Cells("Summary").Value = FormatNumber(row.Cells("Summary").Value, decimalPlaces)
+                            row.Cells("Summary_QAFlagID").Value = DBNull.Value
                             CheckRowConstraints(row, gridUpdate, False)
                         End If
                     End If
