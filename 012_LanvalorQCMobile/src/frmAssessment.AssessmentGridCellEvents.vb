@@ -305,7 +305,7 @@ Partial Public Class frmAssessment
                     Dim strData As String = Replace(grid.ActiveCell.Text, "_", "")
 
                     'Check to see if the display is different from the database value
-                    If strData.Length > 1 Then
+                    If IsNumeric(strData) Then
                         If Not _response.NumericWithinMinMax(CInt(gridAssessment.ActiveRow.Cells("AssessmentQuestionID").Value), NullToZero(strData)) Then
                             ' Answering Yes cancels leaving edit mode so the value can be
                             ' corrected. Answering No keeps the out-of-range value.
