@@ -164,9 +164,8 @@ Partial Public Class frmAssessment
                         Return False
 
                     Else
-                        ' Rows are skipped when radQARed is checked, not when a shelf-life radio
-                        ' is.
-                        If Not radQARed.Checked Then
+                        ' Rows are skipped when the red shelf-life flag is checked.
+                        If Not radShelfLifeRed.Checked Then
                             For Each thisRow In gridShelfLife.Rows ' ValidateGridRow calls Validate Cell which perform validation
                                 If Not ValidateGridRow(gridShelfLife, thisRow, True, blnComplete) Then
                                     tbcAssessment.SelectedTab = tabShelfLife
