@@ -430,7 +430,7 @@ Partial Public Class frmAssessment
                                 r("SourceObjectID") = drNoSourceObjectID(0)("CorrectiveActionID")
                             End If
                         Next
-                        _attachment.SaveAttachments(_correctiveActionAttachments)
+                        If Not _attachment.SaveAttachments(_correctiveActionAttachments) Then GoTo END_OF_FUNCTION
                         If Not (myPerformance Is Nothing) Then
                             myPerformance.LogEvent("SAVE CHECK: Save corrective action attachments", _correctiveActionAttachments.Rows.Count, DataFunctions.GetDataTableSize(_correctiveActionAttachments))
                         End If
@@ -488,9 +488,9 @@ Partial Public Class frmAssessment
             Catch ex As Exception
                 ' The exception is logged and not rethrown, so the caller only sees False.
                 ErrLog.WriteToErrLog(ex, "frmAssessment SaveAssessment")
+            Finally
+                Hourglass(False)
             End Try
-
-            Hourglass(False)
         End If
 ' Failed save steps jump here and return the value still held, which is False.
 END_OF_FUNCTION:
