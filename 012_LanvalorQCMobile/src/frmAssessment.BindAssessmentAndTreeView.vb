@@ -51,6 +51,7 @@ Partial Public Class frmAssessment
                                  MessageBoxIcon.Error, _
                                  MessageBoxDefaultButton.Button1, 0, 0)
                 NewAssessment(False)
+                _isBinding = False
                 Exit Sub
             End If
             ' A published response cannot be edited, so the form resets to a new assessment rather
@@ -62,6 +63,7 @@ Partial Public Class frmAssessment
                                  MessageBoxIcon.Error, _
                                  MessageBoxDefaultButton.Button1, 0, 0)
                 NewAssessment(False)
+                _isBinding = False
                 Exit Sub
             End If
             ' The hourglass is set only after both checks pass, so the early exits never show it.
