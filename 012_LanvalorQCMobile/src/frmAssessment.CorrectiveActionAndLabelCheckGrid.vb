@@ -10,8 +10,9 @@ Partial Public Class frmAssessment
     Inherits System.Windows.Forms.Form
 
     Private Sub tbtnLogCorrectiveAction_Click(sender As Object, e As EventArgs) Handles tbtnLogCorrectiveAction.Click
+        Dim objCorrectiveActionForm As frmLogCorrectiveAction = Nothing
         Try
-            Dim objCorrectiveActionForm As New frmLogCorrectiveAction
+            objCorrectiveActionForm = New frmLogCorrectiveAction
 
             objCorrectiveActionForm.CorrectiveActionDataTable = _assessmentCas
             objCorrectiveActionForm.CorrectiveActionAttachments = _correctiveActionAttachments
@@ -67,14 +68,14 @@ Partial Public Class frmAssessment
                         'allow only one (but it seems hard to choose) -- defaults to first one selected.
                         objCorrectiveActionForm.CASourceObjectID = CInt(NullToZero(objGrid.ActiveCell.Row.Cells("AssessmentSourceID").Value))
                         objCorrectiveActionForm.txtTitle.Text = cboAssessment.Text
-                        If InStr(objGrid.ActiveCell.Row.Cells("Question").Value, "<font") > 0 Then
-                            ' The start and length are measured on the Question text but cut from
-                            ' AttributeText, so this cut depends on how those two texts line up.
+                        If InStr(objGrid.ActiveCell.Row.Cells("AttributeText").Text, "</font>") > 0 Then
+                            ' The start and length are measured on the same AttributeText text
+                            ' that they are cut from.
                             objCorrectiveActionForm.txtSubTitle.Text =
                                 (objGrid.ActiveCell.Row.Cells("AttributeText").Text.Substring(
-                                 InStr(CStr(objGrid.ActiveCell.Row.Cells("Question").Value), "</font>") + 6,
-                                 Len(objGrid.ActiveCell.Row.Cells("Question").Value.ToString) - (InStr(
-                                 CStr(objGrid.ActiveCell.Row.Cells("Question").Value), "</font>") + 6)))
+                                 InStr(objGrid.ActiveCell.Row.Cells("AttributeText").Text, "</font>") + 6,
+                                 Len(objGrid.ActiveCell.Row.Cells("AttributeText").Text) - (InStr(
+                                 objGrid.ActiveCell.Row.Cells("AttributeText").Text, "</font>") + 6)))
                         Else
                             objCorrectiveActionForm.txtSubTitle.Text = objGrid.ActiveCell.Row.Cells("AttributeText").Text 'okay with option for leading zeros to be displayed
                         End If
@@ -139,6 +140,8 @@ Partial Public Class frmAssessment
             ' Any failure while building the dialog is only logged. The user gets no dialog and no
             ' message.
             ErrLog.WriteToErrLog(ex, "frmAssessment tbtnLogCorrectiveAction_Click", eErrorLevel.Error, "", False, 0)
+        Finally
+            If objCorrectiveActionForm IsNot Nothing Then objCorrectiveActionForm.Dispose()
         End Try
 
     End Sub
@@ -242,9 +245,9 @@ Partial Public Class frmAssessment
                         Case 3 'Date
                             dr.Cells("Response").Style = ColumnStyle.Date
                         Case 4 'Time
-                            dr.Cells("Response").Style = ColumnStyle.DateTime
-                        Case 5 'Date Time
                             dr.Cells("Response").Style = ColumnStyle.TimeWithSpin
+                        Case 5 'Date Time
+                            dr.Cells("Response").Style = ColumnStyle.DateTime
                         Case 6 'text
                             Dim objEditor As New EditorWithText
                             ' Text answers are capped at 255 characters.
@@ -372,7 +375,7 @@ Partial Public Class frmAssessment
                 Next
 
                 .Columns("Question").CellMultiLine = DefaultableBoolean.True
-                gridAssessment.DisplayLayout.Override.RowSizing = RowSizing.AutoFree
+                gridLabelCheck.DisplayLayout.Override.RowSizing = RowSizing.AutoFree
 
                 .Columns("Response").AutoSizeEdit = DefaultableBoolean.True
                 .Columns("Response").AutoSizeMode = ColumnAutoSizeMode.AllRowsInBand
