@@ -257,9 +257,9 @@ Partial Public Class frmAssessment
                                     End If
 
                                     'formula minimum value
-                                    If Not SystemGlobals.IsNull(currentRow("Constraint_Formula_Min")) Then
-                                        ' The formula minimum is tested whatever the fixed limits
-                                        ' gave, so its result replaces theirs.
+                                    If QAFlagID <> 0 AndAlso Not SystemGlobals.IsNull(currentRow("Constraint_Formula_Min")) Then
+                                        ' The formula minimum is tested only if the fixed limits
+                                        ' did not fail.
                                         If NullToZero(currentResponse) < CalculateFormula(CStr(currentRow("Constraint_Formula_Min"))) Then
                                             QAFlagID = 0
                                         Else
