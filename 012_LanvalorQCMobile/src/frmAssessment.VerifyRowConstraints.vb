@@ -60,9 +60,9 @@ Partial Public Class frmAssessment
                     End If
                 Next
                 If allSame = False Then
-                    Dim frm As New frmMultipleConstraints
+                    Using frm As New frmMultipleConstraints
                     With frm
-                        .Text &= " [" & grid.ActiveRow.Cells("Question").Text & "]"
+                        .Text &= " [" & grid.ActiveRow.Cells(QuestionColumnKey).Text & "]"
                         .dtConstraints = _questionConstraints
                         .colConstraints = metConstraints
                         .intDataTypeID = row.Cells("DataTypeID").Value
@@ -86,6 +86,7 @@ Partial Public Class frmAssessment
                             Return
                         End If
                     End With
+                    End Using
                 End If
 
 
@@ -128,7 +129,7 @@ Partial Public Class frmAssessment
                 ' The warning appears only for a Fail flag on a sub-question marked
                 ' DisplayWarning, and only when popups are requested.
                 If CInt(row2.Item("QAFlagID")) = SystemGlobals.eQAFlag.Fail And NullToZero(row.Cells("QuestionLevelID").Value) = SystemGlobals.eQuestionLevel.subQuestion And NullToZero(row.Cells("DisplayWarning").Value) = True Then
-                    Dim frm As New frmResponseFailure
+                    Using frm As New frmResponseFailure
                     With frm
                         .Text &= " [" & [with].ActiveRow.Cells(QuestionColumnKey).Text & "]"
                         ' Guidance is attached only when the ID is positive and present in
@@ -142,6 +143,7 @@ Partial Public Class frmAssessment
                         End If
                         .ShowDialog()
                     End With
+                    End Using
                 End If
             End If
             'end of warning message
@@ -177,7 +179,7 @@ Partial Public Class frmAssessment
                     ' Substring is 0-based, so InStr + 6 is the index just past the
                     ' seven-character tag. For example, in "<font>Hi</font>Pump" the tag starts at
                     ' 9, so the text starts at index 15 with length 19 - 15 = 4, giving "Pump".
-                    CAForm.txtSubTitle.Text = (grid.ActiveCell.Row.Cells(QuestionColumnKey).Value).Substring(InStr(grid.ActiveCell.Row.Cells("Question").Value, "</font>") + 6, Len(grid.ActiveCell.Row.Cells("Question").Value.ToString) - (InStr(grid.ActiveCell.Row.Cells("Question").Value, "</font>") + 6))
+                    CAForm.txtSubTitle.Text = (grid.ActiveCell.Row.Cells(QuestionColumnKey).Value).Substring(InStr(grid.ActiveCell.Row.Cells(QuestionColumnKey).Value, "</font>") + 6, Len(grid.ActiveCell.Row.Cells(QuestionColumnKey).Value.ToString) - (InStr(grid.ActiveCell.Row.Cells(QuestionColumnKey).Value, "</font>") + 6))
                 Else
                     CAForm.txtSubTitle.Text = grid.ActiveCell.Row.Cells(QuestionColumnKey).Value
                 End If
