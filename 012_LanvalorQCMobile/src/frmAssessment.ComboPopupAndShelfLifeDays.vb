@@ -67,6 +67,8 @@ Partial Public Class frmAssessment
                     grid.ActiveRow.Cells(strColumnName).Value = cboPopup.SelectedText
                 End If
             End If
+            cboPopup.Dispose()
+            fnt.Dispose()
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmAssessment ShowComboPopup", eErrorLevel.Med)
@@ -142,9 +144,9 @@ Partial Public Class frmAssessment
             Dim intDaysTillDU As Integer
             Dim intEndDay As Integer
             If aryRows.Count > 0 AndAlso Not IsNull(aryRows(0).Item("Response")) Then
-                ' Counted from today rather than from the production date. With expiry 20 days
-                ' away and ShelfLifeDays 14, the list ends at day 20.
-                intDaysTillDU = DateDiff(DateInterval.Day, StartOfDate(DateTime.Now), CDate(aryRows(0).Item("Response")))
+                ' Counted from the production date, like the list's day numbers. With expiry 20 days
+                ' after production and ShelfLifeDays 14, the list ends at day 20.
+                intDaysTillDU = DateDiff(DateInterval.Day, dPDate, CDate(aryRows(0).Item("Response")))
                 Dim dtAssTarget As DataTable = _response.GetAssessmentTarget
                 If dtAssTarget.Rows.Count > 0 Then
                     intEndDay = NullToZero(dtAssTarget.Rows(0)("ShelfLifeDays"))
