@@ -297,7 +297,7 @@ Partial Public Class frmAssessment
 
                 ' Formula-driven responses are read-only and greyed, because their value comes
                 ' from the formula.
-                If Not SystemGlobals.IsNull(theRow.Cells("ResponseFormula").Value) Then
+                If theBand.Columns.Exists("ResponseFormula") AndAlso Not SystemGlobals.IsNull(theRow.Cells("ResponseFormula").Value) Then
                     theRow.Cells("Response").Activation = Activation.NoEdit
                     theRow.Appearance.BackColor = _lanvalorGrey
 
@@ -305,7 +305,7 @@ Partial Public Class frmAssessment
                     AddFormulaReference(theRow.Index, "Response", CStr(theRow.Cells("ResponseFormula").Value))
                 End If
 
-                If Not SystemGlobals.IsNull(theRow.Cells("ScoreFormula").Value) Then
+                If theBand.Columns.Exists("ScoreFormula") AndAlso Not SystemGlobals.IsNull(theRow.Cells("ScoreFormula").Value) Then
                     AddFormulaReference(theRow.Index, "Score", CStr(theRow.Cells("ScoreFormula").Value))
                 End If
             Next
