@@ -13,7 +13,8 @@ Partial Public Class frmAssessment
         Try
             Select Case e.Button.Key
                 Case Is = "Samples"
-                    With New frmSamplesDialog
+                    Using samplesDialog As New frmSamplesDialog
+                    With samplesDialog
                         .Text &= " [" & gridShelfLife.ActiveRow.Cells("Question").Text & "]"
                         .SamplesDataTable = _assessmentSamples
                         .AssessmentQuestionID = gridShelfLife.ActiveRow.Cells("AssessmentQuestionID").Value
@@ -26,6 +27,7 @@ Partial Public Class frmAssessment
                             If .SampleText <> "" Then gridShelfLife.ActiveRow.Cells("QuestionComment").Value = .SampleText
                         End If
                     End With
+                    End Using
                 Case Is = "NumericUp"
                     Select Case gridShelfLife.ActiveRow.Cells("DataTypeID").Value
                         ' An empty response starts at +1 or -1, or at +0.1 or -0.1 for decimals,
