@@ -407,12 +407,13 @@ Partial Public Class frmAssessment
 
     Private Sub lblComments_Overall_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lblComments_Overall.LinkClicked
         Try
-            Dim frmTextDialog As New frmTextDialog
+            Using frmTextDialog As New frmTextDialog
             frmTextDialog.txt.Text = txtComments_Overall.Text
             ' Cancelling the dialog leaves the comments unchanged.
             If frmTextDialog.ShowDialog(myForms.AppMDIForm) = DialogResult.OK Then
                 txtComments_Overall.Text = frmTextDialog.txt.Text
             End If
+            End Using
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmAssessment lblComments_Overall_LinkClicked", eErrorLevel.Medium, "", False, 0)
         End Try
