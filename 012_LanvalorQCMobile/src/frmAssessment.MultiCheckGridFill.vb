@@ -236,9 +236,9 @@ Partial Public Class frmAssessment
                 'Format multi-check grid for child checks:
                 For i = 1 To _totalChildChecks
                     FormatMultiCheckGrid(i)
-                    .Columns("Response_" & _totalChildChecks).AutoSizeEdit = DefaultableBoolean.True
-                    .Columns("Response_" & _totalChildChecks).AutoSizeMode = ColumnAutoSizeMode.AllRowsInBand
-                    .Columns("Response_" & _totalChildChecks).MinWidth = gridHeader.Width / 2.5
+                    .Columns("Response_" & i).AutoSizeEdit = DefaultableBoolean.True
+                    .Columns("Response_" & i).AutoSizeMode = ColumnAutoSizeMode.AllRowsInBand
+                    .Columns("Response_" & i).MinWidth = gridHeader.Width / 2.5
                     If _questionColumnWidth > 0 Then
                         .Columns("AttributeText").MaxWidth = _questionColumnWidth
                     End If
