@@ -64,6 +64,9 @@ Partial Public Class frmAssessment
                 Next
             End If
 
+            'If called with no/invalid assessment type set to default to GMP
+            If _response.AssessmentTypeID = 0 Then _response.AssessmentTypeID = 1
+
             Dim menu As New clsMenu
             ' Screen permissions are loaded for the menu of this assessment type. They must be
             ' in place before ScreenAdd and ScreenEdit are read further down for the toolbar
@@ -87,8 +90,6 @@ Partial Public Class frmAssessment
                 _response.HeaderQuestionsCopy = False
             End If
 
-            'If called with no/invalid assessment type set to default to GMP
-            If _response.AssessmentTypeID = 0 Then _response.AssessmentTypeID = 1
             ' remove the tabs which will not be in use here
             Select Case _response.GetAssessmentFormat
                 ' Each format keeps only the tabs it uses. Tabs not removed in a case stay
