@@ -160,10 +160,9 @@ Partial Public Class frmAssessment
                         ''Set up a numeric editor for the field
                         Dim numericEditor As New UltraNumericEditor
                         numericEditor.MaskDisplayMode = MaskMode.IncludeLiterals
-                        ' This tests the row's own DataTypeID, not the adjusted intDataTypeID. A
-                        ' lookup routed here by its Lookup_DataTypeID is never tiInteger itself,
-                        ' so it always gets the Double editor.
-                        If multiRow.Cells("DataTypeID").Value = DataType.tiInteger Then
+                        ' This tests the adjusted intDataTypeID, so a lookup routed here by its
+                        ' Lookup_DataTypeID gets the editor for that type.
+                        If intDataTypeID = DataType.tiInteger Then
                             ''Integer Numeric
                             numericEditor.NumericType = Infragistics.Win.UltraWinEditors.NumericType.Integer
                             ' A sign and up to five digits are allowed, giving -99999 to 99999.
