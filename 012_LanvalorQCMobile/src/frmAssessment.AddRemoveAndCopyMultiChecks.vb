@@ -158,7 +158,7 @@ Partial Public Class frmAssessment
       Dim intCurrentBlankCheck As Integer
 
       For Each BodyRow In _dtMultiCheck.Rows
-        If Not IsNull(BodyRow("AttributeText")) AndAlso (BodyRow("AttributeText") = e.Cell.Row.Cells("AttributeText").Value And BodyRow("DataSource") = "QMS_AssessmentQuestion" And _totalChildChecks > 1) Then
+        If Not IsNull(BodyRow("AttributeText")) AndAlso (BodyRow("AttributeText") = e.Cell.Row.Cells("AttributeText").Value And NullToZero(BodyRow("AssessmentSourceID")) = NullToZero(e.Cell.Row.Cells("AssessmentSourceID").Value) And BodyRow("DataSource") = "QMS_AssessmentQuestion" And _totalChildChecks > 1) Then
 
           ' If the last check is already answered, nothing is filled.
           If Not IsNull(BodyRow("Response_" & _totalChildChecks)) Then
@@ -204,7 +204,7 @@ Partial Public Class frmAssessment
             cboQuestionSection.SelectedIndex = index
           End If
 
-          ' Only the first row matching the clicked AttributeText is processed.
+          ' Only the first row matching the clicked AttributeText and AssessmentSourceID is processed.
           Return
         End If
       Next
