@@ -141,7 +141,7 @@ Partial Public Class frmAssessment
 								End If
 							Next
 						End If
-						If lst.Count > 0 Then
+						If lst.Any(Function(i) i > 0) Then
 							' Only positive flag values are taken, and the highest of them becomes
 							' the overall flag.
 							flag = lst.Where(Function(i) i > 0).OrderByDescending(Function(i) i).Select(Function(i) i).First()
