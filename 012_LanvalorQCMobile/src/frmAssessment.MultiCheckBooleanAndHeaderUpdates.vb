@@ -128,7 +128,7 @@ Partial Public Class frmAssessment
                         dictionaryList.Add(New KeyValuePair(Of Integer, String)(CInt(gridRow.Cells("QAFlagID_" & i).Value), CStr(gridRow.Cells("Response_Text_" & i).Value)))
                     End If
                 Next
-                If dictionaryList.Count > 0 Then
+                If dictionaryList.Any(Function(p) p.Key > 0) Then
 
                     ' Flag IDs of zero or less are dropped. The highest remaining ID supplies both
                     ' the summary text and the flag, e.g. flags 2 and 5 give the text of the check
@@ -264,9 +264,9 @@ Partial Public Class frmAssessment
                                 End If
 
                             Next
-                            ' A zero total leaves Summary unchanged, but the header row still
-                            ' receives 0.
-                            If sum > 0 Then e.Cell.Row.Cells("Summary").Value = sum
+                            ' The total, zero included, goes to Summary and to the header
+                            ' row.
+                            e.Cell.Row.Cells("Summary").Value = sum
 
 
                             ' Here the header row is matched by AssessmentHeaderID against
