@@ -197,7 +197,7 @@ Partial Public Class frmAssessment
             Next
         End If
 
-        If QaFlagIdAndSummary.Count > 0 Then
+        If QaFlagIdAndSummary.Any(Function(k) k.Key > 0) Then
             ' Flags of 0 are excluded. The sort is stable, so ties keep the lowest check number.
             ' For example, flags 2, 3, 3 on checks 1 to 3 give check 2's text.
             Dim orderedFlags = From i In QaFlagIdAndSummary Where i.Key > 0 Order By i.Key Descending Select i
