@@ -126,7 +126,7 @@ Partial Public Class frmAssessment
                         End If
                     End If
                 Next
-                If flags.Count > 0 Then
+                If flags.Any(Function(f) f.Key > 0) Then
                     ' Flags with ID 0 or below never win. The highest QAFlagID is shown, and on a
                     ' tie the earliest sample's text is used, because Order By keeps the original
                     ' order.
@@ -147,7 +147,7 @@ Partial Public Class frmAssessment
                 Select Case DataTypeID
 
                     Case 7, 8
-                        Dim total As Integer
+                        Dim total As Double
                         total = 0
                         For i As Integer = 1 To _totalChildChecks
                             ' With no include row nothing is added, so the total is 0.
