@@ -21,16 +21,21 @@ Partial Public Class frmAssessment
                     e.Cell.Row.Cells($"Score_{_currentCheckSuffix}").Value = 0
                     e.Cell.Row.Cells($"Response_Text_{_currentCheckSuffix}").Value = DBNull.Value
                     e.Cell.Row.Cells($"QAFlagID_{_currentCheckSuffix}").Value = DBNull.Value
-                End If
+                Else
                 Dim DataTypeID As Single = NullToZero(e.Cell.Row.Cells("DataTypeID").Value)
                 If DataTypeID = 3 Then
+                    If IsDBNull(e.Cell.Row.Cells($"Response_{_currentCheckSuffix}").Value) Then
+                        e.Cell.Row.Cells($"Response_Text_{_currentCheckSuffix}").Value = DBNull.Value
+                    Else
                     e.Cell.Row.Cells($"Response_Text_{_currentCheckSuffix}").Value =
                          CDate(e.Cell.Row.Cells($"Response_{_currentCheckSuffix}").Value).ToShortDateString
+                    End If
                 ElseIf DataTypeID = 4 Or DataTypeID = 5 Or DataTypeID = 7 Or DataTypeID = 8 Then
                     ' These types copy the cell Value, while other types copy the displayed Text.
                     e.Cell.Row.Cells($"Response_Text_{_currentCheckSuffix}").Value = e.Cell.Row.Cells($"Response_{_currentCheckSuffix}").Value
                 Else
                     e.Cell.Row.Cells($"Response_Text_{_currentCheckSuffix}").Value = e.Cell.Row.Cells($"Response_{_currentCheckSuffix}").Text
+                End If
                 End If
 
                 CheckRowConstraints(e.Cell.Row, gridUpdate, True)
