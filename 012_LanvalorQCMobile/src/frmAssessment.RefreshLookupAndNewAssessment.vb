@@ -188,10 +188,11 @@ Partial Public Class frmAssessment
     ''' list of available assessments without showing messages.
     ''' </summary>
     Private Sub LaunchFindScreen()
+        Dim frm As frmHeaderLookup = Nothing
         Try
 
             'Launch the find screen
-            Dim frm As New frmHeaderLookup
+            frm = New frmHeaderLookup
             frm.AssessmentTypeID = _response.AssessmentTypeID
 
             If frm.ShowDialog(SystemGlobals.myForms.AppMDIForm) = Windows.Forms.DialogResult.OK Then
@@ -242,12 +243,12 @@ Partial Public Class frmAssessment
                 GetAvailableAssessments(False)
 
             End If
-            frm.Dispose()
 
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "frmAssessment tbtnFind_Click")
         Finally
             SystemGlobals.Hourglass(False)
+            If frm IsNot Nothing Then frm.Dispose()
         End Try
     End Sub
     Private Sub tbtnFind_Click(sender As Object, e As EventArgs) Handles tbtnFind.Click
@@ -441,6 +442,8 @@ Partial Public Class frmAssessment
 
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "frmAssessment GetAvailableAssessments", ErrorLevel:=eErrorLevel.Fatal)
+        Finally
+            SystemGlobals.Hourglass(False)
         End Try
 
     End Sub
