@@ -248,7 +248,7 @@ Partial Public Class frmAssessment
                         End If
 
                         'see if we need to have buttons
-                        If Not IsNull(dg.Cells("InstrumentID").Value) Then
+                        If .Columns.Exists("InstrumentID") AndAlso Not IsNull(dg.Cells("InstrumentID").Value) Then
                             ' The "R" button appears only when InstrumentID is not null.
                             Dim cmdInstrument As New EditorButton()
                             cmdInstrument.Text = "R"
