@@ -90,8 +90,9 @@ Public Class frmBatchCheck
             SetupGridColumns()
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "frmHeaderLookup FillGrid", eErrorLevel.Error, "", False, 0)
+        Finally
+            SystemGlobals.Hourglass(False)
         End Try
-        SystemGlobals.Hourglass(False)
     End Sub
 
     ''' <summary>
