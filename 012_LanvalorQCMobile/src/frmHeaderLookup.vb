@@ -92,6 +92,7 @@ Public Class frmHeaderLookup
             Dim cmdData As SqlClient.SqlCommand = Lookup.GetHeaderLookupDataCommand(CInt(NullToZero(cboLookup.Value)))
             If cmdData Is Nothing Then
                 gridLookup.DataSource = Nothing
+                Hourglass(False)
                 Exit Sub
             End If
             ' Raises short timeouts to 60 seconds and leaves longer ones as they are.
