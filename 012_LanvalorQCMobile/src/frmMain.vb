@@ -148,9 +148,9 @@ Public Class frmMain
                 tlblConnection.Text = String.Format("{0}: {1}.{2}", SystemGlobals.myResources.LookupResource("CAP_Server"), SystemGlobals.QMSSettings("Online_ServerName"), SystemGlobals.QMSSettings("Online_DatabaseName"))
                 tlblConnection.ToolTipText = SystemGlobals.myDb.cnn.State.ToString
             Else
-                ' The server label is hidden if the data source is "." or the database is
+                ' The server label is hidden if the data source is "." or
                 ' ".\GL_QC". Both parts of the condition are always evaluated.
-                If SystemGlobals.myDb.cnn.DataSource <> "." And SystemGlobals.myDb.cnn.Database <> ".\GL_QC" Then
+                If SystemGlobals.myDb.cnn.DataSource <> "." And SystemGlobals.myDb.cnn.DataSource <> ".\GL_QC" Then
                     tlblConnection.Text = String.Format("{0}: {1}.{2}", SystemGlobals.myResources.LookupResource("CAP_Server"), SystemGlobals.QMSSettings("ServerName"), SystemGlobals.QMSSettings("DatabaseName"))
                     tlblConnection.ToolTipText = SystemGlobals.myDb.cnn.State.ToString
                 Else
@@ -490,7 +490,10 @@ Public Class frmMain
                     End If
                 Else
                     'Find out when the last sync we completed happened
-                    Dim sgLast As String = CDate(_syncConfig.GetConfigSetting("Sync_Full_LastSync")).ToString
+                    Dim sgLast As String = String.Empty
+                    If Not SystemGlobals.NullToNothing(_syncConfig.GetConfigSetting("Sync_Full_LastSync")) = Nothing Then
+                        sgLast = CDate(_syncConfig.GetConfigSetting("Sync_Full_LastSync")).ToString
+                    End If
                     tlblLastSync.Text = SystemGlobals.myResources.LookupResource("CAP_LastFullSync") & sgLast
                     ' Reset to black on every idle tick, so an earlier red clears once a recent
                     ' sync is recorded.
@@ -524,7 +527,7 @@ Public Class frmMain
         Static isRunningFromTimer As Boolean
 
         'Trying to run in "Force" mode? not allowed if background sync is in progress
-        If (TypeOf sender Is ToolStripButton Or TypeOf sender Is Timer) AndAlso (_syncConfig.GetConfigSetting("Sync_Progress") >= 0 And Not SystemGlobals.IsNull(_syncConfig.GetConfigSetting("Sync_ServiceName"))) Then
+        If (TypeOf sender Is ToolStripButton Or TypeOf sender Is ToolStripDropDownButton Or TypeOf sender Is Timer) AndAlso (_syncConfig.GetConfigSetting("Sync_Progress") >= 0 And Not SystemGlobals.IsNull(_syncConfig.GetConfigSetting("Sync_ServiceName"))) Then
             SystemGlobals.CustomMessageBox(SystemGlobals.myResources.LookupResource("MSG_BackgroundSyncInProgress"), SystemGlobals.ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Warning, MessageBoxDefaultButton.Button1)
             Exit Sub
         End If
@@ -668,6 +671,7 @@ Public Class frmMain
             If oFn.Length >= 3 Then
                 If oFn.Length > 3 Then
                     Dim objParams(oFn(3).Split(","c).Length - 1) As Object
+                    oFn(3).Split(","c).CopyTo(objParams, 0)
                     SystemGlobals.RunModuleCode(oFn(0), oFn(1), oFn(2), objParams, Nothing)
                 Else
                     SystemGlobals.RunModuleCode(oFn(0), oFn(1), oFn(2), Nothing, Nothing)
