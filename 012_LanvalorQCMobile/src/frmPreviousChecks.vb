@@ -60,12 +60,12 @@ Public Class frmPreviousChecks
             WinGridSettings.FormatWinGrid(Me.gridPrevious, False, False)
 
             If Me.Owner IsNot Nothing Then
-                ' For example, a 1000x800 owner gives a 900x560 form at Left 50, Top 120, taken
-                ' from the owner's size, not its position.
+                ' For example, a 1000x800 owner gives a 900x560 form placed 50 from the owner's
+                ' left edge and 120 from its top edge.
                 Me.Width = Me.Owner.Width * 0.9
-                Me.Left = Me.Owner.Width * 0.05
+                Me.Left = Me.Owner.Left + Me.Owner.Width * 0.05
                 Me.Height = Me.Owner.Height * 0.7
-                Me.Top = Me.Owner.Height * 0.15
+                Me.Top = Me.Owner.Top + Me.Owner.Height * 0.15
             End If
 
             FillGrid()
