@@ -701,7 +701,7 @@ Public Class frmSamplesDialog
                                 End If
                             End If
                             ' Do we have a formula constraint?
-                            If Not IsNull(rowSC("SampleConstraint_Formula_Min")) Then
+                            If Result <> 0 AndAlso Not IsNull(rowSC("SampleConstraint_Formula_Min")) Then
                                 Dim constraintMin = CalculateSampleFormula(rowSC("SampleConstraint_Formula_Min"))
                                 ' CalculateSampleFormula returns Nothing when it throws, and that
                                 ' case counts as within the limit here.
@@ -791,7 +791,7 @@ Public Class frmSamplesDialog
     End Sub
 
     Private Sub btnNewSet_Click(sender As Object, e As EventArgs) Handles btnNewSet.Click
-        Dim rows As DataRow() = gridSamples.DataSource.Select("SampleNo = " & CStr(cboSampleSet.SelectedIndex + 1))
+        Dim rows As DataRow() = gridSamples.DataSource.Select("AssessmentQuestionID = " & CStr(AssessmentQuestionID) & " AND SampleNo = " & CStr(cboSampleSet.SelectedIndex + 1))
         ' A new set can be added only when the current set has samples. Selecting it refills the
         ' grid through cboSampleSet_SelectedIndexChanged.
         If rows.Length > 0 Then
