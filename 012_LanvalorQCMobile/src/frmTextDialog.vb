@@ -16,11 +16,11 @@ Public Class frmTextDialog
 
         If Owner IsNot Nothing Then
             ' The dialog takes 60% of the owner's size, offset by 20%. An owner of 1000x800 gives
-            ' 600x480 at 200,160. Without an owner, the designer size is kept.
+            ' 600x480 at 200,160 from the owner's top-left. Without an owner, the designer size is kept.
             Me.Width = Owner.Width * 0.6
-            Me.Left = Owner.Width * 0.2
+            Me.Left = Owner.Left + Owner.Width * 0.2
             Me.Height = Owner.Height * 0.6
-            Me.Top = Owner.Height * 0.2
+            Me.Top = Owner.Top + Owner.Height * 0.2
         End If
 
         If QMSSettings("SpellCheckEnabled") = True Then
