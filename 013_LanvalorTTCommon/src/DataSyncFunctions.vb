@@ -48,7 +48,7 @@ Public Module DataSyncFunctions
             Return "Int"
         End If
         If t Is GetType(UInt32) Then
-            Return "Int"
+            Return "BigInt"
         End If
         If t Is GetType(UInt64) Then
             Return "BigInt"
