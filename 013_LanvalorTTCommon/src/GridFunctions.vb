@@ -12,6 +12,11 @@ Public Module GridFunctions
     ''' </summary>
     Private CurrentGrid As C1.Win.C1FlexGrid.C1FlexGrid
 
+    ''' <summary>
+    ''' The context menu shown by the last right-click; it is released when the next one is built.
+    ''' </summary>
+    Private CurrentMenu As ContextMenuStrip
+
     Public Sub FormatGrid(ByVal flex As C1.Win.C1FlexGrid.C1FlexGrid, Optional ByVal blnCanEdit As Boolean = False, _
                             Optional ByVal blnCanAdd As Boolean = False, Optional ByVal AlternateBackColor As Boolean = True)
         Try
@@ -70,7 +75,11 @@ Public Module GridFunctions
             If CurrentGrid.Rows.Count > 0 Then
                 If e.Button = Windows.Forms.MouseButtons.Right Then
                     Dim imltr As New clsImages
+                    If CurrentMenu IsNot Nothing Then
+                        CurrentMenu.Dispose()
+                    End If
                     Dim fcms As New ContextMenuStrip
+                    CurrentMenu = fcms
                     Dim fcmi As ToolStripMenuItem
 
                     fcmi = New ToolStripMenuItem(myCaptions.ReadCaption(135), imltr.LoadResource("printer_16x16"))
@@ -158,9 +167,10 @@ Public Module GridFunctions
     End Sub
     Public Sub FilterGrid(ByVal sender As System.Object, ByVal e As EventArgs)
         Try
-            Dim fFilter As New frmFilterGrid
-            fFilter._flexFilter = CurrentGrid
-            fFilter.ShowDialog()
+            Using fFilter As New frmFilterGrid
+                fFilter._flexFilter = CurrentGrid
+                fFilter.ShowDialog()
+            End Using
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "modFlexGrid FilterGrid", eErrorLevel.Medium, "", False)
         End Try
