@@ -41,9 +41,9 @@ Public Module LocalizationFunctions
 
     Function TimeMask() As String
         TimeMask = gCurrentCulture.DateTimeFormat.ShortTimePattern
-        ' Rewriting "h" as "HH" first turns 12-hour patterns into a two-digit 24-hour field. The H
+        ' Rewriting "h" as "H" first turns 12-hour patterns into a 24-hour field, widened below. The H
         ' count below must see the rewritten text.
-        TimeMask = Replace(TimeMask, "h", "HH")
+        TimeMask = Replace(TimeMask, "h", "H")
         If CountInString(TimeMask, "H") = 1 Then
             TimeMask = Replace(TimeMask, "H", "##")
         Else
@@ -72,7 +72,7 @@ Public Module LocalizationFunctions
     ''' </summary>
     Function TimeFormat() As String
         TimeFormat = gCurrentCulture.DateTimeFormat.ShortTimePattern
-        TimeFormat = Replace(TimeFormat, "h", "HH")
+        TimeFormat = Replace(TimeFormat, "h", "H")
         If CountInString(TimeFormat, "H") = 1 Then
             TimeFormat = Replace(TimeFormat, "H", "HH")
         End If
@@ -84,12 +84,12 @@ Public Module LocalizationFunctions
     ''' decimal part. With two digits, "," grouping and "." decimal this gives "#,##0.00".
     ''' </summary>
     Function NumberFormat(Optional ByVal intDecimalPlaces As Integer = -1) As String
-        NumberFormat = "#" + gCurrentCulture.NumberFormat.NumberGroupSeparator + "##0"
+        NumberFormat = "#,##0"
         If intDecimalPlaces = -1 Then
             intDecimalPlaces = gCurrentCulture.NumberFormat.NumberDecimalDigits
         End If
         If intDecimalPlaces > 0 Then
-            NumberFormat = NumberFormat + gCurrentCulture.NumberFormat.NumberDecimalSeparator
+            NumberFormat = NumberFormat + "."
             For i As Integer = 1 To intDecimalPlaces
                 NumberFormat = NumberFormat + "0"
             Next
@@ -118,7 +118,7 @@ Public Module LocalizationFunctions
     ''' becomes "1.5".
     ''' </summary>
     Function DBNumber(ByVal pNumber As Single) As String
-        DBNumber = pNumber.ToString
+        DBNumber = pNumber.ToString(gCurrentCulture)
         If gCurrentCulture.NumberFormat.NumberGroupSeparator = "," Then
             DBNumber = Replace(DBNumber, gCurrentCulture.NumberFormat.NumberGroupSeparator, "")
         End If
