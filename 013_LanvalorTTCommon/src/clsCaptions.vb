@@ -118,6 +118,7 @@ Public Class clsCaptions
                             'if the number of dimensions is greater, we need to go on
                             If controlArray.Length > icount + 1 Then icount = icount + 1
                         End If
+                        If ctrl Is Nothing Then Exit For
                         ctrl = ctrl.Controls(controlArray(icount))
                     Next
                 Else
@@ -191,6 +192,7 @@ Public Class clsCaptions
                             'if the number of dimensions is greater, we need to go on
                             If controlArray.Length > icount + 1 Then icount = icount + 1
                         End If
+                        If ctrl Is Nothing Then Exit For
                         ctrl = ctrl.Controls(controlArray(icount))
                     Next
                 Else
