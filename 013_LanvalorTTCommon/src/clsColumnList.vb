@@ -68,33 +68,9 @@ Public Class clsColumnList
         Dim myCmd As SqlCommand
         Try
             Dim mySQL As String = BuildInsertCommand()
+            mySQL = mySQL.Insert(mySQL.IndexOf(") VALUES (") + 1, " OUTPUT INSERTED." & IDField)
             myCmd = New SqlCommand(mySQL, myConn)
-            myCmd.ExecuteNonQuery()
-            Dim i As Integer
-            Dim UserID As Long, colIndex As Integer
-            If mySQL.IndexOf("UserID") > 0 Then
-                colIndex = -1
-                For i = 1 To colFields.Count
-                    If Trim(colFields(i)) = "UserID" Then
-                        colIndex = i
-                        Exit For
-                    End If
-                Next
-                If colIndex > -1 Then
-                    UserID = colValues(colIndex)
-                End If
-            End If
-            If UserID > 0 Then
-                mySQL = "SELECT MAX(" & IDField & ") AS LastID FROM " & TableName & " WHERE UserID = " & UserID
-            Else
-                mySQL = "SELECT MAX(" & IDField & ") AS LastID FROM " & TableName
-            End If
-            myCmd = New SqlCommand(mySQL, myConn)
-            Dim myReader As SqlDataReader = myCmd.ExecuteReader
-            If myReader.Read Then
-                ExecuteAppend = myReader("LastID")
-            End If
-            myReader.Close()
+            ExecuteAppend = myCmd.ExecuteScalar()
         Catch ex As Exception
             errorLog.WriteToErrLog(ex, "clsColumnList ExecuteAppend", eErrorLevel.High)
         End Try

@@ -563,6 +563,10 @@ namespace SqlServerStandIn
                     return (target.StartsWith("`#") ? "CREATE TEMPORARY TABLE " : "CREATE TABLE ") + target + " AS " + Emit(Tr(rest));
                 }
             }
+            // INSERT ... OUTPUT INSERTED.col VALUES (...): MariaDB hands the inserted row's column back with RETURNING
+            int output = w == "INSERT" ? st.FindIndex(n => n.Is("OUTPUT")) : -1;
+            if (output > 0 && output + 3 < st.Count && st[output + 1].Is("INSERTED") && st[output + 2].Kind == K.Dot)
+                return Emit(Tr(st.Take(output).Concat(st.Skip(output + 4)).ToList())) + " RETURNING " + Emit(Tr(new List<Node> { st[output + 3] }));
             // T-SQL CTEs may recurse without saying so
             if (w == "WITH" && st.Count > 1 && !st[1].Is("RECURSIVE")) st = st.Take(1).Append(new Node(K.Word, "RECURSIVE")).Concat(st.Skip(1)).ToList();
             var o = Tr(st);
