@@ -12,7 +12,7 @@ Public Class clsEmailMessage
         Hourglass(True)
         Dim msg As Net.Mail.MailMessage = Nothing                       'Our message.
         Dim strFile As String
-        Dim smtpClient As System.Net.Mail.SmtpClient
+        Dim smtpClient As System.Net.Mail.SmtpClient = Nothing
 
         Try
             'NOTE: THE SMTP SERVER MUST BE SET UP PROPERLY ON THE MACHINE
@@ -56,6 +56,7 @@ Public Class clsEmailMessage
             ErrLog.WriteToErrLog(ex, "clsEmailMessage.SendEmail", eErrorLevel.High)
         Finally
             If msg IsNot Nothing Then msg.Dispose()
+            If smtpClient IsNot Nothing Then smtpClient.Dispose()
             ' Attachments are cleared after every attempt, sent or failed, so the same object can
             ' be reused but files must be added again before the next send.
             If Attachments.Count > 0 Then Attachments.Clear()
@@ -242,7 +243,7 @@ Public Class clsErrorLog
                              Optional ByVal iSeverity As eErrorLevel = eErrorLevel.Medium, _
                              Optional ByVal sMessage As String = "", _
                              Optional ByVal blnSuppressMsg As Boolean = False)
-        Dim strm As StreamWriter         'Set a reference to the StreamWriter object.
+        Dim strm As StreamWriter = Nothing         'Set a reference to the StreamWriter object.
         Dim blnShowMsg As Boolean
         Dim sSevTxt As String
         Dim cl As clsColumnList
@@ -313,6 +314,8 @@ Public Class clsErrorLog
         Catch ex As Exception
             'Print out the error to the debug output window.
             Debug.Print(ex.StackTrace)
+        Finally
+            If strm IsNot Nothing Then strm.Close()
         End Try
     End Sub
 
@@ -503,6 +506,7 @@ Public Class MyFormCollection
                     End If
                 Catch ex As Exception
                     ErrLog.WriteToErrLog(ex, "FormsCollection.Show SubClass", eErrorLevel.Low)
+                    Exit Sub
                 End Try
             Else
                 If AppExe = "" Then AppExe = "Lanvalor.TT.Office.exe" Else AppExe = AppExe & ".exe"
@@ -535,14 +539,13 @@ Public Class MyFormCollection
                         '--- check if the form is a child form and show it:
                         If MdiChild Then
                             childForm.MdiParent = Forms.AppMDIForm
+                            If childForm.FormBorderStyle <> FormBorderStyle.None Then childForm.StartPosition = FormStartPosition.CenterScreen
                             childForm.Show()
 
-                            ' Dock and StartPosition are set after Show for MDI children.
+                            ' Dock is set after Show for MDI children; StartPosition is set before it.
                             If childForm.FormBorderStyle = FormBorderStyle.None Then
                                 childForm.Dock = DockStyle.Fill
                                 If AppStatusBar IsNot Nothing Then AppStatusBar.Panels(4).Text = childForm.Text
-                            Else
-                                childForm.StartPosition = FormStartPosition.CenterScreen
                             End If
                         Else
                             ' Blocks until the dialog closes.
