@@ -161,6 +161,7 @@ Public Class clsGridSettings
                 For i = 0 To .Cols.Count - 1
                     If theRows.Length > i Then
                         Dim myRow As DataRow = theRows(i)
+                        myRow.Item("ColumnIndex") = i
                         myRow.Item("ColumnName") = .Cols(i).Name
                         myRow.Item("ColumnWidth") = .Cols(i).Width
                         myRow.AcceptChanges()
