@@ -148,6 +148,7 @@ Public Class clsReports
 
                 ' Subreports are not passed when printing. The PrintDocument comes back to the
                 ' caller, or Nothing on error.
+                frmCalling = pfrmCalling
                 PrintReport = frmReports.ViewReport(ReportName, dtReportData, ReportSize, frmCalling, True, pNoCopies, Nothing, Nothing, pPrinterName, pUsePrinterDialog, Nothing, Nothing)
 
             Catch ex
@@ -196,6 +197,7 @@ Public Class clsReports
 				report.Dispose()
 
 			Catch ex
+				If Not report Is Nothing Then report.Dispose()
 				ErrLog.WriteToErrLog(ex, "clsReports.SaveReportToPDF", eErrorLevel.High, "", False)
 			End Try
 
@@ -221,7 +223,7 @@ Public Class clsReports
 			'See if logo exists and use it or the default if it exists.
 			If File.Exists(LogoPath) Then
 
-				RptLogo = System.Drawing.Image.FromFile(LogoPath)
+				RptLogo = System.Drawing.Image.FromStream(New MemoryStream(File.ReadAllBytes(LogoPath)))
 
 				' Only the first field named "fldLogo" receives the picture.
 				For fld = 0 To pReport.Fields.Count - 1
@@ -230,6 +232,7 @@ Public Class clsReports
 						Exit Sub
 					End If
 				Next fld
+				RptLogo.Dispose()
 
 			End If
 		Catch ex As Exception
