@@ -24,6 +24,9 @@ Public Class clsTablePermission
                 If myDataRow("Upload") = False And myDataRow("Download") = True Then
                     AllowAdd = False
                     AllowEdit = False
+                Else
+                    AllowAdd = True
+                    AllowEdit = True
                 End If
                 AllowRead = True
             Else
