@@ -86,10 +86,10 @@ Public Class frmComboPopup
             With flex
                 .Redraw = False
 
-                If .Rows.Count > 1 Then
+                If .Rows.Count > .Rows.Fixed Then
                     Dim intRow As Integer
                     Dim intCol As Integer
-                    For intRow = 1 To .Rows.Count - 1
+                    For intRow = .Rows.Fixed To .Rows.Count - 1
                         If strFind = "" Then
                             .Rows(intRow).Visible = True
                         Else
@@ -129,7 +129,7 @@ Public Class frmComboPopup
     Private Sub flex_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles flex.DoubleClick
         With flex
             ' Row is -1 when no row is current; such a double-click does nothing.
-            If .Row > .Rows.Fixed Then
+            If .Row >= .Rows.Fixed Then
                 Me.SelectedValue = .Item(.Row, 0)
                 Me.DialogResult = Windows.Forms.DialogResult.OK
                 Me.Close()
