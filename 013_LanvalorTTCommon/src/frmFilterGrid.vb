@@ -133,7 +133,7 @@ StartCollection:
     Private Sub SearchData()
         Dim rowctr, colctr, TotalOnTop As Integer
         Dim search As String
-        Dim TotalDecimalResults As Single
+        Dim TotalDecimalResults As Decimal
 
         Try
             search = txtSearch.Text.Trim.ToUpper
@@ -205,7 +205,7 @@ StartCollection:
         With flex
             ' Row indexes are the same as in the source grid, so the same number selects the same
             ' row there.
-            If .Row > 1 Then
+            If .Row > 0 Then
                 _flexFilter.Row = .Row
                 _flexFilter.TopRow = .Row
                 Me.Close()
