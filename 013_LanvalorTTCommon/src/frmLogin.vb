@@ -45,7 +45,7 @@ Public Class frmLogin
                                        "WHERE (WindowsUser = @WindowsUser)"
                 Dim cmd As New SqlCommand(strSQL, PMdb.cnn)
                 cmd.Parameters.AddWithValue("@WindowsUser", My.User.Name)
-                Dim rst As SqlDataReader = cmd.ExecuteReader
+                Using rst As SqlDataReader = cmd.ExecuteReader
                 If rst.HasRows = True Then
                     rst.Read()
                     Dim f As New RentaRio.FlatComboBoxItem(CStr(rst("UserName")), "", "", "", CInt(rst("UserID")))
@@ -59,6 +59,7 @@ Public Class frmLogin
                     blnSilent = True
                 End If
                 rst.Close()
+                End Using
             Catch ex As Exception
                 ErrLog.WriteToErrLog(ex, "frmLogin_Load WindowsUser", eErrorLevel.Low, "", False)
             End Try
@@ -77,7 +78,7 @@ Public Class frmLogin
             Else
 
                 '--- Automatically click the Login button for the user
-                btnLogin.PerformClick()
+                Login(btnLogin, EventArgs.Empty)
             End If
 
         Catch ex As Exception
