@@ -209,7 +209,9 @@ Public Class frmReports
                 SystemGlobals.Forms.Add(Me, SystemGlobals.Forms.AppMDIForm)
             Else
                 If PrinterName <> "" Then
-                    If PrintPreview.Document.PrinterSettings.IsValid = True Then
+                    Dim oCheckPrinter As New PrinterSettings
+                    oCheckPrinter.PrinterName = PrinterName
+                    If oCheckPrinter.IsValid = True Then
                         PrintPreview.Document.PrinterSettings.PrinterName = PrinterName
                     ElseIf MessageBox.Show("Printer name is invalid. Would you like to continue to try to print?", SystemFunctions.ConvString(AppGlobals.MyApp), MessageBoxButtons.OKCancel, MessageBoxIcon.Exclamation) = DialogResult.Cancel Then
                         Exit Function
@@ -236,6 +238,7 @@ Public Class frmReports
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmReports ViewReport", eErrorLevel.High, "", False)
+            If Not frmHide Is Nothing Then frmHide.Visible = True
         End Try
     End Function
 
