@@ -62,18 +62,26 @@ Public Class frmServer
         If Not ValidateData() Then Exit Sub
         Dim cnTest As New System.Data.SqlClient.SqlConnection()
         Dim authMode As eAuthenticationMode
+        Dim csb As New System.Data.SqlClient.SqlConnectionStringBuilder()
 
         Try
             Hourglass(True)
             With cnTest
                 If radSQLAuth.Checked Then
-                    .ConnectionString = "Password=" & txtPassword.Text & ";Persist Security Info=True;" & _
-                                        "User ID=" & txtUsername.Text & ";Connection Timeout=" & txtTimeout.Text & ";" & _
-                                        "Initial Catalog=" & txtDatabaseName.Text & ";Data Source=" & txtServerName.Text
+                    csb.Password = txtPassword.Text
+                    csb.PersistSecurityInfo = True
+                    csb.UserID = txtUsername.Text
+                    csb("Connection Timeout") = txtTimeout.Text
+                    csb.InitialCatalog = txtDatabaseName.Text
+                    csb.DataSource = txtServerName.Text
+                    .ConnectionString = csb.ConnectionString
                     authMode = eAuthenticationMode.SQLAuth
                 Else
-                    .ConnectionString = "Data Source=" & txtServerName.Text & ";Initial Catalog=" & txtDatabaseName.Text & _
-                                        ";Integrated Security=True;Connection Timeout=" & txtTimeout.Text
+                    csb.DataSource = txtServerName.Text
+                    csb.InitialCatalog = txtDatabaseName.Text
+                    csb.IntegratedSecurity = True
+                    csb("Connection Timeout") = txtTimeout.Text
+                    .ConnectionString = csb.ConnectionString
                     authMode = eAuthenticationMode.WindowsAuth
                 End If
                 .Open()
