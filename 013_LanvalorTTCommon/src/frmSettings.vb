@@ -148,7 +148,12 @@ Public Class frmSettings
         On Error Resume Next
         If IO.File.Exists(SystemGlobals.ErrLog.sErrorLog) Then
             SystemGlobals.ErrLog.Clear()
-            MsgBox(SystemGlobals.myCaptions.ReadCaption("MSG_0021"), MsgBoxStyle.Information, AppGlobals.MyApp)
+            ' Clear ignores its own errors, so a log file still there means it failed.
+            If Not IO.File.Exists(SystemGlobals.ErrLog.sErrorLog) Then
+                MsgBox(SystemGlobals.myCaptions.ReadCaption("MSG_0021"), MsgBoxStyle.Information, AppGlobals.MyApp)
+            Else
+                MsgBox(SystemGlobals.myCaptions.ReadCaption("MSG_0001"), MsgBoxStyle.Exclamation, AppGlobals.MyApp)
+            End If
         Else
             MsgBox(SystemGlobals.myCaptions.ReadCaption("MSG_0020"), MsgBoxStyle.Exclamation, AppGlobals.MyApp)
         End If
