@@ -254,11 +254,14 @@ Public Class frmUserCaptions
                     'Hold on, hold on just one gol-darned minute!
                     'Which resource key are we going to update?
                     clUserCaptions.AddFieldValue("ResourceID", .Item(e.Row, 1), False)
-                    ' Column 1 was already added as ResourceID above, so only a later column is
-                    ' added again.
-                    If e.Col > 1 Then
-                        clUserCaptions.AddFieldValue(.Cols(e.Col).UserData, .Item(e.Row, e.Col), False)
-                    End If
+                    ' Column 1 was already added as ResourceID above, so only later columns that
+                    ' hold a value are added.
+                    Dim c As Integer
+                    For c = 2 To .Cols.Count - 1
+                        If Not SystemFunctions.IsNull(.Item(e.Row, c)) Then
+                            clUserCaptions.AddFieldValue(.Cols(c).UserData, .Item(e.Row, c), False)
+                        End If
+                    Next
                     ' Storing the new ID makes later edits on this row update instead of insert.
                     ' The added row becomes the new empty entry row.
                     .Item(e.Row, 0) = clUserCaptions.ExecuteAppend(SystemGlobals.PMdb.cnn, "UserCaptionID")
