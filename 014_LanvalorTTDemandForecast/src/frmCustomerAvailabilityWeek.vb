@@ -135,6 +135,13 @@ Public Class frmCustomerAvailabilityWeek
             If cboWeekFrom.SelectedIndex < 53 Then
                 intWeekFrom = cboWeekFrom.SelectedIndex + 1
                 dteFrom = SystemFunctions.GetWeekStart(intWeekFrom, Year(Date.Today))
+                ' A zero date means the week does not exist this year. The range then starts at
+                ' week 1 of next year and loses one column pair.
+                If dteFrom = #12:00:00 AM# Then
+                    intWeekFrom = 1
+                    intWeekCount -= 1
+                    dteFrom = SystemFunctions.GetWeekStart(intWeekFrom, Year(Date.Today) + 1)
+                End If
             Else
                 intWeekFrom = cboWeekFrom.SelectedIndex - 52
                 dteFrom = SystemFunctions.GetWeekStart(intWeekFrom, Year(Date.Today) + 1)
