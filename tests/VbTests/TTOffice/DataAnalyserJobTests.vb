@@ -116,6 +116,16 @@ Namespace TTOffice
                            Tool(f, "tbtnGetData").PerformClick()
                            Ui.Pump()
                            Assert.Equal(strGroup & "-2=2 " & strGroup & "-3=3", Results(res))
+
+                           ' Saved again as a new search under the same name: its items go to the new search.
+                           Ctl(Of TabControl)(f, "tabSearch").SelectedTab = Ctl(Of TabPage)(f, "tpgSave")
+                           Ctl(Of RadioButton)(f, "radSaveNew").Checked = True
+                           Ctl(Of Button)(f, "btnSaveSearch").PerformClick()
+                           Ui.Pump()
+                           Dim items As Func(Of String, Long) = Function(m) CLng(TTCore.TTDatabase.Scalar("SELECT COUNT(*) FROM PM_SavedSearchItems WHERE SearchID = (SELECT " & m & "(SearchID) FROM PM_SavedSearch WHERE SearchName = '" & strGroup & "')"))
+                           Assert.Equal(2L, CLng(TTCore.TTDatabase.Scalar("SELECT COUNT(*) FROM PM_SavedSearch WHERE SearchName = '" & strGroup & "'")))
+                           Assert.Equal(3L, items("MIN"))
+                           Assert.Equal(3L, items("MAX"))
                            CloseAll()
                        End Sub)
             Finally
