@@ -93,6 +93,28 @@ Namespace QCCommon
             Assert.Equal(1, CInt(QcSession.Scalar("SELECT COUNT(*) FROM TEMP_Selected WHERE UserID = 4242")))
             Assert.Empty(QcSession.Dialogs.Unexpected)
         End Sub
+
+        ''' <summary>A task that fails after another task of the same run succeeded still gets its failure alert.</summary>
+        <Fact>
+        Public Sub AutomatedTaskFailingAfterASuccessfulOneIsReported()
+            Dim tag = Guid.NewGuid().ToString("N").Substring(0, 6)
+            QcSession.Execute("UPDATE tblAutomatedTask SET Active = 0")
+            QcSession.Execute("INSERT INTO tblAutomatedTask (TaskDescription, TaskType, CommandText) VALUES (@p0, 1, 'DELETE FROM TEMP_Selected WHERE UserID = 4242')", "Purge " & tag)
+            QcSession.Execute("INSERT INTO tblAutomatedTask (TaskDescription, TaskType, CommandText, EnableAlerts) VALUES (@p0, 2, 'no action', 3)", "Broken " & tag)
+            QcSession.Execute("UPDATE tblConfig SET OptionValue = 'qc.monitor@lanvalor.example' WHERE OptionID = 32")
+            SystemGlobals.myReg.SetValue("Alert_MonitorEmail", "qc.monitor@lanvalor.example")
+            QcSession.Dialogs.Answer(Nothing)
+            Try
+                QcSession.Run(Sub()
+                                  Call New clsCache(Of Object)("Config").Clear()
+                                  Assert.True(New clsActiveAlert().RunAutomatedTasks())
+                              End Sub)
+            Finally
+                QcSession.Execute("UPDATE tblConfig SET OptionValue = NULL WHERE OptionID = 32")
+                QcSession.Run(Sub() Call New clsCache(Of Object)("Config").Clear())
+            End Try
+            Assert.Equal("qc.monitor@lanvalor.example", CStr(QcSession.Scalar("SELECT SendTo FROM tblNotification WHERE Subject = @p0", "Broken " & tag & " Execution FAILED")))
+        End Sub
     End Class
 
     ''' <summary>A minimal SMTP receiver on 127.0.0.1 for the alert tests: accepts every message and keeps its text.</summary>
