@@ -22,6 +22,18 @@ Namespace QCCommon
             Assert.Equal(0, QcSession.Run(Function() New clsConfig().GetSetting(clsConfig.eOptionID.LogiXmlUrl)))   ' no value set
         End Sub
 
+        ''' <summary>An option read, then changed, reads back as changed on the same instance.</summary>
+        <Fact>
+        Public Sub ConfigOption_ChangedAfterBeingRead()
+            Dim address = "manager." & Guid.NewGuid().ToString("N").Substring(0, 6) & "@lanvalor.example"
+            Assert.Equal(address, QcSession.Run(Function()
+                                                    Dim cfg As New clsConfig()
+                                                    cfg.GetStringSetting(clsConfig.eOptionID.AccountManagerEmail)
+                                                    cfg.UpdateSetting(clsConfig.eOptionID.AccountManagerEmail, address)
+                                                    Return cfg.GetStringSetting(clsConfig.eOptionID.AccountManagerEmail)
+                                                End Function))
+        End Sub
+
         <Fact>
         Public Sub RegistryAndResources_StoredOverridesAndFallback()
             QcSession.Run(Sub()
