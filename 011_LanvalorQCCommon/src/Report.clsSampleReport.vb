@@ -51,6 +51,7 @@ Public Class clsSampleReport
 
     Catch ex As Exception
       SystemGlobals.ErrLog.WriteToErrLog(ex, "clsSampleReport InitialiseReport", eErrorLevel.High)
+      Throw
     End Try
   End Sub
 
