@@ -65,8 +65,9 @@ Public Class clsCorrectiveActionDetailReport
             Rpt.SubReports.Add(sRpt)
 
         Catch ex As Exception
-            ' The error is logged and not rethrown, so the report may be left only partly set up.
+            ' The error is logged and rethrown, so a partly set up report is not shown or exported.
             ErrLog.WriteToErrLog(ex, "clsCorrectiveActionDetailReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
 
     End Sub
@@ -209,6 +210,7 @@ Public Class clsCorrectiveActionPerformanceReport :  Inherits QCReport
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsCorrectiveActionPerformanceReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
 
     End Sub
