@@ -177,6 +177,7 @@ Public Class clsAreaReport
             Rpt.ReportName = "AreaReport"
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsAreaReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
     End Sub
 
