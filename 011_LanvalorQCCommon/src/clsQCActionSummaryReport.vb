@@ -323,9 +323,10 @@ Public Class clsQCActionSummaryReport
             End If
 
         Catch ex As Exception
-            ' On failure the error is only logged. The report keeps whatever had been set before
-            ' the exception.
+            ' On failure the error is logged and rethrown, so a partly set up report is not shown
+            ' or exported.
             ErrLog.WriteToErrLog(ex, "clsQCActionSummaryReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
 
     End Sub
