@@ -138,8 +138,9 @@ Public Class clsQuestionResponseReport
             Rpt.ReportName = "QuestionResponseReport"
 
         Catch ex As Exception
-            ' Errors are logged and not rethrown, so the report is left without data.
+            ' Errors are logged and rethrown, so a report without data is not shown or exported.
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsQuestionResponseReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
     End Sub
     ''' <summary>
