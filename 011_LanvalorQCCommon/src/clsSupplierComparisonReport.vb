@@ -248,9 +248,10 @@ Public Class clsSupplierComparisonReport
             End If
 
         Catch ex As Exception
-            ' Errors are logged and swallowed, so the base report flow carries on with whatever
-            ' was set up before the failure.
+            ' Errors are logged and rethrown, so the base report flow stops instead of carrying on
+            ' with whatever was set up before the failure.
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsSupplierComparisonReport InitialiseReport", eErrorLevel.High, String.Empty, False, 0)
+            Throw
         End Try
 
     End Sub
