@@ -83,6 +83,7 @@ Public Class clsSupplierQuestionResponseReport
 
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsSupplierQuestionResponseReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
 
     End Sub
