@@ -89,10 +89,11 @@ Public Class frmLogCorrectiveAction
             Me.Font = Font
             tcboCA.Font = Font
             ' The form is placed 5% in from the owner's edges and sized to 90% of it, at least 600
-            ' by 480. Example: a 1000 by 700 owner gives a 900 by 630 form at 50, 35.
+            ' by 480. Example: a 1000 by 700 owner gives a 900 by 630 form at 50, 35 from the
+            ' owner's top-left corner.
             If Me.Owner IsNot Nothing Then
-                Me.Left = Me.Owner.Width * 0.05
-                Me.Top = Me.Owner.Height * 0.05
+                Me.Left = Me.Owner.Left + Me.Owner.Width * 0.05
+                Me.Top = Me.Owner.Top + Me.Owner.Height * 0.05
                 If Me.Owner.Width * 0.9 < 600 Then
                     Me.Width = 600
                 Else
