@@ -56,5 +56,25 @@ Namespace QCCommon
             Assert.Contains(actions.AsEnumerable(), Function(r) CInt(r("ActionType")) = 1 AndAlso CInt(r("ActionID")) = caID)
             Assert.Contains(actions.AsEnumerable(), Function(r) CInt(r("ActionType")) = 2 AndAlso CStr(r("Title")) = "Sweep cold store")
         End Sub
+
+        <Fact>
+        Public Sub LogTask_EditingATaskWithoutDeadline_Saves()
+            Dim title = "Clean drains " & Guid.NewGuid().ToString("N").Substring(0, 6)
+            QcSession.Execute("INSERT INTO tblTask (TaskTypeID, TaskTitle, TaskDescription, NotificationGroupID, CAStatusID) VALUES (3, @p0, 'Drains in bay 2.', 1, 1)", title)
+            Dim id = CInt(QcSession.Scalar("SELECT TaskID FROM tblTask WHERE TaskTitle = @p0", title))
+            QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK))
+            QcSession.Run(Sub()
+                              Dim f As New frmLogTask With {.TaskID = id}
+                              f.Show()
+                              DialogDriver.Ctl(Of TextBox)(f, "txtDescription").Text = "Drains in bays 2 and 3."
+                              DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+                              Assert.Equal(DialogResult.OK, f.DialogResult)
+                          End Sub)
+
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Dim row = QcSession.Query("SELECT TaskDescription, DateDeadline FROM tblTask WHERE TaskID = @p0", id).Rows(0)
+            Assert.Equal("Drains in bays 2 and 3.", CStr(row("TaskDescription")))
+            Assert.Equal(DBNull.Value, row("DateDeadline"))
+        End Sub
     End Class
 End Namespace
