@@ -212,5 +212,30 @@ Namespace QCCommon
                 CleanUp()
             End Try
         End Sub
+
+        ''' <summary>Two business groups with a sub-group of the same name each show that sub-group with their own stock codes.</summary>
+        <Fact>
+        Public Sub SameSubGroupInTwoGroups_IsShownUnderEach()
+            Query("UPDATE tblStockCode SET StockCodeSubGroup = 'Organic' WHERE StockCodeID IN (1, 2)")
+            QcSession.Dialogs.Answer(Function(d) False)
+            Try
+                Dim shown = QcSession.Run(Function()
+                                              Dim host = NewHost()
+                                              Try
+                                                  Dim f = OpenFromMenu(host)
+                                                  DialogDriver.Ctl(Of ComboBox)(f, "cboStockCodeLevel").SelectedIndex = 2
+                                                  Return Nodes(f).Select(Function(n) n.FullPath).ToArray()
+                                              Finally
+                                                  CloseHost(host)
+                                              End Try
+                                          End Function)
+                Assert.Equal({"Fruit", "Fruit\Organic", "Fruit\Organic\AVO-HASS-22 Avocado Hass size 22", "Vegetables", "Vegetables\Organic", "Vegetables\Organic\BEAN-FINE-250 Fine beans 250g"}, shown)
+                Assert.Empty(QcSession.Dialogs.Unexpected)
+            Finally
+                Query("UPDATE tblStockCode SET StockCodeSubGroup = 'Avocados' WHERE StockCodeID = 1")
+                Query("UPDATE tblStockCode SET StockCodeSubGroup = 'Beans' WHERE StockCodeID = 2")
+                CleanUp()
+            End Try
+        End Sub
     End Class
 End Namespace
