@@ -153,7 +153,7 @@ Partial Public Class frmAssessment
                 'if this is a header check, set the total of the included responses into the cell in the grid
                 Select Case CInt(NullToZero(gridRow.Cells("Lookup_DataTypeID").Value))
                     Case 7, 8
-                        Dim sum As Integer = 0
+                        Dim sum As Double = 0
                         For i As Integer = 1 To _totalChildChecks
                             If NullToZero(includeInSummaryRow(0).Item("Response_Boolean_" & i)) = True Then
                                 sum = sum + NullToZero(gridRow.Cells("Response_" & i).Value)
@@ -252,7 +252,7 @@ Partial Public Class frmAssessment
                         ' Only rows whose lookup data type matches are totalled, and only in the
                         ' horizontal formats.
                         If dataTypeId = NullToZero(e.Cell.Row.Cells("Lookup_DataTypeID").Value) Then
-                            Dim sum As Integer = 0
+                            Dim sum As Double = 0
                             For i As Integer = 1 To _totalChildChecks
 
                                 If includeInSummaryRow.Length > 0 Then
