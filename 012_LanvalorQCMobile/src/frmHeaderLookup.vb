@@ -44,11 +44,11 @@ Public Class frmHeaderLookup
             End If
 
             If Owner IsNot Nothing Then
-                ' An owner of 1000x800 gives a 900x720 dialog at (50, 40).
+                ' An owner of 1000x800 gives a 900x720 dialog at (50, 40) from the owner's top-left.
                 Me.Width = CInt(Owner.Width * 0.9)
-                Me.Left = CInt(Owner.Width * 0.05)
+                Me.Left = Owner.Left + CInt(Owner.Width * 0.05)
                 Me.Height = CInt(Owner.Height * 0.9)
-                Me.Top = CInt(Owner.Height * 0.05)
+                Me.Top = Owner.Top + CInt(Owner.Height * 0.05)
             End If
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmHeaderLookup Load", eErrorLevel.[Error], "", False, 0)

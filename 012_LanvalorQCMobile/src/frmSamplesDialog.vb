@@ -61,12 +61,12 @@ Public Class frmSamplesDialog
             Font = New Font("Verdana", fontSize)
 
             ' Sizes the dialog from the owner: an 1200x800 owner gives width 600, left 300, height
-            ' 600, top 100.
+            ' 600, top 100, from the owner's top-left.
             If Owner IsNot Nothing Then
                 Width = Owner.Width * 0.5
-                Left = Owner.Width * 0.25
+                Left = Owner.Left + Owner.Width * 0.25
                 Height = Owner.Height * 0.75
-                Top = Owner.Height * 0.125
+                Top = Owner.Top + Owner.Height * 0.125
             End If
 
             Dim Config As New clsConfig
