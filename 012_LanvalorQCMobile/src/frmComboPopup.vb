@@ -40,11 +40,10 @@ Public Class frmComboPopup
         Try
             FormatControls(Me)
             If Owner IsNot Nothing Then
-                ' The height is 80% of the owner's height, and Top is 10% of it, measured from the
-                ' screen top, not from the owner's position. For example, an owner 600 high gives
-                ' a height of 480 and a Top of 60.
+                ' The height is 80% of the owner's height, and Top is 10% of it below the owner's
+                ' top. For example, an owner 600 high gives a height of 480 and a Top of 60 below it.
                 Me.Height = Owner.Height * 0.8
-                Me.Top = Owner.Height * 0.1
+                Me.Top = Owner.Top + Owner.Height * 0.1
             End If
             If SampleSelection Then
                 FormatWinGrid(gridLookup, False, False)
