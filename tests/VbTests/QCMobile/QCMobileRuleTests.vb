@@ -153,6 +153,28 @@ Namespace QCMobile
             Assert.Equal({"7", "-7", "False"}, texts)
         End Sub
 
+        <Fact>
+        Public Sub SampleLimits_ANumericLimitBrokenWithinTheFormulaMinimum_IsRed()
+            ' Green from 5 to 10 kgf, and at least a quarter of question 7's answer (20: 5 kgf).
+            Query("INSERT INTO tblAssessmentQuestion (AssessmentQuestionID, AssessmentID, QuestionText, DataTypeID, HasSamples, MinSampleCount, SampleSummaryID) VALUES (91, 1, 'Firmness by limit and formula', 8, 1, 1, 4)")
+            Query("INSERT INTO tblAssessmentSampleConstraint (AssessmentQuestionID, SampleConstraint_Numeric_Min, SampleConstraint_Numeric_Max, SampleConstraint_Formula_Min, QAFlagID) VALUES (91, 5, 10, '[Response(7)] / 4', 1)")
+            Try
+                QcSession.Dialogs.Answer(Function(d) False)
+                Dim flags = QcSession.Run(Function()
+                                              Using f = QCMobileJobTests.SamplesDialog()
+                                                  f.AssessmentQuestionID = 91
+                                                  f.QuestionResponsesDataTable.Rows.Add(91, Nothing, Nothing, Nothing, Nothing)
+                                                  f.Show()
+                                                  Return EnterSamples(f, 6, 12)
+                                              End Using
+                                          End Function)
+                Assert.Equal({1, 3}, flags)
+            Finally
+                Query("DELETE FROM tblAssessmentSampleConstraint WHERE AssessmentQuestionID = 91")
+                Query("DELETE FROM tblAssessmentQuestion WHERE AssessmentQuestionID = 91")
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
