@@ -696,6 +696,20 @@ Namespace QCMobile
                 .SamplesDataTable = samples, .QuestionResponsesDataTable = questions, .HeaderDataTable = header}
         End Function
 
+        <Fact>
+        Public Sub CheckOpenedWithNoType_IsTheIntakeCheck_ANewCheckOffersCopy()
+            QcSession.Dialogs.Answer(Function(d) False)
+            Dim copy = InHost(Function(host)
+                                  SystemGlobals.myForms.CustomAction = ""
+                                  SystemGlobals.myForms.Show("Lanvalor.QC.Mobile.exe", "frmAssessment", True)
+                                  Dim f = host.MdiChildren.Single()
+                                  DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnNew").PerformClick()
+                                  Return DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnCopy").Available
+                              End Function)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.True(copy, "Copy offered on a new intake check (check 1001 is of its type)")
+        End Sub
+
     End Class
 
 End Namespace
