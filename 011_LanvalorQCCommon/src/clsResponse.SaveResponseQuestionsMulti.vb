@@ -324,7 +324,7 @@ Partial Public Class clsResponse
 
             If samples IsNot Nothing Then
                 ' Runs last, after every sample row has received its ResponseQuestionID above.
-                SaveResponseSamples(samples)
+                If Not SaveResponseSamples(samples) Then Return False
             End If
 
             bolReturn = True
