@@ -44,5 +44,16 @@ Namespace QCCommon
             Assert.Equal("Green/Red", flags)
             Assert.True(CBool(QcSession.Scalar("SELECT Deleted FROM tblResponse WHERE ResponseID = @p0", id)))
         End Sub
+
+        <Fact>
+        Public Sub MultiSummary_AReadingOfZeroIsTheMinimum()
+            Dim readings As New DataTable
+            For Each column In {"QuestionLevelID", "ScoreCalculationID", "Response_Numeric", "QAFlagID", "Score"}
+                readings.Columns.Add(column, GetType(Double))
+            Next
+            readings.Rows.Add(1, 1, 0, DBNull.Value, 0)
+            readings.Rows.Add(1, 1, 5, DBNull.Value, 0)
+            Assert.Equal(0.0F, QcSession.Run(Function() New clsResponse(2).GetMultiSummaryFromSampleSummary(2, readings)))    ' 2: minimum
+        End Sub
     End Class
 End Namespace
