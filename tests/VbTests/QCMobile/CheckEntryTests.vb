@@ -537,6 +537,27 @@ Namespace QCMobile
             Assert.Empty(blank)
         End Sub
 
+        ''' <summary>A text footer answer of a new check is saved as the inspector typed it.</summary>
+        <Fact>
+        Public Sub FooterTextAnswer_IsSavedAsTyped()
+            Query("INSERT IGNORE INTO tblAssessmentFooter (AssessmentFooterID, AssessmentTypeID, FooterText, DataTypeID, FooterOrder) VALUES (9945, 1, 'Loader remarks', 1, 99)")
+            Dim responseId = New Random().Next(900000000, 999999999)
+            Try
+                Dim saved = QcSession.Run(Function()
+                                              Dim response As New clsResponse(SystemGlobals.myUser.UserID) With {.AssessmentTypeID = 1}
+                                              Dim footers = response.GetAssessmentFooter()
+                                              footers.Select("AssessmentFooterID = 9945")(0)("Response") = "Pallet 3 wet"
+                                              response.ResponseID = responseId
+                                              Return response.SaveResponseFooter(footers, Nothing)
+                                          End Function)
+                Assert.True(saved)
+                Assert.Equal("Pallet 3 wet", Query("SELECT Response FROM tblResponseFooter WHERE ResponseID = @p0 AND AssessmentFooterID = 9945", responseId).Rows(0)(0).ToString())
+            Finally
+                Query("DELETE FROM tblResponseFooter WHERE ResponseID = @p0", responseId)
+                Query("DELETE FROM tblAssessmentFooter WHERE AssessmentFooterID = 9945")
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
