@@ -297,5 +297,24 @@ Namespace QCCommon
                 Assert.Single(sheet.DrawingsPart.ImageParts)
             End Using
         End Sub
+
+        ''' <summary>By month from mid-month: the check in the last, part month is charted in a column of its own.</summary>
+        <Fact>
+        Public Sub ShelfLifeComparison_ByMonth_ChartsTheLastPartMonth()
+            Dim day = NewDay(), p1 = NewProduct()
+            Dim first = If(day.Day = 1, day.AddDays(1), day), last = New Date(day.Year, day.Month, 1).AddMonths(1)
+            NewShelfLifeCheck(p1, first, 7, {1, 2, 3}, {1, 1, 1})
+            NewShelfLifeCheck(p1, last, 7, {1, 1, 1}, {1, 1, 1})
+            QcSession.Dialogs.Answer(Nothing)
+            Dim viewer = Preview(New clsShelfLifeComparison With {.DateFrom = first, .DateTo = last, .ComparisonType = 1, .AssessmentSubTypeID = 7,
+                                                                  .StockCode_List = CStr(p1), .ReportBy = clsShelfLifeComparison.eReportBy.Month})
+            Try
+                Assert.Empty(QcSession.Dialogs.Unexpected)
+                Assert.NotNull(viewer)
+                Assert.NotNull(viewer.MyReport.Report.Fields("fldChart").Picture)
+            Finally
+                Close(viewer)
+            End Try
+        End Sub
     End Class
 End Namespace
