@@ -73,6 +73,7 @@ Public Class clsTaskView
             End With
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsTaskView GetLookupDataCommand", eErrorLevel.Medium)
+            cmd = Nothing
         End Try
         Return cmd
     End Function
