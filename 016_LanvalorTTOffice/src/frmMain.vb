@@ -526,6 +526,7 @@ Public Class frmMain
           MessageBox.Show(Common.SystemGlobals.myCaptions.ReadCaption("MSG_0060"), SystemGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Stop)
           ForceClose = True
           Me.Close()
+          Exit Sub
         End If
       End If
 
