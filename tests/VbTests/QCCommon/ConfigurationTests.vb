@@ -86,5 +86,24 @@ Namespace QCCommon
             End Using
             Return parts
         End Function
+
+        <Fact>
+        Public Sub ExcelExport_OfAnotherExportType_RunsThatTypesPrerequisites()
+            Dim marker = New Random().Next(100000000, 999999999)
+            QcSession.Execute("IF OBJECT_ID('TEST_ExportPrerequisite') IS NOT NULL DROP PROCEDURE TEST_ExportPrerequisite")
+            QcSession.Execute("CREATE PROCEDURE TEST_ExportPrerequisite(UserID INT) INSERT INTO TEMP_Selected (UserID, SelectedID, SelectedText) VALUES (UserID, " & marker & ", 'export prerequisite')")
+            QcSession.Execute("IF OBJECT_ID('TEST_ExportPrepared') IS NOT NULL DROP PROCEDURE TEST_ExportPrepared")
+            QcSession.Execute("CREATE PROCEDURE TEST_ExportPrepared(UserID INT) SELECT t.SelectedID AS Prepared FROM TEMP_Selected t WHERE t.UserID = UserID AND t.SelectedText = 'export prerequisite'")
+            QcSession.Execute("DELETE FROM tblExportData WHERE ExportTypeID = 9410")
+            QcSession.Execute("INSERT INTO tblExportData (ExportTypeID, ExportName, ExportCommand, PrerequisiteCommands) VALUES (9410, 'Prepared export', 'TEST_ExportPrepared', 'TEST_ExportPrerequisite')")
+            Dim file = Path.Combine(Path.GetTempPath(), "qc-export-" & Guid.NewGuid().ToString("N") & ".xlsx")
+            QcSession.Dialogs.Answer(Nothing)
+            ' The instance is built for the corrective actions export (no prerequisites) and asked for the other one.
+            QcSession.Run(Sub() Assert.True(New clsExportData(SystemGlobals.myUser.UserID, "Corrective Actions").ExportToExcel(file, 9410, New Integer() {}, Date.Today.AddDays(-1), Date.Today)))
+            QcSession.Execute("DELETE FROM TEMP_Selected WHERE SelectedText = 'export prerequisite'")
+            Assert.Empty(QcSession.Dialogs.Unexpected)
+            Assert.Contains(marker.ToString(), String.Concat(ReadZip(file).Values))
+            IO.File.Delete(file)
+        End Sub
     End Class
 End Namespace
