@@ -71,6 +71,7 @@ Partial Public Class clsDatabase
                     Dim mySelect As New frmServer
                     mySelect.myDb = Me
                     mySelect.ShowDialog()
+                    mySelect.Dispose()
                     mySelect = Nothing
                 End If
             End If
