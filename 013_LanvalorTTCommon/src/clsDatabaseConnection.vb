@@ -9,14 +9,21 @@ Partial Public Class clsDatabase
     Public Function ConnectionString() As String
         ' frmServer shows a stored timeout of zero or less as 30.
         Dim intTimeout As Integer = If(Timeout > 0, Timeout, 30)
+        Dim csb As New SqlConnectionStringBuilder()
         If AuthMode = eAuthenticationMode.WindowsAuth Then
-            ConnectionString = "Data Source=" & Server & ";Initial Catalog=" & Database & _
-                                ";Integrated Security=True;Connection Timeout=" & intTimeout
+            csb.DataSource = Server
+            csb.InitialCatalog = Database
+            csb.IntegratedSecurity = True
+            csb("Connection Timeout") = intTimeout
         Else
-            ConnectionString = "Password=" & Password & ";Persist Security Info=True;" & _
-                                "User ID=" & Username & ";Connection Timeout=" & intTimeout & ";" & _
-                                "Initial Catalog=" & Database & ";Data Source=" & Server
+            csb.Password = Password
+            csb.PersistSecurityInfo = True
+            csb.UserID = Username
+            csb("Connection Timeout") = intTimeout
+            csb.InitialCatalog = Database
+            csb.DataSource = Server
         End If
+        ConnectionString = csb.ConnectionString
     End Function
 
     ''' <summary>
