@@ -117,17 +117,22 @@ Public Class frmServer
     Private Sub btn_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnTest.Click, btnSave.Click
         If Not ValidateData() Then Exit Sub
         Dim authMode As eAuthenticationMode
-        Dim connectionString As String
+        Dim csb As New SqlClient.SqlConnectionStringBuilder()
         If radSQLAuth.Checked Then
-            connectionString = "Password=" & txtPassword.Text & ";Persist Security Info=True;" &
-                               "User ID=" & txtUsername.Text & ";Connection Timeout=" & txtTimeout.Text & ";" &
-                               "Initial Catalog=" & txtDatabaseName.Text & ";Data Source=" & txtServerName.Text
+            csb.Password = txtPassword.Text
+            csb.PersistSecurityInfo = True
+            csb.UserID = txtUsername.Text
+            csb.InitialCatalog = txtDatabaseName.Text
+            csb.DataSource = txtServerName.Text
             authMode = eAuthenticationMode.SQLAuth
         Else
-            connectionString = "Data Source=" & txtServerName.Text & ";Initial Catalog=" & txtDatabaseName.Text &
-                               ";Integrated Security=True;Connection Timeout=" & txtTimeout.Text
+            csb.DataSource = txtServerName.Text
+            csb.InitialCatalog = txtDatabaseName.Text
+            csb.IntegratedSecurity = True
             authMode = eAuthenticationMode.WindowsAuth
         End If
+        ' The timeout is appended as typed, so a bad value fails in the Try below.
+        Dim connectionString As String = csb.ConnectionString & ";Connection Timeout=" & txtTimeout.Text
 
         Cursor.Current = Cursors.WaitCursor
         Try
