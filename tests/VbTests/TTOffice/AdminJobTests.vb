@@ -87,6 +87,27 @@ Namespace TTOffice
             End Try
         End Sub
 
+        ''' <summary>A table whose sync control row lets it upload stays editable (013 clsTablePermission).</summary>
+        <Fact>
+        Public Sub Regions_ATableThatSyncsBothWaysCanStillBeEdited()
+            TTCore.TTDatabase.Open()
+            Dim strName As String = NewName("R")
+            TTCore.TTDatabase.Scalar("INSERT INTO PM_Region (RegionName, RegionLevel, HarvestLeadTime) VALUES ('" & strName & "', 1, 5)")
+            Dim id As Integer = CInt(TTCore.TTDatabase.Scalar("SELECT RegionID FROM PM_Region WHERE RegionName = '" & strName & "'"))
+            TTCore.TTDatabase.Scalar("INSERT INTO APP_DataSyncControl (TableName, Upload, Download) VALUES ('PM_Region', 1, 1)")
+            Try
+                Ui.Run(Sub(ui)
+                           Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Open(1105, ";frmRegionAdmin;True"), "flexRegions")
+                           TypeAt(grid, FindRow(grid, "RegionID", id), "HarvestLeadTime", "7")
+                           Assert.Equal(7, CInt(TTCore.TTDatabase.Scalar("SELECT HarvestLeadTime FROM PM_Region WHERE RegionID = " & id)))
+                           CloseAll()
+                       End Sub)
+            Finally
+                TTCore.TTDatabase.Scalar("DELETE FROM APP_DataSyncControl WHERE TableName = 'PM_Region'")
+                Remove("PM_Region", "RegionID", id)
+            End Try
+        End Sub
+
         ''' <summary>A grid menu item (013 GridFunctions) as the menu runs it: the click on the grid makes it the current grid.</summary>
         Private Shared Sub GridMenu(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal pItem As EventHandler)
             GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
