@@ -86,8 +86,8 @@ Public Module LocalizationFunctions
             ShortTimeFormat = Threading.Thread.CurrentThread.CurrentCulture.DateTimeFormat.ShortTimePattern
         End If
 
-        ' Every 12-hour h becomes HH, so "h:mm tt" turns into "HH:mm tt".
-        ShortTimeFormat = Replace(ShortTimeFormat, "h", "HH")
+        ' Every 12-hour h becomes H, so "h:mm tt" turns into "H:mm tt" and "hh:mm tt" into "HH:mm tt".
+        ShortTimeFormat = Replace(ShortTimeFormat, "h", "H")
         ' A lone H, as in "H:mm", is widened to "HH:mm" so hours always show two digits.
         If CountInString(ShortTimeFormat, "H") = 1 Then
             ShortTimeFormat = Replace(ShortTimeFormat, "H", "HH")
