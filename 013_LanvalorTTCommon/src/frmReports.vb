@@ -347,7 +347,7 @@ Public Class frmReports
     End Sub
 
     Private Sub btnReportLast_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReportLast.Click
-        ChangePage = Report.Page
+        ChangePage = Report.Page - 1
     End Sub
 
     Private Sub btnReportSetup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnReportSetup.Click
