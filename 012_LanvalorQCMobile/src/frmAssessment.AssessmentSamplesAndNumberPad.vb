@@ -333,6 +333,7 @@ Partial Public Class frmAssessment
       End If
 
     End If
+    frmSamples.Dispose()
 
   End Sub
 
