@@ -558,6 +558,21 @@ Namespace QCMobile
             End Try
         End Sub
 
+        ''' <summary>A fruit count of one digit (9; 18 to 24) is out of its range too: leaving it asks.</summary>
+        <Fact>
+        Public Sub CountOfOneDigitOutOfRange_IsAsked()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            Dim asked As Integer
+            QcSession.Dialogs.Answer(Function(d)
+                                         If TypeOf d IsNot frmMessageBox OrElse DialogDriver.TextOf(d) <> SystemGlobals.myResources.LookupResource("MSG_ResponseNotInRange") Then Return False
+                                         asked += 1
+                                         Return DialogDriver.Reply(d, DialogResult.No)
+                                     End Function)
+            InHost(Sub(host) TypeAnswer(QCMobileJobTests.StartIntakeCheck(host, awb), 7, "9"), False)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Assert.Equal(1, asked)
+        End Sub
+
     End Class
 
 End Namespace
