@@ -151,6 +151,7 @@ Public Class clsShelfLifeAnalysis
 
     Catch ex As Exception
       SystemGlobals.ErrLog.WriteToErrLog(ex, "clsShelfLifeAnalysis InitialiseReport", eErrorLevel.High)
+      Throw
     End Try
   End Sub
 

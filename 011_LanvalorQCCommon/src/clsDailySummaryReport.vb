@@ -350,9 +350,9 @@ Public Class clsDailySummaryReport
 
             End If
         Catch ex As Exception
-            ' The error is logged and not rethrown, so callers get no exception when the
-            ' report fails to build.
+            ' The error is logged and rethrown, so a report that fails to build is not shown.
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsDailySummaryReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
 
         End Try
     End Sub

@@ -181,6 +181,7 @@ Public Class clsPerformanceReport
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsPerformanceReport ViewReport", eErrorLevel.High)
+            Throw
         End Try
 
 

@@ -224,8 +224,9 @@ Public Class clsProductProfileReport
 			End Using
 
 		Catch ex As Exception
-			' Errors are logged and swallowed, so the caller may receive a partly built report.
+			' Errors are logged and rethrown, so the caller does not receive a partly built report.
 			ErrLog.WriteToErrLog(ex, "clsProductProfileReport InitialiseReport", eErrorLevel.High)
+			Throw
 		End Try
 
 	End Sub

@@ -269,6 +269,7 @@ Public Class clsShelfLifeComparison
             End With
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsShelfLifeAnalysis InitialiseReport", eErrorLevel.High)
+            Throw
         End Try
     End Sub
 

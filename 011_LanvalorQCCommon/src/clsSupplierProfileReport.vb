@@ -138,9 +138,9 @@ Public Class clsSupplierProfileReport
             End If
 
         Catch ex As Exception
-            ' Errors are logged and not rethrown, so the caller still receives whatever the report
-            ' was given before the failure.
+            ' Errors are logged and rethrown, so the caller does not receive a partly built report.
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsSupplierProfileReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
 
     End Sub

@@ -221,9 +221,9 @@ Public Class clsUserScorecardReport
             End If
 
         Catch ex As Exception
-            ' Errors are logged and not rethrown, so the caller never sees an exception from this
-            ' method.
+            ' Errors are logged and rethrown to the caller.
             ErrLog.WriteToErrLog(ex, "clsUserScorecardReport InitialiseReport", eErrorLevel.High, "", False, 0)
+            Throw
         End Try
     End Sub
 
