@@ -378,7 +378,7 @@ Public Class frmDemandConfig
 
         Dim SQLStr As String
         Dim cmdTmp As SqlCommand
-        Dim myData As SqlDataReader
+        Dim myData As SqlDataReader = Nothing
         Dim cboItem As FlatComboBoxItem
 
         Try
@@ -413,14 +413,17 @@ Public Class frmDemandConfig
             ' Close the datareader
             myData.Close()
 
-            ' Restore cursor
-            Hourglass(False)
-
         Catch SQLex As SqlException
             ErrLog.WriteToErrLog(SQLex, "frmDemandConfig FillUnitCombo SqlException", eErrorLevel.Medium, "", False)
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmDemandConfig FillUnitCombo", eErrorLevel.Medium, "", False)
 
+        Finally
+            If Not myData Is Nothing Then
+                If Not myData.IsClosed Then myData.Close()
+            End If
+            ' Restore cursor
+            Hourglass(False)
         End Try
 
     End Sub
@@ -873,7 +876,7 @@ Public Class frmDemandConfig
     Private Sub FillEditCombos()
         Dim SQLStr As String
         Dim cmdTmp As SqlCommand
-        Dim myData As SqlDataReader
+        Dim myData As SqlDataReader = Nothing
         Dim cboItem As FlatComboBoxItem
 
         Try
@@ -937,14 +940,17 @@ Public Class frmDemandConfig
             ' Close the datareader
             myData.Close()
 
-            ' Restore cursor
-            Hourglass(False)
-
         Catch SQLex As SqlException
             ErrLog.WriteToErrLog(SQLex, "frmDemandConfig FillEditCombos SqlException", eErrorLevel.Medium, "", False)
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmDemandConfig FillEditCombos", eErrorLevel.Medium, "", False)
 
+        Finally
+            If Not myData Is Nothing Then
+                If Not myData.IsClosed Then myData.Close()
+            End If
+            ' Restore cursor
+            Hourglass(False)
         End Try
 
     End Sub
