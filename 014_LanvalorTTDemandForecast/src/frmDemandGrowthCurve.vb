@@ -295,13 +295,13 @@ Public Class frmDemandGrowthCurve
                 .ChartGroups(0).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Candle
                 cs = .ChartGroups(0).ChartData.SeriesList.AddNewSeries
                 With cs
-                    ' Every array is sized from AxisX.Max (53) and indexed directly by DrillWeek.
+                    ' Every array is sized one past AxisX.Max (54) and indexed directly by DrillWeek.
                     ' Weeks with no row keep their default values.
-                    .X.Length = CInt(Me.chartGC.ChartArea.AxisX.Max)
-                    .Y.Length = CInt(Me.chartGC.ChartArea.AxisX.Max)
-                    .Y1.Length = CInt(Me.chartGC.ChartArea.AxisX.Max)
-                    .Y2.Length = CInt(Me.chartGC.ChartArea.AxisX.Max)
-                    .Y3.Length = CInt(Me.chartGC.ChartArea.AxisX.Max)
+                    .X.Length = CInt(Me.chartGC.ChartArea.AxisX.Max) + 1
+                    .Y.Length = CInt(Me.chartGC.ChartArea.AxisX.Max) + 1
+                    .Y1.Length = CInt(Me.chartGC.ChartArea.AxisX.Max) + 1
+                    .Y2.Length = CInt(Me.chartGC.ChartArea.AxisX.Max) + 1
+                    .Y3.Length = CInt(Me.chartGC.ChartArea.AxisX.Max) + 1
                     .LineStyle.Color = Color.Blue
                 End With
 
@@ -309,8 +309,8 @@ Public Class frmDemandGrowthCurve
                 ' The second chart group is drawn against AxisY2, which holds the yield scale.
                 cs2 = .ChartGroups(1).ChartData.SeriesList.AddNewSeries
                 With cs2
-                    .X.Length = CInt(Me.chartGC.ChartArea.AxisX.Max)
-                    .Y.Length = CInt(Me.chartGC.ChartArea.AxisX.Max)
+                    .X.Length = CInt(Me.chartGC.ChartArea.AxisX.Max) + 1
+                    .Y.Length = CInt(Me.chartGC.ChartArea.AxisX.Max) + 1
                     .LineStyle.Color = Color.Yellow
                 End With
 
@@ -330,18 +330,18 @@ Public Class frmDemandGrowthCurve
                         cs.Y(iRow) = SystemFunctions.NullToZero(rdr.Item("MaxDays"), 0.0F)
                         cs.Y1(iRow) = SystemFunctions.NullToZero(rdr.Item("MinDays"), 0.0F)
 
-                        If cs.Y(iRow) > 0 Then
+                        If cs.Y1(iRow) > 0 Then
                             ' Zero stands for no value yet, so the first positive value seeds the
                             ' minimum and later ones only lower it.
                             If iMin = 0 Then
-                                iMin = cs.Y(iRow)
-                            ElseIf cs.Y(iRow) < iMin Then
-                                iMin = cs.Y(iRow)
+                                iMin = cs.Y1(iRow)
+                            ElseIf cs.Y1(iRow) < iMin Then
+                                iMin = cs.Y1(iRow)
                             End If
                         End If
 
-                        If cs.Y1(iRow) > iMax Then
-                            iMax = cs.Y1(iRow)
+                        If cs.Y(iRow) > iMax Then
+                            iMax = cs.Y(iRow)
                         End If
 
                         ' Open and close copy high and low, so each candle body spans the full
