@@ -943,7 +943,7 @@ Public Class frmFieldAllocation
                             ' counted towards the required area.
                             cl.AddFieldValue("TotalArea", row("TotalArea") - row("AllocatedArea"), False)
 
-                            Dim datDrill As Date
+                            Dim datDrill As Date = Nothing
                             Dim datHarvest As Date
 
                             'Get all matching plant/drill information for the crop
