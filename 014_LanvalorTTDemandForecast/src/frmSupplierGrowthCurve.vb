@@ -292,17 +292,17 @@ Public Class frmSupplierGrowthCurve
                 .ChartGroups(0).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.XYPlot
 
                 PlantedSeries = .ChartGroups(0).ChartData.SeriesList.AddNewSeries
-                ' The arrays have AxisX.Max entries and are indexed directly by DrillWeek. Weeks
+                ' The arrays have AxisX.Max + 1 entries and are indexed directly by DrillWeek. Weeks
                 ' with no row keep the default value.
-                PlantedSeries.X.Length = CInt(AxisX.Max)
-                PlantedSeries.Y.Length = CInt(AxisX.Max)
+                PlantedSeries.X.Length = CInt(AxisX.Max) + 1
+                PlantedSeries.Y.Length = CInt(AxisX.Max) + 1
                 PlantedSeries.LineStyle.Color = System.Drawing.Color.Blue
 
                 .ChartGroups(1).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Bar
 
                 HarvestedSeries = .ChartGroups(1).ChartData.SeriesList.AddNewSeries
-                HarvestedSeries.X.Length = CInt(AxisX.Max)
-                HarvestedSeries.Y.Length = CInt(AxisX.Max)
+                HarvestedSeries.X.Length = CInt(AxisX.Max) + 1
+                HarvestedSeries.Y.Length = CInt(AxisX.Max) + 1
                 HarvestedSeries.LineStyle.Color = System.Drawing.Color.Yellow
 
                 ' have to retrieve values from the database
