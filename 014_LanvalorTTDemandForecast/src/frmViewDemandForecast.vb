@@ -338,7 +338,7 @@ Public Class frmViewDemandForecast
                         If drSelect.Item("YearRequired") = iYearStart Then
                             iCol1 = (drSelect.Item("WeekRequired") - iWeekStart) + 4
                         Else
-                            iCol1 = drSelect.Item("WeekRequired") + (53 - iWeekStart) + 4
+                            iCol1 = drSelect.Item("WeekRequired") + (53 * (drSelect.Item("YearRequired") - iYearStart) - iWeekStart) + 4
                         End If
 
                         ' Records falling after the last week column are dropped.
