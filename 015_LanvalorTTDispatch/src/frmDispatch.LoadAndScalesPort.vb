@@ -154,7 +154,7 @@ Partial Public Class frmDispatch
                     fltWeight = GetWeightFromText(strText)
                 End If
                 ' The weight goes into row 1, column 3 of the units grid.
-                flexUnits.SetData(1, 3, fltWeight.ToString)
+                Me.BeginInvoke(New MethodInvoker(Sub() flexUnits.SetData(1, 3, fltWeight.ToString)))
                 ' Only a positive weight stops listening, so a zero or negative reading is shown
                 ' and the port keeps waiting for the next one.
                 If fltWeight > 0 Then
@@ -164,8 +164,10 @@ Partial Public Class frmDispatch
 
             Else
                 ' An empty read clears the weight cell before AfterEdit runs.
-                flexUnits.SetData(1, 3, "")
-                AfterEdit(3, 1)
+                Me.BeginInvoke(New MethodInvoker(Sub()
+                                                     flexUnits.SetData(1, 3, "")
+                                                     AfterEdit(3, 1)
+                                                 End Sub))
 
             End If
 
