@@ -352,9 +352,9 @@ Partial Public Class frmDispatch
         'Description:  Change selection
         '------------------------------------------------------------------------------
         'Revisions:    001
-        If cboDispatch.SelectedIndex <= 0 Then
+        If cboDispatch.SelectedIndex < 0 OrElse (blnScreenAdd AndAlso cboDispatch.SelectedIndex = 0) Then
             ' Zero must be set before clearing so that ClearPallet takes its no-dispatch branch
-            ' and simply selects the first position. Index 0 is treated as "no dispatch" here.
+            ' and simply selects the first position. The add entry at index 0 is treated as "no dispatch" here.
             intDispatchID = 0
             ClearConsignment()
             btnDelete.Visible = False
@@ -428,6 +428,7 @@ Partial Public Class frmDispatch
                     chkLorryComplete.Checked = myReader("Complete")
                 End If
                 myReader.Close()
+                ClearPallet()
 
                 ''adding customer is last
                 If Not myCust Is Nothing Then cboDepot.SelectedItem = myCust
