@@ -31,7 +31,7 @@ Partial Public Class frmDispatch
                             ' A dispatch row is keyed by dispatch, sales item, stock item and
                             ' position among rows with RecordStatus below 201, so dispatching the
                             ' same item again adds to that row instead of making a new one.
-                            intDispatchItemID = NullToZero(PMdb.DLookup("DispatchitemID", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(R, "SalesItemID") & " AND StockItemID = " & itm.StockItemID & " AND Position = " & cboPosition.ID & " AND RecordStatus < 201"), 0)
+                            intDispatchItemID = NullToZero(PMdb.DLookup("DispatchitemID", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(R, "SalesItemID") & " AND StockItemID = " & itm.StockItemID & " AND " & PositionCriteria() & " AND RecordStatus < 201"), 0)
 
                             clmns.AddFieldValue("DispatchID", intDispatchID, False)
                             clmns.AddFieldValue("SalesItemID", flexUnits.Item(R, "SalesItemID"), False)
@@ -47,10 +47,10 @@ Partial Public Class frmDispatch
                                 nw = itm.NetWeight
                                 qty = itm.Quantity
                             Else
-                                nw = NullToZero(PMdb.DLookup("NetWeight", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(R, "SalesItemID") & " AND StockItemID = " & itm.StockItemID & " AND Position = " & cboPosition.ID & " AND RecordStatus < 201"), 0)
+                                nw = NullToZero(PMdb.DLookup("NetWeight", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(R, "SalesItemID") & " AND StockItemID = " & itm.StockItemID & " AND " & PositionCriteria() & " AND RecordStatus < 201"), 0)
                                 ' Adds this item to the stored totals, e.g. 10 units at 250 kg
                                 ' stored plus 5 units at 125 kg gives 15 units at 375 kg.
-                                qty = NullToZero(PMdb.DLookup("Quantity", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(R, "SalesItemID") & " AND StockItemID = " & itm.StockItemID & " AND Position = " & cboPosition.ID & " AND RecordStatus < 201"), 0)
+                                qty = NullToZero(PMdb.DLookup("Quantity", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(R, "SalesItemID") & " AND StockItemID = " & itm.StockItemID & " AND " & PositionCriteria() & " AND RecordStatus < 201"), 0)
 
                                 nw += itm.NetWeight
                                 qty += itm.Quantity
@@ -90,7 +90,7 @@ Partial Public Class frmDispatch
                 ' The pallet item is logged against the sales item of the first grid row.
                 If batch.PalletItem.Quantity > 0 Then
 
-                    intDispatchItemID = NullToZero(PMdb.DLookup("DispatchitemID", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(1, "SalesItemID") & " AND StockItemID = " & batch.PalletItem.StockItemID & " AND Position = " & cboPosition.ID & " AND RecordStatus < 201"), 0)
+                    intDispatchItemID = NullToZero(PMdb.DLookup("DispatchitemID", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(1, "SalesItemID") & " AND StockItemID = " & batch.PalletItem.StockItemID & " AND " & PositionCriteria() & " AND RecordStatus < 201"), 0)
 
                     Dim clmns As New clsColumnList("PM_DispatchItems")
                     clmns.AddFieldValue("DispatchID", intDispatchID, False)
@@ -103,7 +103,7 @@ Partial Public Class frmDispatch
                     If intDispatchItemID = 0 Then
                         qty = batch.PalletItem.Quantity
                     Else
-                        qty = NullToZero(PMdb.DLookup("Quantity", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(1, "SalesItemID") & " AND StockItemID = " & batch.PalletItem.StockItemID & " AND Position = " & cboPosition.ID & " AND RecordStatus < 201"), 0)
+                        qty = NullToZero(PMdb.DLookup("Quantity", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & flexUnits.Item(1, "SalesItemID") & " AND StockItemID = " & batch.PalletItem.StockItemID & " AND " & PositionCriteria() & " AND RecordStatus < 201"), 0)
                         qty += batch.PalletItem.Quantity
                     End If
                     clmns.AddFieldValue("Quantity", qty, False)
@@ -203,7 +203,7 @@ Partial Public Class frmDispatch
                                 clmns.AddFieldValue("StockItemID", nStockItemID, False)
                                 If cboPosition.SelectedIndex <> -1 Then clmns.AddFieldValue("Position", cboPosition.ID, False)
 
-                                Me.intDispatchItemID = NullToZero(PMdb.DLookup("DispatchitemID", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & intSalesItemID & " AND StockItemID = " & nStockItemID & " AND Position = " & cboPosition.ID & " AND RecordStatus < 201"), 0)
+                                Me.intDispatchItemID = NullToZero(PMdb.DLookup("DispatchitemID", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & intSalesItemID & " AND StockItemID = " & nStockItemID & " AND " & PositionCriteria() & " AND RecordStatus < 201"), 0)
 
 
                                 Dim nw As Single
@@ -215,8 +215,8 @@ Partial Public Class frmDispatch
                                     nw = qty / si.Quantity * si.NetWeight
                                     nq = qty
                                 Else
-                                    nw = NullToZero(PMdb.DLookup("NetWeight", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & intSalesItemID & " AND StockItemID = " & nStockItemID & " AND Position = " & cboPosition.ID & " AND RecordStatus < 201"), 0)
-                                    nq = NullToZero(PMdb.DLookup("Quantity", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & intSalesItemID & " AND StockItemID = " & nStockItemID & " AND Position = " & cboPosition.ID & " AND RecordStatus < 201"), 0)
+                                    nw = NullToZero(PMdb.DLookup("NetWeight", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & intSalesItemID & " AND StockItemID = " & nStockItemID & " AND " & PositionCriteria() & " AND RecordStatus < 201"), 0)
+                                    nq = NullToZero(PMdb.DLookup("Quantity", "PM_DispatchItems", "DispatchID=" & intDispatchID & " AND SalesItemID = " & intSalesItemID & " AND StockItemID = " & nStockItemID & " AND " & PositionCriteria() & " AND RecordStatus < 201"), 0)
 
                                     nw += qty / si.Quantity * si.NetWeight
                                     nq += qty
@@ -258,7 +258,8 @@ Partial Public Class frmDispatch
                                 Else
                                     ' With no row ID the remaining rows, pallet handling and label
                                     ' printing are all skipped.
-                                    Exit Sub
+                                    MessageBox.Show(myCaptions.ReadCaption("MSG_0001"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                    Exit Try
                                 End If
 
                                 If si.StockTypeID = eStockType.Pallets Then
@@ -336,6 +337,11 @@ Partial Public Class frmDispatch
         Hourglass(False)
 
     End Sub
+
+    Private Function PositionCriteria() As String
+        If cboPosition.SelectedIndex <> -1 Then Return "Position = " & cboPosition.ID
+        Return "Position IS NULL"
+    End Function
 
     Private Sub tbcDispatch_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tbcDispatch.SelectedIndexChanged
 
