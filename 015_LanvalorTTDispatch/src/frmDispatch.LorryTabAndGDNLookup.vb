@@ -111,6 +111,7 @@ Partial Public Class frmDispatch
         ' This prints the last saved dispatch ID, not intDispatchID.
         frmPrint.DispatchID = intSavedDispatchID
         frmPrint.ShowDialog()
+        frmPrint.Dispose()
     End Sub
 
     Private Sub flexLorry_SelChange(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles flexLorry.SelChange
