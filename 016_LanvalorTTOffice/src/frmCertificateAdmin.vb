@@ -213,7 +213,7 @@ Public Class frmCertificateAdmin
         With flexCurrent
             ' Row 0 is the fixed header and the blank entry row has no ID, so neither can be
             ' deleted.
-            If .Row > 0 And SystemFunctions.NullToZero(.Item(.Row, 0), 0) > 0 Then
+            If .Row > 0 AndAlso SystemFunctions.NullToZero(.Item(.Row, 0), 0) > 0 Then
                 If MessageBox.Show(myCaptions.ReadCaption("MSG_0006"), MyApp, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
                     cl = New clsColumnList(CStr(.Tag))
                     ' 201 marks a record deleted. The fills only read RecordStatus < 201, so it
