@@ -194,8 +194,11 @@ Public Class frmCustomerPrices
                         cT.AddFieldValue("StockCodeID", flex(e.row, 2), False)
                         cT.AddFieldValue("DateFrom", .Item(e.row, 3), False)
                         cT.AddFieldValue("DateTo", .Item(e.row, 4), False)
-                        If e.col > 2 Then
-                            cT.AddFieldValue(.Cols(e.col).UserData, .Item(e.row, e.col), False)
+                        If Not Common.SystemFunctions.IsNull(.Item(e.row, 5)) Then
+                            cT.AddFieldValue(.Cols(5).UserData, .Item(e.row, 5), False)
+                        End If
+                        If Not Common.SystemFunctions.IsNull(.Item(e.row, 6)) Then
+                            cT.AddFieldValue(.Cols(6).UserData, .Item(e.row, 6), False)
                         End If
                         ' Storing the returned ID in column 0 turns later edits of this row into
                         ' updates. A fresh blank row is then appended for the next entry.
@@ -240,7 +243,7 @@ Public Class frmCustomerPrices
         If e.KeyCode = Keys.Delete Then
             ' The Delete key clears a date only for users with edit rights. It then runs the
             ' normal after-edit path so the cleared value is saved.
-            If Not Common.UserGlobals.blnScreenEdit = True Then Exit Sub
+            If Not blnCanEdit Then Exit Sub
             With Me.flexRaw
                 sUserData = .Cols(.Col).UserData.ToString
                 If sUserData = "DateFrom" OrElse sUserData = "DateTo" Then
