@@ -141,6 +141,14 @@ Public Class frmEmployee
                     cmdTmp.ExecuteNonQuery()
                 Else
                     If Not IsNull(.Item(e.Row, "EmployeeName")) Then
+                        ' Every value already entered on the add row goes into the insert.
+                        cl = New clsColumnList("PM_Employee")
+                        Dim i As Int32
+                        For i = 1 To .Cols.Count - 1
+                            If Not IsNull(.Item(e.Row, i)) Then
+                                cl.AddFieldValue(CType(.Cols(i).UserData, String), .Item(e.Row, i), False)
+                            End If
+                        Next
 
                         ' Storing the new ID turns later edits of this row into updates instead of
                         ' repeat inserts.
