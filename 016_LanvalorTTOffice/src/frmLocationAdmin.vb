@@ -195,10 +195,10 @@ RestartLevels:
         Dim SQL As String
         Dim MyGrid As C1FlexGrid
 
-        If e.KeyCode = Keys.Delete Then
+        If e.KeyCode = Keys.Delete And blnScreenEdit Then
             MyGrid = flexLocations
             With MyGrid
-                If .Row > 0 Then
+                If .Row > 0 AndAlso NullToZero(.Item(.Row, 0), 0) > 0 Then
                     ' Pressing Delete on the parent cell clears the parent in the database at once
                     ' and reloads the tree.
                     If flexLocations.Cols(.Col).Name = "ParentLocationID" Then
@@ -248,7 +248,7 @@ RestartLevels:
                             .Rows(e.Row).Node.Level = 0
                             myColumnList.AddFieldValue("LocationLevel", 1)
                         Else
-                            If -IsNull(flexLocations(e.Row, 2)) = 0 Then
+                            If NullToZero(flexLocations(e.Row, 2), 0) = 0 Then
                                 .Rows(e.Row).Node.Level = 0
                                 myColumnList.AddFieldValue("LocationLevel", 1)
                             Else
@@ -347,31 +347,44 @@ RestartLevels:
         Dim mySQL As String
         Dim Combo As ComboBox
         Dim ComboItem As ComboBoxItem
+        Dim ExcludedIDs As New System.Collections.Generic.List(Of Integer)
+        Dim NodeRange As CellRange
+        Dim r As Integer
 
         ' A new editor is built on each edit so the list reflects the current locations and starts
         ' on the current parent.
         If e.Col = 2 And e.Row > 0 Then
             LocationID = flexLocations.Item(e.Row, 0)
-            LocationID = flexLocations.Item(e.Row, 0)
+            ' The location itself and all rows below it in the tree cannot be its parent.
+            NodeRange = flexLocations.Rows(e.Row).Node.GetCellRange()
+            For r = NodeRange.r1 To NodeRange.r2
+                ExcludedIDs.Add(CInt(NullToZero(flexLocations.Item(r, 0), 0)))
+            Next
             ParentID = NullToZero(flexLocations.Item(e.Row, 2), 0)
             mySQL = "SELECT LocationID, LocationName FROM PM_Location WHERE (RecordStatus<201) ORDER BY LocationName"
             myCommand = New SqlCommand(mySQL, PMdb.cnn)
             myReader = myCommand.ExecuteReader()
-            Combo = New ComboBox
-            With Combo
-                .BeginUpdate()
-                .DropDownStyle = ComboBoxStyle.DropDown
-                .Items.Clear()
-                Do While myReader.Read()
-                    ' Each item shows the name and carries LocationID as its ID, which
-                    ' ValidateEdit reads.
-                    ComboItem = New ComboBoxItem(myReader(1), myReader(0))
-                    .Items.Add(ComboItem)
-                    If ComboItem.ID = ParentID Then .SelectedItem = ComboItem
-                Loop
-                .EndUpdate()
-            End With
-            myReader.Close()
+            Try
+                Combo = New ComboBox
+                With Combo
+                    .BeginUpdate()
+                    .DropDownStyle = ComboBoxStyle.DropDown
+                    .Items.Clear()
+                    Do While myReader.Read()
+                        ' Each item shows the name and carries LocationID as its ID, which
+                        ' ValidateEdit reads.
+                        If Not ExcludedIDs.Contains(CInt(myReader(0))) Then
+                            ComboItem = New ComboBoxItem(myReader(1), myReader(0))
+                            .Items.Add(ComboItem)
+                            If ComboItem.ID = ParentID Then .SelectedItem = ComboItem
+                        End If
+                    Loop
+                    .EndUpdate()
+                End With
+            Finally
+                myReader.Close()
+            End Try
+            If Not flexLocations.Cols(e.Col).Editor Is Nothing Then flexLocations.Cols(e.Col).Editor.Dispose()
             flexLocations.Cols(e.Col).Editor = Combo
         End If
     End Sub

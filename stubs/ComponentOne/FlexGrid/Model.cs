@@ -240,7 +240,7 @@ namespace C1.Win.C1FlexGrid
     public class CellRange
     {
         readonly C1FlexGridBase grid;
-        internal int r1, c1, r2, c2;
+        public int r1, c1, r2, c2;
         internal CellRange(C1FlexGridBase g, int row1, int col1, int row2, int col2)
         { grid = g; r1 = Math.Min(row1, row2); r2 = Math.Max(row1, row2); c1 = Math.Min(col1, col2); c2 = Math.Max(col1, col2); }
         public object Data
@@ -262,6 +262,8 @@ namespace C1.Win.C1FlexGrid
         internal Node(Row r) { row = r; }
         public int Level { get { return row.level; } set { row.level = value; row.grid?.Changed(); } }
         public bool Collapsed { get { return row.collapsed; } set { row.collapsed = value; row.grid?.Changed(); } }
+        /// <summary>The node's row and the rows of its children, across all columns.</summary>
+        public CellRange GetCellRange() { var g = row.grid; return new CellRange(g, row.index, 0, g.LastDescendant(row.index), g.Cols.Count - 1); }
 
         /// <summary>Moves this node with its children to be the last child of another node.</summary>
         public void Move(NodeMoveEnum how, Node target)
