@@ -214,6 +214,12 @@ Partial Public Class frmMachineryAdmin
             Else
                 'insert
                 If SystemFunctions.IsNull(objFSG(e.Row, "MachineDescription")) = False Then
+                    ' Values entered on the new row before its description are written with it.
+                    For intCol As Integer = 0 To objFSG.Cols.Count - 1
+                        If intCol <> e.Col AndAlso CStr(objFSG.Cols(intCol).UserData) <> "MachineID" AndAlso SystemFunctions.IsNull(objFSG(e.Row, intCol)) = False Then
+                            ColList.AddFieldValue(CStr(objFSG.Cols(intCol).UserData), objFSG(e.Row, intCol), False)
+                        End If
+                    Next intCol
                     ' The new ID goes back into the row so later edits on it become updates.
                     objFSG(e.Row, "MachineID") = ColList.ExecuteAppend(PMdb.cnn, "MachineID")
 
