@@ -203,13 +203,14 @@ ReStart:
                             For i As Integer = 1 To .Rows.Count - 1
                                 If .Item(i, 0) = .Item(e.Row, 2) Then
                                     Dim pNode As Node = .Rows(i).Node
-                                    .Rows(e.Row).Node.Move(NodeMoveEnum.ChildOf, pNode)
-                                    .Rows(e.Row).Node.Level = pNode.Level + 1
+                                    Dim cRow As Row = .Rows(e.Row)
+                                    cRow.Node.Move(NodeMoveEnum.ChildOf, pNode)
+                                    cRow.Node.Level = pNode.Level + 1
                                     ' The database level is the grid level plus one. For example,
                                     ' a parent at grid level 1 gives the child grid level 2 and
                                     ' RegionLevel 3. If no parent row is found, RegionLevel is not
                                     ' written.
-                                    colList.AddFieldValue("RegionLevel", .Rows(e.Row).Node.Level + 1)
+                                    colList.AddFieldValue("RegionLevel", cRow.Node.Level + 1)
                                     Exit For
                                 End If
                             Next
@@ -251,7 +252,7 @@ ReStart:
         With flexRegions
             ' Row 0 is the header. An ID of 0 or null is the unsaved add row, which has nothing to
             ' delete.
-            If .Row > 0 And NullToZero(.Item(.Row, 0), 0) > 0 Then
+            If .Row > 0 AndAlso NullToZero(.Item(.Row, 0), 0) > 0 Then
                 If MessageBox.Show(myCaptions.ReadCaption("MSG_0006"), MyApp, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
                     ' Mark this record as locally deleted
                     Dim colList As New clsColumnList("PM_Region")
