@@ -173,9 +173,9 @@ Public Class frmSettings
             If cboScaleType2.SelectedIndex <> 0 Then
                 If cboScaleType2.Items.Count > 0 Then
                     cboScaleType2.SelectedIndex = 0
-                    cboScaleType2.Enabled = False
                 End If
             End If
+            cboScaleType2.Enabled = False
         Else
             cboScaleType2.Enabled = True
         End If
