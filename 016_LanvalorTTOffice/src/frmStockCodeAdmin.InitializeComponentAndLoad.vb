@@ -353,8 +353,10 @@ Partial Public Class frmStockCodeAdmin
             myReader.Close()
             Hourglass(False)
         Catch ex As SqlClient.SqlException
+            Hourglass(False)
             ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin FillCustomerCombo SqlException", eErrorLevel.Medium, "", False)
         Catch ex As Exception
+            Hourglass(False)
             ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin FillCustomerCombo", eErrorLevel.Medium, "", False)
         End Try
     End Sub
