@@ -262,6 +262,14 @@ Partial Public Class frmStockCodeAdmin
                         clsInsert.AddFieldValue(CStr(myGrid.Cols(e.Col).UserData), myGrid(e.Row, e.Col), False)
                     End If
 
+                    ' Carry any other columns already filled in on this row.
+
+                    For intCol As Integer = 3 To myGrid.Cols.Count - 1
+                        If intCol <> e.Col AndAlso SystemFunctions.IsNull(myGrid(e.Row, intCol)) = False Then
+                            clsInsert.AddFieldValue(CStr(myGrid.Cols(intCol).UserData), myGrid(e.Row, intCol), False)
+                        End If
+                    Next intCol
+
                     ' Save the ID of the row into the hidden first column of the grid.
 
                     myGrid(e.Row, 0) = clsInsert.ExecuteAppend(PMdb.cnn, "StockCodeID")
@@ -270,7 +278,7 @@ Partial Public Class frmStockCodeAdmin
 
                     myGrid(e.Row, "QAStatusID") = 1                                         ' Green.
                     ' These defaults are written into grid cells only. The insert above carried
-                    ' only StockTypeID, StockCode, Description and possibly the edited column.
+                    ' only StockTypeID, StockCode, Description and the row's other filled columns.
                     myGrid(e.Row, "ShowInProcurement") = True
                     myGrid(e.Row, "ShowInProduction") = True
                     myGrid(e.Row, "ShowInSales") = True
@@ -318,7 +326,7 @@ Partial Public Class frmStockCodeAdmin
         myGrid = flexCurrent
 
         ' Row 0 is the header. An ID of zero also rules out unsaved rows and the blank add row.
-        If myGrid.Row > 0 And SystemFunctions.NullToZero(myGrid(myGrid.Row, 0), 0) > 0 Then
+        If myGrid.Row > 0 AndAlso SystemFunctions.NullToZero(myGrid(myGrid.Row, 0), 0) > 0 Then
 
             ' Confirm before deleting.
 
