@@ -134,7 +134,7 @@ Partial Public Class frmStockCodeAdmin
 
     Private Sub FillFinalUnitCombo()
         Dim cmd As SqlClient.SqlCommand
-        Dim rdr As SqlClient.SqlDataReader
+        Dim rdr As SqlClient.SqlDataReader = Nothing
         Dim cbo As ListDictionary
 
         Try
@@ -151,12 +151,15 @@ Partial Public Class frmStockCodeAdmin
             Do While rdr.Read
                 cbo.Add(rdr("UnitID"), rdr("UnitName"))
             Loop
-            rdr.Close()
-            SystemFunctions.Hourglass(False)
         Catch ex As SqlClient.SqlException
             ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin FillFinalUnitCombo SqlException", eErrorLevel.ExceptionError)
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin FillFinalUnitCombo", eErrorLevel.ExceptionError)
+        Finally
+            If Not rdr Is Nothing Then
+                If Not rdr.IsClosed Then rdr.Close()
+            End If
+            SystemFunctions.Hourglass(False)
         End Try
     End Sub
 
