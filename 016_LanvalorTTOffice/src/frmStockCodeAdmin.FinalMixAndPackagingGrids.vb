@@ -232,15 +232,15 @@ Partial Public Class frmStockCodeAdmin
             ' Only one row may be the yield item: when this row is set, any other set row is
             ' cleared in the grid and in the database.
             If Me.flexFinalMix.Item(e.Row, "YieldStockCode") = True Then
-                ' Starts at 1 to skip the header row and stops before the last row, which is the
-                ' blank entry row when adding is enabled.
-                For ctr = 1 To Me.flexFinalMix.Rows.Count - 2
+                ' Starts at 1 to skip the header row and, when adding is enabled, stops before the
+                ' last row, which is then the blank entry row.
+                For ctr = 1 To Me.flexFinalMix.Rows.Count - IIf(UserGlobals.blnScreenAdd, 2, 1)
                     If Me.flexFinalMix.Item(ctr, "YieldStockCode") = True Then
                         cnt += 1
                     End If
                 Next
                 If cnt > 1 Then
-                    For ctr = 1 To Me.flexFinalMix.Rows.Count - 2
+                    For ctr = 1 To Me.flexFinalMix.Rows.Count - IIf(UserGlobals.blnScreenAdd, 2, 1)
                         If Me.flexFinalMix.Item(ctr, "YieldStockCode") = True And ctr <> e.Row Then
                             Me.flexFinalMix.Item(ctr, "YieldStockCode") = False
                             clmns = New clsColumnList("PM_StockCodeMix")
