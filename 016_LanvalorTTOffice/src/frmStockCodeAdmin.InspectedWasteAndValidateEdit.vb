@@ -52,11 +52,13 @@ Partial Public Class frmStockCodeAdmin
                     cols.AddFieldValue("StockCode", flex.Item(e.Row, 2), False)
                     cols.AddFieldValue("Description", flex.Item(e.Row, 3), False)
 
-                    ' Only the column just edited is added to the insert. Values typed earlier
-                    ' into other optional columns of the unsaved row are not part of it.
-                    If e.Col > 3 Then
-                        cols.AddFieldValue(flex.Cols(e.Col).UserData, flex.Item(e.Row, e.Col), False)
-                    End If
+                    ' Every optional column that holds a value on the unsaved row, including
+                    ' values typed earlier, is added to the insert.
+                    For intCol As Integer = 4 To flex.Cols.Count - 1
+                        If Not IsNull(flex.Item(e.Row, intCol)) Then
+                            cols.AddFieldValue(flex.Cols(intCol).UserData, flex.Item(e.Row, intCol), False)
+                        End If
+                    Next
 
                     ' Storing the new StockCodeID in column 0 sends later edits on this row
                     ' down the update path instead of inserting again.
@@ -168,9 +170,9 @@ Partial Public Class frmStockCodeAdmin
 
             flex.AutoSizeCol(e.Col)
 
-            ' Column 4 is StockCodeSubGroup, following the SELECT order. Zero is stored as
+            ' DefaultUnitID is a lookup column. Zero is stored as
             ' NULL.
-            If NullToZero(flex.Item(e.Row, 4), 0) = 0 Then flex.Item(e.Row, 4) = DBNull.Value
+            If NullToZero(flex.Item(e.Row, "DefaultUnitID"), 0) = 0 Then flex.Item(e.Row, "DefaultUnitID") = DBNull.Value
 
             Dim cols As New clsColumnList("PM_StockCode")
 
@@ -288,7 +290,7 @@ Partial Public Class frmStockCodeAdmin
                         " AND (PM_StockBatchItems.RecordStatus < 201)"
 
                     cmd = New SqlClient.SqlCommand(SQLString, PMdb.cnn)
-                    cmd.Parameters.AddWithValue("@StockCodeID", flex.Item(flex.Row, 0))
+                    cmd.Parameters.AddWithValue("@StockCodeID", NullToZero(flex.Item(flex.Row, 0), 0))
                     Dim intCount As Integer = NullToZero(cmd.ExecuteScalar, 0)
 
                     If intCount > 0 Then
