@@ -79,7 +79,7 @@ Partial Public Class frmStockCodeAdmin
                         cmdSub = New SqlClient.SqlCommand(strSub, PMdb.cnn)
                         cmdSub.Parameters.AddWithValue("@StockTypeID", StockTypeID)
                         ' An empty group is sent as NULL so that the unfiltered branch applies.
-                        cmdSub.Parameters.AddWithValue("@StockCodeGroup", ZeroLenToNull(.Item(e.Row, "StockCodeGroup").ToString))
+                        cmdSub.Parameters.AddWithValue("@StockCodeGroup", ZeroLenToNull(Convert.ToString(.Item(e.Row, "StockCodeGroup"))))
                         ' The reader shares the form's connection and is closed before any other
                         ' command runs on it.
                         rsSub = cmdSub.ExecuteReader()
