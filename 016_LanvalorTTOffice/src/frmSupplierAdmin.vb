@@ -450,7 +450,7 @@ GetParents:
 				If NullToZero(.Item(e.Row, "RegionID"), 0) = 0 Then .Item(e.Row, "RegionID") = Nothing
 
 				'E-mail address may have multiple addresses: always separate them with commas.....
-				.Item(e.Row, "EMail") = Replace(CStr(.Item(e.Row, "EMail")), ";", ",")
+				If Not IsNull(.Item(e.Row, "EMail")) Then .Item(e.Row, "EMail") = Replace(CStr(.Item(e.Row, "EMail")), ";", ",")
 
 				'Get the correct fieldname for the column
 				'----------------------------------------
@@ -562,7 +562,7 @@ GetParents:
 		' Pressing Delete on one of the lookup columns clears the value and saves the change.
 		'---------------------------------------------------------------------------------------------------------------------
 
-		If e.KeyCode = Keys.Delete And UserGlobals.blnScreenEdit Then
+		If e.KeyCode = Keys.Delete And blnCanEdit Then
 			With flexSuppliers
 				Select Case .Cols(.Col).Name
 					Case "ParentSupplierID", "PMFarmID", "CurrencyID", "CountryID"
