@@ -221,11 +221,13 @@ End Sub
                 ElseIf Not IsNull(.Item(e.Row, 1)) Then ' insert
                     myCol.AddFieldValue("SupplierID", cboSupplier.ID, False)
                     myCol.AddFieldValue("StockCodeID", .Item(e.Row, 1), False)
-                    ' When column 1 itself was edited, StockCodeID has already been added above
-                    ' and must not be added twice.
-                    If e.Col > 1 Then
-                        myCol.AddFieldValue(.Cols(e.Col).UserData, .Item(e.Row, e.Col), False)
-                    End If
+                    ' StockCodeID has already been added above, so the other cells of the row,
+                    ' including the default dates and values typed earlier, are added from column 2.
+                    For i As Integer = 2 To .Cols.Count - 1
+                        If Not IsNull(.Item(e.Row, i)) Then
+                            myCol.AddFieldValue(.Cols(i).UserData, .Item(e.Row, i), False)
+                        End If
+                    Next
                     ' Keeping the new key in column 0 sends later edits on this row to the update
                     ' branch instead of inserting again.
                     .Item(e.Row, 0) = myCol.ExecuteAppend(PMdb.cnn, "SupplierPriceID")
