@@ -467,6 +467,13 @@ Public Class frmUserAdmin
         End While
         dr.Close()
 
+        ' The group's row IDs are not kept on the nodes, so saving this user never changes the
+        ' group's own rows.
+        If cboUserGroup.ID() > 0 Then
+          ResetNodeIDs(tvPermissions.Nodes)
+          ResetNodeIDs(tvKiosk.Nodes)
+        End If
+
         ' Notifications are always read for the user's own UserID, even for group members, which
         ' matches SaveUser keeping type 10 rows out of the group delete.
         SystemGlobals.SQL = "SELECT * FROM PM_UserPermissions WHERE (UserID = @UserID AND PermissionType = 10)"
@@ -688,22 +695,16 @@ Public Class frmUserAdmin
             End If
           Next
 
-          If UserID = 0 Then
-            SystemGlobals.SQL = cols.BuildInsertCommand()
-          Else
+          If UserID <> 0 Then
             SystemGlobals.SQL = cols.BuildUpdateCommand("UserID = " & UserID, True)
+            cmd = New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
+            cmd.ExecuteNonQuery()
           End If
-          cmd = New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
-          cmd.ExecuteNonQuery()
 
           If UserID = 0 Then
-            ' The new user's ID is taken as the highest UserID in PM_User, and the permission rows
-            ' below are written against it.
-            SystemGlobals.SQL = "SELECT MAX(UserID) AS LastUser FROM PM_User"
-            cmd = New SqlCommand(SystemGlobals.SQL, Common.SystemGlobals.PMdb.cnn)
-            dr = cmd.ExecuteReader()
-            If dr.Read() Then UserID = CLng(dr("LastUser"))
-            dr.Close()
+            ' The new user is inserted here, and the permission rows below are written against the
+            ' ID of the inserted row.
+            UserID = cols.ExecuteAppend(Common.SystemGlobals.PMdb.cnn, "UserID")
           Else
             ' For an existing group member, the user's own button, menu and kiosk rows are deleted
             ' and the tree saves below are skipped. The group's rows apply instead, which is what
@@ -830,6 +831,9 @@ Public Class frmUserAdmin
                   End If
                 Else
                   If kioskNode.ID > 0 Then DeleteUserPermission(kioskNode.ID)
+                  For Each permNode As SystemClasses.TreeNodeID In kioskNode.Nodes
+                    If permNode.ID > 0 Then DeleteUserPermission(permNode.ID)
+                  Next
                 End If
               Next
             End With
@@ -936,7 +940,7 @@ Public Class frmUserAdmin
             Case "Active", "Terminated"
               ' A Boolean column is shown as check boxes.
               .Cols(i).DataType = GetType(Boolean)
-            Case "LoggedIn", "LoggedOut"
+            Case "LoggedIn", "LoggedOut", "Logged in", "Logged out", "Last logged in"
               .Cols(i).DataType = GetType(Date)
               .Cols(i).Format = LocalizationFunctions.DateTimeFormat()
           End Select
@@ -1026,7 +1030,7 @@ Public Class frmUserAdmin
 
   ''' <summary>
   ''' Inserts when pPermissionID is 0, otherwise updates that row, and returns the row's ID. It
-  ''' returns 0 when UserID is 0 or when an error is logged.
+  ''' returns 0 when UserID is 0. An error is logged and raised again.
   ''' </summary>
   Private Function SaveUserPermission(ByVal pPermissionID As Integer, ByVal pType As ePermissionType, ByVal pTitle As String, Optional ByVal pAllow As Boolean = True) As Integer
     Dim cols As clsColumnList
@@ -1046,6 +1050,7 @@ Public Class frmUserAdmin
       Return pPermissionID
     Catch ex As Exception
       Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmUserAdmin SaveUserPermission", eErrorLevel.Medium, "", False)
+      Throw
     End Try
   End Function
 
@@ -1062,6 +1067,13 @@ Public Class frmUserAdmin
     Catch ex As Exception
       Common.SystemGlobals.ErrLog.WriteToErrLog(ex, "frmUserAdmin DeleteUserPermission", eErrorLevel.Low, "", False)
     End Try
+  End Sub
+
+  Private Sub ResetNodeIDs(ByVal nodes As TreeNodeCollection)
+    For Each n As SystemClasses.TreeNodeID In nodes
+      n.ID = 0
+      ResetNodeIDs(n.Nodes)
+    Next
   End Sub
 
 End Class
