@@ -147,11 +147,9 @@ Public Class frmUserGroupsAdmin
                         cls.AddFieldValue("GroupCode", .Item(e.Row, "GroupCode"), False)
                         cls.AddFieldValue("GroupName", .Item(e.Row, "GroupName"), False)
                         ' Columns after GroupName (ManagerName, Manager) are not in the mandatory
-                        ' set, so the edited one is added here; earlier columns are already
-                        ' included.
-                        If e.Col > .Cols("GroupName").Index Then
-                            cls.AddFieldValue(CType(.Cols(e.Col).UserData, String), .Item(e.Row, e.Col), False)
-                        End If
+                        ' set, so they are added here with whatever the row already holds.
+                        cls.AddFieldValue("ManagerName", .Item(e.Row, "ManagerName"), False)
+                        cls.AddFieldValue("Manager", .Item(e.Row, "Manager"), False)
                         ' Storing the new ID makes this row an existing one, so further edits
                         ' update it, and a fresh blank row takes over new entries.
                         .Item(e.Row, 0) = cls.ExecuteAppend(Common.SystemGlobals.PMdb.cnn, "UserGroupID")
