@@ -68,7 +68,7 @@ Namespace My
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("Data Source=devserver2.example;Initial Catalog=ProduceManager_Shell;Persist Security Inf"& _ 
-            "o=True;User ID=ProduceManager;Password=<password>"),  _
+            "o=True"),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.ConnectionString)>  _
         Public ReadOnly Property ProduceManager_ShellConnectionString1() As String
             Get
@@ -101,7 +101,7 @@ Namespace My
         <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
          Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
          Global.System.Configuration.DefaultSettingValueAttribute("Data Source=devserver3.example;Initial Catalog=ProduceManager_Dist;Persist Security Info=Tru"& _ 
-            "e;User ID=ProduceManager;Password=<password>"),  _
+            "e"),  _
          Global.System.Configuration.SpecialSettingAttribute(Global.System.Configuration.SpecialSetting.ConnectionString)>  _
         Public ReadOnly Property ProduceManager_DistConnectionString1() As String
             Get
