@@ -71,6 +71,7 @@ Public Class frmFieldStockCodeAllocation
             FillSelectCropsGrid()
 
         Catch ex As Exception
+            blnRefilling = False
             ErrLog.WriteToErrLog(ex, "frmFieldStockCodeAllocation cboCrop_SelectedIndexChanged", eErrorLevel.ErrMessage, "", False)
         End Try
     End Sub
