@@ -904,10 +904,11 @@ Public Class frmHarvestAllocation
                 If row.Index = 0 Then Continue For
 
                 If lngConsignmentItemID = Nothing And NullToZero(row.Item(2)) > 0 Then
+                    lngConsignmentItemID = NullToZero(row.Item(2))
                     flexPrevious.Select(row.Index, 2)
                     BindConsignment()
                     Exit For
-                ElseIf row.Item(2) = lngConsignmentItemID Then
+                ElseIf lngConsignmentItemID <> Nothing AndAlso NullToZero(row.Item(2)) = lngConsignmentItemID Then
                     flexPrevious.Select(row.Index, 2)
                     BindConsignment()
                     Exit For
@@ -1112,6 +1113,7 @@ Public Class frmHarvestAllocation
                                         End If
                                     End If
                                 ElseIf sName = "Unconfirmed" Then
+                                    row(col) = dr.Item(col)
                                     If IsNull(dr.Item(col)) = True Then
                                         .SetCellStyle(row.Index, col, "Unconfirmed")
                                         ' Uses the frozen count at the time of this row, so 5 or 6
@@ -1193,6 +1195,7 @@ Public Class frmHarvestAllocation
                 If sColName = "Allocated" Then
                     If .GetData(e.Row, "Unconfirmed") = True Then
                         If MsgBox("A crop that you have chosen has an unconfirmed spray record outstanding, do you wish to proceed?", MsgBoxStyle.Question + MsgBoxStyle.YesNo, "Unconfirmed Record") = MsgBoxResult.No Then
+                            .SetData(e.Row, e.Col, Not CBool(.GetData(e.Row, e.Col)))
                             e.Cancel = True
                             Exit Sub
                         End If
