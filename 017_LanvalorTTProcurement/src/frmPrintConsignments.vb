@@ -61,13 +61,17 @@ Public Class frmPrintConsignments
                 ccmd.Parameters.AddWithValue("@DateTo", EndOfDate(dtpTo.Value))
             End If
             ccmd.CommandText = sCmd
-            ' Errors are only logged, so the report step below still runs against whatever rows
-            ' are staged for this user.
+            ' Errors are logged and end the preview, so no report runs against a partial or
+            ' earlier selection.
             ccmd.ExecuteNonQuery()
         Catch sqlex As SqlException
             ErrLog.WriteToErrLog(sqlex, "frmPrintConsignments btnPreview_Click SelectData SqlException", 2, "", False)
+            Hourglass(False)
+            Exit Sub
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click SelectData", 2, "", False)
+            Hourglass(False)
+            Exit Sub
         End Try
 
         Try
