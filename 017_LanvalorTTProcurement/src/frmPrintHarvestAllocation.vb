@@ -91,7 +91,7 @@ Public Class frmPrintHarvestAllocation
                                 "SELECT " & cboHarvestCrew.ID() & " AS SupplierID, @SupplierName AS SupplierName, " & gUserID & " AS UserID"
                 ' The parameter is added after the DELETE has run, on the same command reused for
                 ' the INSERT.
-                sqlCmd.Parameters.AddWithValue("@SupplierName", cboHarvestCrew.SelectedText)
+                sqlCmd.Parameters.AddWithValue("@SupplierName", cboHarvestCrew.Text)
             End If
 
             sqlCmd.CommandText = cmdPopTmpSel
