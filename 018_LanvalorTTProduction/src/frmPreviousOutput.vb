@@ -118,6 +118,7 @@ Public Class frmPreviousOutput
                 Dim myNewFrm As New Lanvalor.TT.StockControl.frmProductionAccept
                 myNewFrm.OutputID = .GetData(.Row, 0)
                 myNewFrm.ShowDialog()
+                myNewFrm.Dispose()
                 ' This form closes once the accept dialog returns, whatever its result.
                 Close()
             End If
