@@ -422,7 +422,7 @@ Public Class frmProductionIn
                     End If
                     If dr.IsClosed = False Then dr.Close()
 
-                    If NullToZero(PMdb.DLookup("ProductionJobCertificateID", "PM_ProductionJobCertificate", "ProductionJobID=" & cboProductionJob.ID), 0) > 0 Then
+                    If intStockBatchID > 0 AndAlso NullToZero(PMdb.DLookup("ProductionJobCertificateID", "PM_ProductionJobCertificate", "ProductionJobID=" & cboProductionJob.ID), 0) > 0 Then
                         cmd = New System.Data.SqlClient.SqlCommand
                         With cmd
                             .Connection = PMdb.cnn
@@ -764,9 +764,9 @@ Public Class frmProductionIn
 
     Private Sub ReturnProduct()
         Try
-            ' This replaces the batch field that btnLogProduction_Click books from. flexUnits is
-            ' not reloaded here.
-            batch = New clsStockBatch
+            ' This uses its own batch, so the batch that btnLogProduction_Click books from stays
+            ' loaded. flexUnits is not reloaded here.
+            Dim batch As New clsStockBatch
             ' The barcode comes from the selected row of the previous bookings grid.
             If batch.BatchExists(flexInfo.Rows(flexInfo.RowSel)("barcode").ToString) Then
                 Dim myDialog As New frmReturnDialog
@@ -823,11 +823,11 @@ Public Class frmProductionIn
             Dim cmd As New SqlCommand(strSQL, PMdb.cnn)
             With cmd
                 .Parameters.AddWithValue("@StockItemID", item.StockItemID)
-                .Parameters.AddWithValue("@Quantity", quantity)
+                .Parameters.AddWithValue("@Quantity", CDbl(quantity))
                 ' Types below Units are weighed, so their quantity is also their net weight. Other
                 ' types get no net weight.
                 If item.StockTypeID < clsStockItem.eStockType.Units Then
-                    .Parameters.AddWithValue("@NetWeight", quantity)
+                    .Parameters.AddWithValue("@NetWeight", CDbl(quantity))
 
                 Else
                     .Parameters.AddWithValue("@NetWeight", DBNull.Value)
@@ -904,7 +904,7 @@ Public Class frmProductionIn
                 If IsNumeric(.Editor.Text) = False Then
                     MsgBox(myCaptions.ReadCaption("MSG_0014"), MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, MyApp)
                     e.Cancel = True
-                ElseIf Val(.Editor.Text) > .GetData(e.Row, e.Col + 1) Then
+                ElseIf CDbl(.Editor.Text) > .GetData(e.Row, e.Col + 1) Then
                     MsgBox(myCaptions.ReadCaption("MSG_0039"), MsgBoxStyle.Critical + MsgBoxStyle.OkOnly, MyApp)
                     e.Cancel = True
                 End If
