@@ -172,7 +172,6 @@ Public Class frmProductionJobSelect
             If Not rsJob.IsClosed Then rsJob.Close()
 
             ' OK, create the new job
-            DialogResult = Windows.Forms.DialogResult.OK
 
             ' Add the row to the database with given date and time
             With New Common.clsColumnList("PM_ProductionJobLine")
@@ -185,6 +184,7 @@ Public Class frmProductionJobSelect
             End With
 
             ' Done
+            DialogResult = Windows.Forms.DialogResult.OK
             Me.Close()
 
         Catch ex As Exception
