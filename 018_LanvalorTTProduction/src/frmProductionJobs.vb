@@ -294,6 +294,7 @@ Public Class frmProductionJobs
             End If
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmProductionJobs SaveOrder", eErrorLevel.err_SQL, "", False)
+            Exit Sub
         End Try
 
         Try
@@ -321,7 +322,11 @@ Public Class frmProductionJobs
                         End If
                     ElseIf TypeOf ctrl Is DateTimePicker Then
                         dtp = CType(ctrl, DateTimePicker)
-                        colList.AddFieldValue(strTag, dtp.Value, False)
+                        If dtp.ShowCheckBox And Not dtp.Checked Then
+                            colList.AddFieldValue(strTag, DBNull.Value, False)
+                        Else
+                            colList.AddFieldValue(strTag, dtp.Value, False)
+                        End If
                     ElseIf TypeOf ctrl Is RentaRio.FlatComboBox Then
                         cbo = CType(ctrl, RentaRio.FlatComboBox)
                         If Not cbo.SelectedIndex = -1 Then
@@ -946,7 +951,7 @@ Public Class frmProductionJobs
 
     Private Sub cboShowStatus_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboShowStatus.SelectedIndexChanged
         FillPreviousGrid()
-        If cboShowStatus.ID > 0 Then
+        If cboShowStatus.ID > 0 And gProductionID = 0 Then
             ' cboShowStatus has an extra "all" entry at index 0, so its index minus one is the
             ' same status in cboStatus.
             cboStatus.SelectedIndex = cboShowStatus.SelectedIndex - 1
@@ -961,11 +966,12 @@ Public Class frmProductionJobs
         ' one.
         gProductionID = 0
         BindOrder()
-        Dim frmCopy As New frmCopyJobFromSales
-        frmCopy.ShowDialog()
-        If frmCopy.DialogResult = Windows.Forms.DialogResult.OK Then
-            CopyFromSalesOrder(frmCopy.cboSalesOrder.ID())
-        End If
+        Using frmCopy As New frmCopyJobFromSales
+            frmCopy.ShowDialog()
+            If frmCopy.DialogResult = Windows.Forms.DialogResult.OK Then
+                CopyFromSalesOrder(frmCopy.cboSalesOrder.ID())
+            End If
+        End Using
     End Sub
 
     Private Sub CopyFromSalesOrder(ByVal SalesOrderID As Integer)
