@@ -58,12 +58,12 @@ Public Class frmProductionOut
             GridFunctions.FormatGrid(flexInfo, False, False, True)
             ' Setting the remembered location here raises cboLocation_SelectedIndexChanged, so
             ' lines, store and possibly the current job are loaded before the lines below run.
-            FillLocationCombo()
             FillUnitCombos()
+            FillLocationCombo()
 
             ' This runs after the location change above may have set Accept from the job status,
-            ' and overrides it with the screen add permission.
-            btnAccept.Enabled = UserGlobals.blnScreenAdd
+            ' and also requires the screen add permission.
+            btnAccept.Enabled = btnAccept.Enabled AndAlso UserGlobals.blnScreenAdd
 
             lngQuantity = AppGlobals.myConfig.GetSetting(clsConfig.eOptionID.ProductionOutputQuantityType)
             ' Setting value 1 allows only Return output; Final is disabled for the whole session,
@@ -284,8 +284,9 @@ Public Class frmProductionOut
                     ' On a match the loop exits with myItem holding that entry. It is selected
                     ' after FillInfoGrid, which also fires the unit change handler that resets the
                     ' quantity to the unit's DefaultCount.
-                    For Each myItem In cboUnitType.Items
-                        If myItem.ID = sdrJob("UnitStockCodeID") Then
+                    For Each unitItem As RentaRio.FlatComboBoxItem In cboUnitType.Items
+                        If unitItem.ID = sdrJob("UnitStockCodeID") Then
+                            myItem = unitItem
                             Exit For
                         End If
                     Next
@@ -1312,7 +1313,7 @@ Exit_cmdAccept_Click:
                     sngWeight = SystemFunctions.GetWeightFromText(strInstring)
                 End If
 
-                txtGrossWeight.Text = sngWeight.ToString
+                SetGrossWeightText(sngWeight.ToString)
 
                 ' Only a positive weight ends monitoring and closes the port; zero or negative
                 ' readings keep listening, and an empty read clears the gross weight.
@@ -1321,7 +1322,7 @@ Exit_cmdAccept_Click:
                     blnMonitorCOMPort = False
                 End If
             Else
-                txtGrossWeight.Text = ""
+                SetGrossWeightText("")
             End If
 
         Catch ex As Exception
@@ -1329,6 +1330,14 @@ Exit_cmdAccept_Click:
             COMScales.Close()
         End Try
 
+    End Sub
+
+    Private Sub SetGrossWeightText(ByVal strText As String)
+        If txtGrossWeight.InvokeRequired Then
+            txtGrossWeight.BeginInvoke(New Action(Of String)(AddressOf SetGrossWeightText), strText)
+        Else
+            txtGrossWeight.Text = strText
+        End If
     End Sub
 
 
