@@ -838,7 +838,7 @@ Public Class frmProductionWaste
                 Else
                     f = SystemFunctions.GetWeightFromText(data)
                 End If
-                txtGrossWeight.Text = f.ToString()
+                SetGrossWeightText(f.ToString())
                 ' Only a positive reading closes the port and ends monitoring. Zero or negative
                 ' readings keep listening, and each one overwrites the gross weight.
                 If f > 0 Then
@@ -846,7 +846,7 @@ Public Class frmProductionWaste
                     blnMonitorCOMPort = False
                 End If
             Else
-                txtGrossWeight.Text = ""
+                SetGrossWeightText("")
 
             End If
 
@@ -856,6 +856,13 @@ Public Class frmProductionWaste
             COMScales.Close()
         End Try
 
+    End Sub
+    Private Sub SetGrossWeightText(ByVal strText As String)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Action(Of String)(AddressOf SetGrossWeightText), strText)
+        Else
+            txtGrossWeight.Text = strText
+        End If
     End Sub
     Private Sub lnkGrossWeight_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkGrossWeight.LinkClicked
         Try
