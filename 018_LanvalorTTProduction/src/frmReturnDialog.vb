@@ -189,6 +189,8 @@ Private Sub GetProductionInputDetails()
         End If
     Catch Ex As Exception
         SystemGlobals.ErrLog.WriteToErrLog(Ex, "frmReturnDialog GetProductionInputDetails", eErrorLevel.Critical, "", False)
+        m_szReturnQuantity = 0
+        Me.DialogResult = DialogResult.Cancel
     Finally
         ' Runs even when the query fails, so the cursor is restored.
         SystemFunctions.Hourglass(False)
