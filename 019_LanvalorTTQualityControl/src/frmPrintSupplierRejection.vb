@@ -46,6 +46,7 @@ Public Class frmPrintSupplierRejection
             strQA = "SELECT * FROM APP_QAAction WHERE SupplierRejectionReport = 1"
             cmdQA = New SqlClient.SqlCommand(strQA, PMdb.cnn)
             rdrQA = cmdQA.ExecuteReader
+            Try
             If rdrQA.HasRows Then
                 Do While rdrQA.Read
                     ch = New ListViewItemID
@@ -54,8 +55,10 @@ Public Class frmPrintSupplierRejection
                     lstActions.Items.Add(ch, True)
                 Loop
             End If
+            Finally
             ' The reader is closed so that later commands can use the same PMdb connection.
             If Not rdrQA.IsClosed Then rdrQA.Close()
+            End Try
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmPrintSupplierRejection_Load", Common.eErrorLevel.Warning)
@@ -115,8 +118,12 @@ Public Class frmPrintSupplierRejection
 
         Catch ex As SqlClient.SqlException
             ErrLog.WriteToErrLog(ex, "frmPrintSupplierRejection btnPreview_Click SelectData SqlException", Common.eErrorLevel.Warning)
+            Hourglass(False)
+            Exit Sub
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmPrintSupplierRejection btnPreview_Click SelectData", Common.eErrorLevel.Warning)
+            Hourglass(False)
+            Exit Sub
         End Try
 
         Try
