@@ -167,7 +167,9 @@ Public Class frmRejectAdmin
                     ' Insert new record
                     '----------------------------------------------------------------------------------------------------
                 ElseIf Not IsNull(.Item(e.Row, 1)) Then
-                    colList.AddFieldValue(.Cols(e.Col).Name, .Item(e.Row, e.Col))
+                    For c1 As Integer = 1 To .Cols.Count - 1
+                        If Not IsNull(.Item(e.Row, c1)) Then colList.AddFieldValue(.Cols(c1).Name, .Item(e.Row, c1))
+                    Next
                     ' Storing the new ID in the hidden column makes later edits on this row take
                     ' the update branch instead of inserting again.
                     .Item(e.Row, 0) = colList.ExecuteAppend(PMdb.cnn, "ArrivalQADefectID")
