@@ -378,7 +378,7 @@ Public Class frmRejectWeights
                     ' reject weight change takes precedence: if crates also changed on the row,
                     ' only the QA action is recorded and no crate adjustment is made.
                     If (SystemFunctions.NullToZero(flexItems(myRow, "Closed"), 0) = 0) And SystemFunctions.NullToZero(flexItems(myRow, "StockBatchID"), 0) <> 0 Then
-                        If flexItems(myRow, "ORGRejectWeight") <> flexItems(myRow, "Reject Weight") Then
+                        If SystemFunctions.NullToZero(flexItems(myRow, "ORGRejectWeight"), 0) <> SystemFunctions.NullToZero(flexItems(myRow, "Reject Weight"), 0) Then
                             myColList = New clsColumnList("PM_StockBatchQAAction")
                             myColList.AddFieldValue("StockBatchID", flexItems(myRow, "StockBatchID"), False)
                             myColList.AddFieldValue("QAActionID", 5, False) ' allows a negative adjustment
@@ -388,23 +388,26 @@ Public Class frmRejectWeights
                             ' Quantity is original minus new reject weight, and the percentage is
                             ' that over the original. For example, 10 to 7 gives 3 and 0.3. A rise
                             ' in reject weight gives negative values.
-                            myColList.AddFieldValue("StockQuantity", flexItems(myRow, "ORGRejectWeight") - flexItems(myRow, "Reject Weight"), False)
-                            myColList.AddFieldValue("StockPercentage", ((flexItems(myRow, "ORGRejectWeight") - flexItems(myRow, "Reject Weight")) / flexItems(myRow, "ORGRejectWeight")), False)
+                            myColList.AddFieldValue("StockQuantity", SystemFunctions.NullToZero(flexItems(myRow, "ORGRejectWeight"), 0) - SystemFunctions.NullToZero(flexItems(myRow, "Reject Weight"), 0), False)
+                            myColList.AddFieldValue("StockPercentage", ((SystemFunctions.NullToZero(flexItems(myRow, "ORGRejectWeight"), 0) - SystemFunctions.NullToZero(flexItems(myRow, "Reject Weight"), 0)) / SystemFunctions.NullToZero(flexItems(myRow, "ORGRejectWeight"), 0)), False)
                             ArrivalQAActionID = myColList.ExecuteAppend(SystemGlobals.PMdb.cnn, "StockQAActionID")
                             ' we now need to record the movements applied to the stock batch by the action just created
                             ' this means we need to know what the new action ID is
                             myStockBatch = New clsStockBatch
                             myStockItem = New clsStockItem(CInt(SystemFunctions.NullToZero(SystemGlobals.PMdb.DLookup("StockItemID", "PM_StockBatchItems", "StockBatchID=" & CInt(flexItems(myRow, "StockBatchID")) & " AND StockCodeID=" & CInt(flexItems(myRow, "StockCodeID")) & " AND RecordStatus < 201"))))
                             myStockItem.AddMovement(eMovementSource.QAAction, ArrivalQAActionID, Date.MinValue, "", "")
-                        ElseIf flexItems(myRow, "ORGRejectCrates") <> flexItems(myRow, "Reject Crates") Then
+                        ElseIf SystemFunctions.NullToZero(flexItems(myRow, "ORGRejectCrates"), 0) <> SystemFunctions.NullToZero(flexItems(myRow, "Reject Crates"), 0) Then
                             myStockBatchAdj = New clsStockBatch
                             myStockItemAdj = New clsStockItem(CInt(SystemFunctions.NullToZero(SystemGlobals.PMdb.DLookup("StockItemID", "PM_StockBatchItems", "StockBatchID=" & CInt(flexItems(myRow, "StockBatchID")) & " AND StockCodeID=" & CInt(flexItems(myRow, "StockCodeID")) & " AND RecordStatus < 201"))))
                             ' Adjusts by original crates minus new crates, so 5 to 3 gives 2.
-                            myStockItemAdj.AddAdjustment(CSng(flexItems(myRow, "ORGRejectCrates") - flexItems(myRow, "Reject Crates")),
+                            myStockItemAdj.AddAdjustment(CSng(SystemFunctions.NullToZero(flexItems(myRow, "ORGRejectCrates"), 0) - SystemFunctions.NullToZero(flexItems(myRow, "Reject Crates"), 0)),
                                                      0, "From Reject Weight", eMovementSource.RejectWeights, 0, "")
                         End If
 
                     End If
+                    flexItems(myRow, "ORGRejectCrates") = flexItems(myRow, "Reject Crates")
+                    flexItems(myRow, "ORGGrossWeight") = flexItems(myRow, "Gross Weight")
+                    flexItems(myRow, "ORGRejectWeight") = flexItems(myRow, "Reject Weight")
                 End If
             Next
 
