@@ -288,7 +288,7 @@ Public Class frmStockQAStatus
                             CStr(gUserID) & " AS UserID"
                     ' The command that ran the DELETE is reused here; only this branch needs the
                     ' parameter.
-                    cmnd.Parameters.AddWithValue("@SelectedText", .SelectedText)
+                    cmnd.Parameters.AddWithValue("@SelectedText", .Text)
                 End If
             End With
 
@@ -444,6 +444,7 @@ Public Class frmStockQAStatus
         Dim objActionType As RentaRio.FlatComboBoxItem
         Dim objColList As clsColumnList
         Dim intStockActionID As Integer
+        Dim intSelectedRow As Integer
         Dim sngStockPercentage As Single
         Dim objStockBatch As clsStockBatch
         Dim objStock As clsStockItem
@@ -465,20 +466,24 @@ Public Class frmStockQAStatus
             txtComments.Focus()
         Else
             ' The quantity box is only visible for a fail action with exactly one ticked row. Its
-            ' value is checked against TotalQuantity of the grid's current row.
+            ' value is checked against TotalQuantity of the ticked row.
             If txtQuantity.Visible Then
+                intSelectedRow = flexStock.Row
+                For intCount = 1 To flexStock.Rows.Count - 1
+                    If CBool(flexStock.Rows(intCount).Item(0)) Then intSelectedRow = intCount
+                Next
                 'If single row only is selected then check for logic validation
                 'for number to replace else ignore
                 If NullToZero(txtQuantity.Text, 0) = 0 Then
                     'If txt = 0 then for a single line selected it is not valid
-                    If NullToZero(NullToZero(flexStock.Item(flexStock.Row, "TotalQuantity"), 0), 0) > 0 Then
+                    If NullToZero(NullToZero(flexStock.Item(intSelectedRow, "TotalQuantity"), 0), 0) > 0 Then
                         MessageBox.Show(myCaptions.ReadCaption("MSG_0014"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         txtQuantity.Focus()
                         Exit Sub
                     End If
                 Else
                     'txt must be less than total quantity to be valid
-                    If NullToZero(txtQuantity.Text, 0) > NullToZero(flexStock.Item(flexStock.Row, "TotalQuantity"), 0) Then
+                    If NullToZero(txtQuantity.Text, 0) > NullToZero(flexStock.Item(intSelectedRow, "TotalQuantity"), 0) Then
                         MessageBox.Show(myCaptions.ReadCaption("MSG_0039"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         txtQuantity.Focus()
                         Exit Sub
