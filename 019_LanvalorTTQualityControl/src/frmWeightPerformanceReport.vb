@@ -71,6 +71,7 @@ Public Class frmWeightPerformanceReport
                         .ReportSize = New clsCustomReportSize
                         .ViewReport(cmd, "rptWeightPerformance", Me)
                     Catch ex As Exception
+                        ErrLog.WriteToErrLog(ex, "frmWeightPerformance btnPreview_Click Debug")
                     End Try
                 Else
                     .LoadReportFile("Lanvalor.TT.QualityControl", "rptWeightPerformance.xml")
