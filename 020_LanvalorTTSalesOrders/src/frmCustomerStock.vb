@@ -114,6 +114,7 @@ Public Class frmCustomerStock
 
             ' Decimal places used to format every quantity column in the grid.
             StockQuantityDecimals = myConfig.GetSetting(clsConfig.eOptionID.StockQuantityDecimals)
+            ReadOnlyStyle.Format = NumberFormat(StockQuantityDecimals)
 
             ' blnBinding is cleared before the order combo is filled. bIsLoading is still True
             ' here, so the combo change handlers do nothing yet.
@@ -277,7 +278,7 @@ Public Class frmCustomerStock
 
                 sdrAlloc = cmdSO.ExecuteReader
 
-                If sdrAlloc.HasRows Then
+                If sdrAlloc.FieldCount > 0 Then
                     For i = 0 To sdrAlloc.FieldCount - 1
                         Debug.Print(CStr(.Cols(i).UserData))
                         r(i) = myCaptions.ReadDBCaption(sdrAlloc.GetName(i))
@@ -467,8 +468,8 @@ Public Class frmCustomerStock
     ''' <summary>
     ''' Each edited cell is saved at once. OrderRef goes to PM_SalesOrder for the order that
     ''' owns the row's SalesItemID, and SOID stays 0 if none is found. Every other column goes
-    ''' to PM_CustomerStock. If a save throws, the error is only logged and the grid keeps the
-    ''' edited value.
+    ''' to PM_CustomerStock. If a save throws, the error is logged, the user is told, and the
+    ''' grid keeps the edited value.
     ''' </summary>
     Private Sub flexDispatch_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles flexItems.AfterEdit
         Try
@@ -530,6 +531,7 @@ Public Class frmCustomerStock
 
         Catch Ex As Exception
             ErrLog.WriteToErrLog(Ex, "frmEnterHarvestData flexHarvest_AfterEdit", eErrorLevel.Minor, "", False)
+            MessageBox.Show("An error has occurred. Please refresh grid before continuing", MyApp, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
     End Sub
 
@@ -790,6 +792,10 @@ Public Class frmCustomerStock
             ErrLog.WriteToErrLog(exSQL, "frmCustomerStock FillInvoiceNumberCombo SqlException", eErrorLevel.Serious, "", False)
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmCustomerStock FillInvoiceNumberCombo", eErrorLevel.Serious, "", False)
+        Finally
+            If (sdrInvoiceNums Is Nothing) = False Then
+                If sdrInvoiceNums.IsClosed = False Then sdrInvoiceNums.Close()
+            End If
         End Try
     End Sub
 
