@@ -64,7 +64,7 @@ Public Class frmPrintSalesOrders
                 strSQL = "INSERT INTO TEMP_Selected (SelectedID, SelectedText, UserID) " & _
                           "SELECT @SelectedID AS SupplierID, @SelectedText AS SupplierName, @UserID AS UserID"
                 cmd.Parameters.AddWithValue("@SelectedID", cboCustomer.ID())
-                cmd.Parameters.AddWithValue("@SelectedText", cboCustomer.SelectedText)
+                cmd.Parameters.AddWithValue("@SelectedText", cboCustomer.Text)
             End If
 
             cmd.CommandText = strSQL
@@ -73,9 +73,13 @@ Public Class frmPrintSalesOrders
         Catch SQLexc As SqlException
 
             SystemGlobals.ErrLog.WriteToErrLog(SQLexc, "frmPrintSalesOrders btnPreview_Click SelectData SqlException", eErrorLevel.ErrorLevel_Error, "", False)
+            SystemFunctions.Hourglass(False)
+            Exit Sub
 
         Catch exc As Exception
             SystemGlobals.ErrLog.WriteToErrLog(exc, "frmPrintSalesOrders btnPreview_Click SelectData", eErrorLevel.ErrorLevel_Error, "", False)
+            SystemFunctions.Hourglass(False)
+            Exit Sub
         End Try
 
         Try
