@@ -55,6 +55,7 @@ Partial Public Class frmSalesForecast
             ' This reader holds the shared connection until it is closed, so the close below must
             ' come before any later query on PMdb.cnn.
             dtrSource = objcmd.ExecuteReader
+            Try
             With lstCustomers
                 .Items.Clear()
                 ' With no customers the list is simply left empty.
@@ -70,7 +71,9 @@ Partial Public Class frmSalesForecast
                     .EndUpdate()
                 End If
             End With
-            dtrSource.Close()
+            Finally
+                dtrSource.Close()
+            End Try
 
             'Fill the combo...
             With cboFunctions
