@@ -308,11 +308,11 @@ Partial Public Class frmSalesForecast
                                 ' full DateTime values instead.
                                 If (CDate(flexForecast.Cols(iCol).UserData).ToShortDateString = CDate(r.Item("DateRequired")).ToShortDateString) Then
                                     ' Values are added to what the cell already holds. Several
-                                    ' result rows for the same customer, item and day add up, and
-                                    ' this includes UnitPrice.
+                                    ' result rows for the same customer, item and day add up,
+                                    ' except UnitPrice, which keeps the last row's value.
                                     row(iCol) += SystemFunctions.NullToZero(r.Item("QuantityOrdered"), 0)
                                     row(iCol + 1) += SystemFunctions.NullToZero(r.Item("UnitQuantity"), 0)
-                                    row(iCol + 2) += SystemFunctions.NullToZero(r.Item("UnitPrice"), 0)
+                                    row(iCol + 2) = SystemFunctions.NullToZero(r.Item("UnitPrice"), 0)
                                     row(iCol + 3) += SystemFunctions.ConvString(r.Item("ItemRef"))
                                     Exit For
                                 End If
