@@ -81,7 +81,7 @@ Partial Public Class frmSalesForecast
 
                     If SalesOrderID > 0 Then
 
-                        SalesItemID = NullToZero(PMdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & SalesOrderID & " AND (StockCodeID=" & StockCodeID & " OR " & StockCodeID & " =0) AND (CustomerID=" & CustomerID & " OR " & CustomerID & "=0) "), 0)
+                        SalesItemID = NullToZero(PMdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & SalesOrderID & " AND (StockCodeID=" & StockCodeID & " OR " & StockCodeID & " =0) AND (DepotID=" & CustomerID & " OR " & CustomerID & "=0) "), 0)
                         ' Always call the "Edit" Customer Grid
                         SalesItemsColList = New clsColumnList("PM_SalesOrderItems")
                         SalesItemsColList.AddFieldValue("ItemRef", ConvString(flexForecast.Item(pRow, pCol)), False)
@@ -111,7 +111,7 @@ Partial Public Class frmSalesForecast
                             If PrevSalesOrderID = 0 Then OrdersColList.AddFieldValue("RecordStatus", RSEnum.rsUpdated, False)
                             OrdersColList.ExecuteUpdate(PMdb.cnn, "SalesOrderID=" & SalesOrderID, True)
 
-                            SalesItemID = NullToZero(PMdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & SalesOrderID & " AND (StockCodeID=" & StockCodeID & " OR " & StockCodeID & " =0) AND (CustomerID=" & CustomerID & " OR " & CustomerID & "=0) "), 0)
+                            SalesItemID = NullToZero(PMdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & SalesOrderID & " AND (StockCodeID=" & StockCodeID & " OR " & StockCodeID & " =0) AND (DepotID=" & CustomerID & " OR " & CustomerID & "=0) "), 0)
 
                         Else
 
