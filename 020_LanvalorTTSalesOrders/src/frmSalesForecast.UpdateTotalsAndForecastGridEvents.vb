@@ -222,6 +222,11 @@ Partial Public Class frmSalesForecast
                             nCost = NullToZero(.Item(.Row, .Col - 1), 0)
                             nRef = NullToZero(.Item(.Row, .Col), 0)
                             sRef = ConvString(.Item(.Row, .Col + 1))
+                        Case "Ref"
+                            nQty = NullToZero(.Item(.Row, .Col - 3), 0)
+                            nCost = NullToZero(.Item(.Row, .Col - 2), 0)
+                            nRef = NullToZero(.Item(.Row, .Col - 1), 0)
+                            sRef = ConvString(.Item(.Row, .Col))
                     End Select
                     Dim N As Integer
                     N = .Col
