@@ -124,7 +124,7 @@ Partial Public Class frmSalesForecast
                                     Case 0
                                         If dbReader(intFld) = Date.Today Then blnIsToday = True
                                     Case 1
-                                        If dbReader(intFld) = DatePart(DateInterval.WeekOfYear, Date.Today) Then blnIsToday = True
+                                        If dbReader(intFld) = GetWeekNo(Date.Today) Then blnIsToday = True
                                     Case 2
                                         If dbReader(intFld) = DatePart(DateInterval.Weekday, Date.Today) Then blnIsToday = True
                                 End Select
@@ -297,9 +297,9 @@ Partial Public Class frmSalesForecast
 
                     frmMix.FinalStockCodeID = .Item(intRow, "StockCodeID")
                     Dim intCustomerID As Integer
-                    ' With more than one customer checked, 0 is passed instead of a single
+                    ' Unless exactly one customer is checked, 0 is passed instead of a single
                     ' customer ID.
-                    If lstCustomers.CheckedItems.Count > 1 Then
+                    If lstCustomers.CheckedItems.Count <> 1 Then
                         intCustomerID = 0
                     Else
                         Dim mySelectedCustomer As ListViewItemID = CType(lstCustomers.CheckedItems(0), ListViewItemID)
@@ -308,6 +308,7 @@ Partial Public Class frmSalesForecast
                     frmMix.CustomerID = intCustomerID
                     frmMix.CurrentDate = dtpFrom.Value
                     frmMix.ShowDialog()
+                    frmMix.Dispose()
 
                 End If
             End If
