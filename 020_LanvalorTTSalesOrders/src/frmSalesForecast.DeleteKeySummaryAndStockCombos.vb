@@ -95,7 +95,7 @@ Partial Public Class frmSalesForecast
                                     ' item matches any value.
                                     iOrderID = NullToZero(pmdb.DLookup("SalesOrderID", "VW_SalesOrders", "OrderStatus=2 AND (CustomerID=" & iCustomerID & " OR " & iCustomerID & "=0) AND (StockCodeID=" & iStockCodeID & " OR " & iStockCodeID & "=0) AND dbo.FNC_TrimDate(DateRequired) = " & SQLDate(CDate(.Cols(flexForecast.Col).UserData), True)), 0)
                                     If iOrderID > 0 Then
-                                        iItemID = NullToZero(pmdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & iOrderID & " AND (StockCodeID=" & iStockCodeID & " OR " & iStockCodeID & " =0) AND CustomerID=" & iCustomerID & " OR " & iCustomerID & "=0 "), 0)
+                                        iItemID = NullToZero(pmdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & iOrderID & " AND (StockCodeID=" & iStockCodeID & " OR " & iStockCodeID & " =0) AND (CustomerID=" & iCustomerID & " OR " & iCustomerID & "=0) "), 0)
                                         oItem = New Lanvalor.TT.Common.clsColumnList("PM_SalesOrderItems")
                                         oItem.AddFieldValue("ItemRef", ConvString(flexForecast(iRow, flexForecast.Col)), False)
                                         ' The item gets the copied ItemRef and RecordStatus 20.
@@ -107,7 +107,7 @@ Partial Public Class frmSalesForecast
                                     ' this customer, stock item and date.
                                     iForecastOrderID = NullToZero(pmdb.DLookup("SalesOrderID", "VW_SalesOrders", "OrderStatus=1 AND (DepotID=" & iCustomerID & " OR " & iCustomerID & "=0) AND (StockCodeID=" & iStockCodeID & " OR " & iStockCodeID & "=0) AND dbo.FNC_TrimDate(DateRequired) = " & SQLDate(CDate(.Cols(flexForecast.Col).UserData), True)), 0)
                                     If iForecastOrderID > 0 Then
-                                        iItemID = NullToZero(pmdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & iForecastOrderID & " AND (StockCodeID=" & iStockCodeID & " OR " & iStockCodeID & " =0) AND CustomerID=" & iCustomerID & " OR " & iCustomerID & "=0 "), 0)
+                                        iItemID = NullToZero(pmdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & iForecastOrderID & " AND (StockCodeID=" & iStockCodeID & " OR " & iStockCodeID & " =0) AND (DepotID=" & iCustomerID & " OR " & iCustomerID & "=0) "), 0)
                                         oItem = New Lanvalor.TT.Common.clsColumnList("PM_SalesOrderItems")
                                         oItem.AddFieldValue("ItemRef", ConvString(flexForecast(iRow, flexForecast.Col)), False)
                                         oItem.AddFieldValue("RecordStatus", 20, False)
@@ -148,8 +148,8 @@ Partial Public Class frmSalesForecast
             iCount = 0
             ' A single selected cell clears the three boxes.
             If flexForecast.Row - flexForecast.RowSel <> 0 Or flexForecast.Col - flexForecast.ColSel <> 0 Then
-                For iCol = flexForecast.Col To flexForecast.ColSel
-                    For iRow = flexForecast.Row To flexForecast.RowSel
+                For iCol = Min(flexForecast.Col, flexForecast.ColSel) To Max(flexForecast.Col, flexForecast.ColSel)
+                    For iRow = Min(flexForecast.Row, flexForecast.RowSel) To Max(flexForecast.Row, flexForecast.RowSel)
                         Debug.Print(flexForecast.GetData(iRow, iCol))
                         If IsNumeric(flexForecast.GetData(iRow, iCol)) Then
                             iSum2 = iSum2 + flexForecast.GetData(iRow, iCol)
