@@ -237,8 +237,8 @@ Public Class frmViewSalesForecast
                 strSQL = strSQL & " ORDER BY " & .Cols(1).Name & ", " & .Cols(3).Name & ", OrderDate"
 
                 Dim sqlNominalCode As New SqlCommand(strSQL, PMdb.cnn)
-                sqlNominalCode.Parameters.AddWithValue("@DateFrom", dtpFrom.Value)
-                sqlNominalCode.Parameters.AddWithValue("@DateTo", EndOfDate(dtpTo.Value))
+                sqlNominalCode.Parameters.AddWithValue("@DateFrom", datFromDate)
+                sqlNominalCode.Parameters.AddWithValue("@DateTo", EndOfDate(datToDate))
                 ' This parameter is added for every query, but only the product group filter's
                 ' text refers to it.
                 sqlNominalCode.Parameters.AddWithValue("@StockCodeGroup", Me.cboSelect.Text)
@@ -305,7 +305,7 @@ Public Class frmViewSalesForecast
                     Dim ftSum As Single = 0
                     For ff As Integer = .Cols.Frozen To .Cols.Count - 1
                         .Subtotal(AggregateEnum.Sum, 0, -1, ff, myCaptions.ReadCaption(31))
-                        ftSum += .GetData(1, ff)
+                        If ff < .Cols.Count - 1 Then ftSum += .GetData(1, ff)
                         .Subtotal(AggregateEnum.Sum, 1, 1, ff)
                     Next
                     .SetData(1, 3, ftSum)
