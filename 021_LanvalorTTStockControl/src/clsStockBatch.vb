@@ -304,7 +304,7 @@ Public Class clsStockBatch
 
             ' The batch is reloaded by barcode so that StockItems and the item references start
             ' empty for this batch. The items added below go onto that fresh list.
-            If BatchExists(Barcode) Then
+            If StockBatchID > 0 AndAlso BatchExists(Barcode) Then
 
                 ' Consignment item.
                 ' -----------------
