@@ -152,6 +152,8 @@ Partial Public Class frmDispatch
                     If qty > 0 Then
                         For Each si As clsStockItem In batch.StockItems
                             If si.StockItemID = flexUnits.GetData(r, 0) Then
+                                ' Held before the movements below reload the item's totals.
+                                Dim sngHeld As Single = si.Quantity
 
                                 'If the items is selected for the SplitBatch we are creating
                                 Dim myItem As clsStockItem = Nothing
@@ -265,7 +267,7 @@ Partial Public Class frmDispatch
                                 If si.StockTypeID = eStockType.Pallets Then
                                     ' A packaging item taken in full at the boundary with a pallet
                                     ' type chosen marks the pallet for closing.
-                                    If si.Quantity = qty And chkCloseStock.Checked = False And cboPalletType.SelectedIndex > 0 Then 'Close pallets that are just at scan at boundary
+                                    If sngHeld = qty And chkCloseStock.Checked = False And cboPalletType.SelectedIndex > 0 Then 'Close pallets that are just at scan at boundary
                                         blnClosePallet = True
                                     End If
                                 End If

@@ -107,12 +107,17 @@ Public Class clsStockItem
                 If Not IsNull(dr("UseByDate")) Then UseBy = dr("UseByDate")
                 DefaultWeight = NullToZero(dr("DefaultWeight"), 0)
                 ' Totals are read only when the total quantity is positive; otherwise these fields
-                ' keep the values they already held.
+                ' are cleared.
                 If NullToZero(dr("TotalQuantity"), 0) > 0 Then
                     FirstMovement = CDate(dr("FirstMovement"))
                     LastMovement = CDate(dr("LastMovement"))
                     Quantity = dr("TotalQuantity")
                     NetWeight = NullToZero(dr("TotalWeight"), 0)
+                Else
+                    FirstMovement = Nothing
+                    LastMovement = Nothing
+                    Quantity = 0
+                    NetWeight = 0
                 End If
             Else
                 ' A zero ID tells callers that no saved item matched.
@@ -223,9 +228,9 @@ Public Class clsStockItem
                     If dr("StockCodeID") = StockCodeID Then
                         C.AddFieldValue("Quantity", NullToZero(dr("ItemCount"), 0))
                         C.AddFieldValue("NetWeight", NullToZero(dr("NetWeight"), 0))
-                    ElseIf dr("UnitStockCodeID") = StockCodeID Then
+                    ElseIf NullToZero(dr("UnitStockCodeID"), 0) = StockCodeID Then
                         C.AddFieldValue("Quantity", NullToZero(dr("UnitQuantity"), 0))
-                    ElseIf dr("PalletStockCodeID") = StockCodeID Then
+                    ElseIf NullToZero(dr("PalletStockCodeID"), 0) = StockCodeID Then
                         C.AddFieldValue("Quantity", 1)
                     Else
                         dr.Close()
