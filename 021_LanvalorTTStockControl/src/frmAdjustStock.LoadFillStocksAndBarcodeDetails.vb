@@ -8,6 +8,9 @@ Imports Lanvalor.TT.Common.SystemGlobals
 Partial Public Class frmAdjustStock
     Inherits System.Windows.Forms.Form
 
+    ' The edit right loaded with this screen; blnScreenEdit follows whichever screen opened last.
+    Private blnCanEdit As Boolean
+
 #Region "Form handlers"
 
     Private Sub frmAdjustStock_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
@@ -86,6 +89,7 @@ Partial Public Class frmAdjustStock
             btnAdjust.Enabled = blnScreenEdit
             btnTransfer.Enabled = blnScreenEdit
             btnAdjustCodes.Enabled = blnScreenEdit
+            blnCanEdit = blnScreenEdit
             btnCloseStock.Enabled = blnScreenDelete
 
             With flexSplit
@@ -188,12 +192,12 @@ Partial Public Class frmAdjustStock
                     btnAdjustCodes.Enabled = False
                     tabSplit.Hide()
                 Else
-                    btnAdjustCodes.Enabled = True
+                    btnAdjustCodes.Enabled = blnCanEdit
                     tabCodes.Show()
                     tabSplit.Show()
                 End If
             End If
-            btnAdjust.Enabled = True
+            btnAdjust.Enabled = blnCanEdit
         Catch
         End Try
 
@@ -332,11 +336,11 @@ Partial Public Class frmAdjustStock
                 btnAdjustCodes.Enabled = False
                 tabSplit.Hide()
             Else
-                btnAdjustCodes.Enabled = True
+                btnAdjustCodes.Enabled = blnCanEdit
                 tabCodes.Show()
                 tabSplit.Show()
             End If
-            btnAdjust.Enabled = True
+            btnAdjust.Enabled = blnCanEdit
             tbcAdjustment.SelectTab(0)
         Catch
         End Try
