@@ -57,7 +57,7 @@ Partial Public Class frmAdjustStock
                                     For Each spl In .Rows
                                         If spl.Index > 0 Then
                                             If Not spl.Index = iTransferStockPosition Then
-                                                sngAdjWeight = spl("AdjustQuantity") * NullToZero(spl("DefaultWeight"))
+                                                sngAdjWeight = sngAdjWeight + spl("AdjustQuantity") * NullToZero(spl("DefaultWeight"))
 
                                             End If
                                         End If
@@ -69,6 +69,7 @@ Partial Public Class frmAdjustStock
                                 ' weight. For example, 4 × 25 kg items plus a 15 kg pallet from a
                                 ' 120 kg gross leaves 5.
                                 SplitPallet("AdjustQuantity") = sngTotalWeight - sngAdjWeight
+                                SplitPallet("TotalQuantity") = SplitPallet("OriginalQuantity") - SplitPallet("AdjustQuantity")
                             End If
                         End If
                     Next
@@ -232,7 +233,7 @@ Partial Public Class frmAdjustStock
                         If spl.Index = iTransferStockPosition Then
                         Else
                             sngLowestWeight = spl("OriginalQuantity") * NullToZero(spl("DefaultWeight"))
-                            sngAdjWeight = spl("AdjustQuantity") * NullToZero(spl("DefaultWeight"))
+                            sngAdjWeight = sngAdjWeight + spl("AdjustQuantity") * NullToZero(spl("DefaultWeight"))
 
                         End If
                     End If
@@ -318,7 +319,7 @@ Partial Public Class frmAdjustStock
                     SngResult = GetWeightFromText(strGrossWeight)
                 End If
 
-                txtGrossWeight.Text = SngResult.ToString
+                SetGrossWeightText(SngResult.ToString)
 
 
                 ' The port is closed only on a positive reading; a zero or negative reading keeps
@@ -331,7 +332,7 @@ Partial Public Class frmAdjustStock
                 End If
 
             Else
-                txtGrossWeight.Text = ""
+                SetGrossWeightText("")
 
             End If
 
@@ -345,6 +346,14 @@ Partial Public Class frmAdjustStock
         End Try
 
 
+    End Sub
+
+    Private Sub SetGrossWeightText(ByVal strText As String)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New Action(Of String)(AddressOf SetGrossWeightText), strText)
+        Else
+            txtGrossWeight.Text = strText
+        End If
     End Sub
 
 #End Region
