@@ -110,7 +110,7 @@ Public Class frmAdjustStockMulti
                 sSql = "INSERT INTO TEMP_Selected (SelectedID, SelectedText, UserID) SELECT " & Me.cboLocation.ID() & " AS ID, @SelectedText AS Text, " & gUserID & " AS UserID"
                 ' The first execution ran without parameters; this one is added to the same
                 ' command before the insert.
-                sqlCmd.Parameters.AddWithValue("@SelectedText", Me.cboLocation.SelectedText)
+                sqlCmd.Parameters.AddWithValue("@SelectedText", Me.cboLocation.Text)
             End If
 
             sqlCmd.CommandText = sSql
