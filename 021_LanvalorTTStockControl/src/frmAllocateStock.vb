@@ -60,7 +60,7 @@ Public Class frmAllocateStock
     Private Sub FillOrdersCombo()
 
         Try
-            Dim datReader As SqlDataReader
+            Dim datReader As SqlDataReader = Nothing
             Dim strSQL As String
 
             With cboOrder
@@ -78,13 +78,21 @@ Public Class frmAllocateStock
                                                                 " AND (OrderStatus = 2)" & _
                                                                 " ORDER BY SalesOrderID DESC"
                     Dim Command As New SqlCommand(strSQL, PMdb.cnn)
-                    Command.Parameters.Add(New SqlParameter("@CustomerID", cboCustomer.ID))
-                    datReader = Command.ExecuteReader()
+                    Try
+                        Command.Parameters.Add(New SqlParameter("@CustomerID", cboCustomer.ID))
+                        datReader = Command.ExecuteReader()
 
-                    Do While datReader.Read
-                        .Items.Add(New FlatComboBoxItem(datReader("OrderRef") & " (" & datReader("OrderDate") & ")", "", "", "", datReader("SalesOrderID")))
-                    Loop
-                    datReader.Close()
+                        Do While datReader.Read
+                            .Items.Add(New FlatComboBoxItem(datReader("OrderRef") & " (" & datReader("OrderDate") & ")", "", "", "", datReader("SalesOrderID")))
+                        Loop
+                        datReader.Close()
+                    Finally
+                        If Not datReader Is Nothing Then
+                            If Not datReader.IsClosed Then
+                                datReader.Close()
+                            End If
+                        End If
+                    End Try
                 End If
             End With
 
