@@ -131,12 +131,11 @@ Public Class frmCombinePallets
 
 
             Dim sSQL As String
-            ' This rejects a part-pallet already linked to any combined pallet. RecordStatus is
-            ' not filtered here, so a link removed by the grid delete still blocks the
-            ' part-pallet.
+            ' This rejects a part-pallet already linked to any combined pallet. A link removed
+            ' by the grid delete (RecordStatus 201) is not counted.
             sSQL = "SELECT StockSourceID FROM PM_StockBatchSource " & _
               "INNER JOIN PM_StockBatch ON PM_StockBatchSource.StockBatchID =  PM_StockBatch.StockBatchID " & _
-              "WHERE SourceBatchID =  " & oPallet.StockBatchID & " and BatchType = 3"
+              "WHERE SourceBatchID =  " & oPallet.StockBatchID & " and BatchType = 3 AND ISNULL(PM_StockBatchSource.RecordStatus, 0) < 201"
             Dim SQLCmdExit As New SqlClient.SqlCommand(sSQL, SystemGlobals.PMdb.cnn)
             Dim iNum As Integer = CInt(SystemFunctions.NullToZero(SQLCmdExit.ExecuteScalar, 0))
             If iNum > 0 Then
@@ -176,6 +175,16 @@ Public Class frmCombinePallets
                     Me.cboCombinePallet.Focus()
                     Exit Sub
                 End If
+                Dim dFreight As Decimal = 0
+                If Len(Me.txtTotalFreight.Text) > 0 Then
+                    If IsNumeric(Me.txtTotalFreight.Text) Then
+                        dFreight = CDec(Me.txtTotalFreight.Text)
+                    Else
+                        MessageBox.Show(SystemGlobals.myCaptions.ReadCaption("MSG_0168"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Me.txtTotalFreight.Focus()
+                        Exit Sub
+                    End If
+                End If
                 Dim sSQLAdd As String
                 Dim SQLCmdAdd As SqlClient.SqlCommand
                 ' The insert, the adjustment and the header update are not in a transaction. An
@@ -199,7 +208,7 @@ Public Class frmCombinePallets
                 "WHERE StockbatchID = @StockBatchID "
                 SQLCmdAdd = New SqlClient.SqlCommand(sSQLAdd, SystemGlobals.PMdb.cnn)
                 SQLCmdAdd.Parameters.AddWithValue("@BatchRef", Me.txtBarcodeRef.Text)
-                SQLCmdAdd.Parameters.AddWithValue("@E_Numeric1", Me.txtTotalFreight.Text)
+                SQLCmdAdd.Parameters.AddWithValue("@E_Numeric1", dFreight)
                 SQLCmdAdd.Parameters.AddWithValue("@StockBatchID", Me.cboCombinePallet.ID)
                 SQLCmdAdd.ExecuteNonQuery()
 
@@ -393,8 +402,8 @@ Public Class frmCombinePallets
                         Exit Sub
                     End If
                 Next
-                ' A blank freight is stored as 0. Only the create path checks that the value is
-                ' numeric.
+                ' A blank freight is stored as 0. The update path below checks the value the
+                ' same way.
                 If Len(Me.txtTotalFreight.Text) > 0 Then
                     If IsNumeric(Me.txtTotalFreight.Text) Then
                         ITotalFreight = CDec(Me.txtTotalFreight.Text)
@@ -419,14 +428,23 @@ Public Class frmCombinePallets
                     SystemFunctions.SelectComboItem(Me.cboCombinePallet, oPallet.StockBatchID, True)
                 End If
             Else
-                ' The update path runs none of the checks above, and it stores the freight text
-                ' exactly as typed.
+                ' The update path runs none of the checks above except the freight check below;
+                ' a blank freight is stored as 0.
+                If Len(Me.txtTotalFreight.Text) > 0 Then
+                    If IsNumeric(Me.txtTotalFreight.Text) Then
+                        ITotalFreight = CDec(Me.txtTotalFreight.Text)
+                    Else
+                        MessageBox.Show(SystemGlobals.myCaptions.ReadCaption("MSG_0168"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                        Me.txtTotalFreight.Focus()
+                        Exit Sub
+                    End If
+                End If
                 sSQL = "UPDATE PM_StockBatch " & _
                        "SET BatchRef = @BatchRef, E_Numeric1 = @E_Numeric1 " & _
                        "WHERE StockbatchID = @StockBatchID "
                 Dim SQLCmdAdd As SqlClient.SqlCommand = New SqlClient.SqlCommand(CStr(sSQL), SystemGlobals.PMdb.cnn)
                 SQLCmdAdd.Parameters.AddWithValue("@BatchRef", Me.txtBarcodeRef.Text)
-                SQLCmdAdd.Parameters.AddWithValue("@E_Numeric1", Me.txtTotalFreight.Text)
+                SQLCmdAdd.Parameters.AddWithValue("@E_Numeric1", ITotalFreight)
                 SQLCmdAdd.Parameters.AddWithValue("@StockBatchID", Me.cboCombinePallet.ID)
                 SQLCmdAdd.ExecuteNonQuery()
                 MessageBox.Show("Updated Combine pallet successfully", AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Information)
