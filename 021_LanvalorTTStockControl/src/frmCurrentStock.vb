@@ -76,6 +76,7 @@ Public Class frmCurrentStock
             With flexStock
                 'Out of date
                 If .Item(0, col) = myCaptions.ReadDBCaption("UseByDate") _
+                  AndAlso Not IsDBNull(.Item(row, col)) AndAlso .Item(row, col) IsNot Nothing _
                   AndAlso CDate(.Item(row, col)) < Now Then
                     .SetCellStyle(row, col, .Styles.Add("OutOfDate"))
                 End If
@@ -233,7 +234,7 @@ Public Class frmCurrentStock
                               "SELECT @ID AS ID, @Text AS Text, @UserID AS UserID"
                 ' With a single location selected, only that location is written to TEMP_Selected.
                 cmd.Parameters.AddWithValue("@ID", cboLocation.ID)
-                cmd.Parameters.AddWithValue("@Text", cboLocation.SelectedText)
+                cmd.Parameters.AddWithValue("@Text", cboLocation.Text)
             End If
 
             'Execute the commands
