@@ -64,10 +64,10 @@ ERROR_HANDLER:
                             myStock = New clsStockItem(myBatchP.StockBatchID, cboStockCode.ID, 0)
                         End If
 
-                        ' The issue is stored as a negative quantity by putting a minus in front
-                        ' of the entered text, so "25" becomes "-25". The quantity has already
+                        ' The issue is stored as a negative quantity by negating the entered
+                        ' value, so "25" becomes "-25". The quantity has already
                         ' passed ValidateData, so it is never 0 here.
-                        myStock.Quantity = "-" & txtQuantity.Text
+                        myStock.Quantity = (-Val(txtQuantity.Text)).ToString()
                         myStock.AddMovement(eMovementSource.ToProductionJob, cboRadio.ID, dtpIssueDate.Value, txtMovementRef.Text, txtComments.Text)
 
                     End If
@@ -90,7 +90,7 @@ ERROR_HANDLER:
                             myStock = New clsStockItem(myBatchS.StockBatchID, cboStockCode.ID, 0)
                         End If
 
-                        myStock.Quantity = "-" & txtQuantity.Text
+                        myStock.Quantity = (-Val(txtQuantity.Text)).ToString()
                         myStock.AddMovement(eMovementSource.ToSupplier, cboRadio.ID, dtpIssueDate.Value, txtMovementRef.Text, txtComments.Text)
 
                     End If
@@ -112,7 +112,7 @@ ERROR_HANDLER:
                             myStock = New clsStockItem(myBatchC.StockBatchID, cboStockCode.ID, 0)
                         End If
 
-                        myStock.Quantity = "-" & txtQuantity.Text
+                        myStock.Quantity = (-Val(txtQuantity.Text)).ToString()
                         myStock.AddMovement(eMovementSource.ToCustomer, cboRadio.ID, dtpIssueDate.Value, txtMovementRef.Text, txtComments.Text)
                     End If
 
@@ -134,7 +134,7 @@ ERROR_HANDLER:
                             myStock = New clsStockItem(myBatch.StockBatchID, cboStockCode.ID, 0)
                         End If
 
-                        myStock.Quantity = "-" & txtQuantity.Text
+                        myStock.Quantity = (-Val(txtQuantity.Text)).ToString()
                         myStock.AddMovement(eMovementSource.ToHarvestCrew, cboRadio.ID, dtpIssueDate.Value, txtMovementRef.Text, txtComments.Text)
 
                     End If
@@ -143,9 +143,9 @@ ERROR_HANDLER:
 
             ' Close Off Batch If Appropriate
 
-            counter = Integer.Parse(PMdb.DLookup("sum(quantity)", "VW_PackagingStockView", "StockItemID = (SELECT TOP 1 StockItemID FROM VW_StockItems WHERE StockBatchID = " & cboBatch.ID & ")"))
+            counter = Integer.Parse(PMdb.DLookup("sum(quantity)", "VW_PackagingStockView", "StockItemID IN (SELECT StockItemID FROM VW_StockItems WHERE StockBatchID = " & cboBatch.ID & ")"))
 
-            ' The sum covers every movement of the first stock item found in the selected batch.
+            ' The sum covers every movement of every stock item in the selected batch.
             ' Issues are stored as negatives, so receiving 100 and then issuing 60 and 40 gives 0.
             ' At 0 or below the batch counts as empty and is closed, stamped with the server's
             ' date.
@@ -170,6 +170,8 @@ ERROR_HANDLER:
             FillFlexGrid()
 
         Catch ex As Exception
+
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Lanvalor T&T")
 
         End Try
 
@@ -415,7 +417,7 @@ ERROR_HANDLER:
         ' StockMovementID stays in the data but is hidden from view, because the Delete key
         ' handler reads it from the selected row.
         flexItems.Cols("StockMovementID").Visible = False
-        flexItems.Cols(0).Format = "dd-MM-yyyy hh:mm:ss"
+        flexItems.Cols("Issued Date").Format = "dd-MM-yyyy hh:mm:ss"
         ' The first grid row is used as the column header row.
         flexItems.Rows.Fixed = 1
 
@@ -441,7 +443,7 @@ ERROR_HANDLER:
                 cmd.CommandType = CommandType.Text
                 cmd.ExecuteNonQuery()
             Catch ex As Exception
-                Exit Sub
+                MsgBox(ex.Message, MsgBoxStyle.Exclamation, "Lanvalor T&T")
             End Try
         End If
         ' The grid is refilled whether the user answered Yes or No.
