@@ -117,10 +117,14 @@ Public Class frmPrintCurrentStock
             cmd.ExecuteNonQuery()
 
         Catch sqlExc As SqlException
-            ' Errors here are only logged, and the report block below still runs.
+            ' Errors here are logged, and the report block below is skipped.
             ErrLog.WriteToErrLog(sqlExc, "frmPrintCurrentStock btnPreview_Click SelectData SqlException", eErrorLevel.high)
+            Hourglass(False)
+            Exit Sub
         Catch exc As Exception
             ErrLog.WriteToErrLog(exc, "frmPrintCurrentStock btnPreview_Click SelectData", eErrorLevel.high)
+            Hourglass(False)
+            Exit Sub
         End Try
 
         Try
