@@ -361,8 +361,8 @@ Public Class frmRollingStock
                         Debug.Print(NullToZero(Reader("TotalQuantity"), 0))
                         ' Several reader rows can fall in the same cell, so each one adds to the
                         ' value already shown rather than replacing it. The cell text is read back
-                        ' as a number and rewritten with one decimal.
-                        RowToAdd(c) = FormatNumber(NullToZero(RowToAdd(c), 0) + NullToZero(Reader("TotalQuantity"), 0), 1)
+                        ' as a number and rewritten with the configured quantity decimals.
+                        RowToAdd(c) = FormatNumber(NullToZero(RowToAdd(c), 0) + NullToZero(Reader("TotalQuantity"), 0), StockQuantityDecimals)
 
                     End While
 
