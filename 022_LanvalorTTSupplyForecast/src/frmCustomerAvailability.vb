@@ -119,7 +119,7 @@ Public Class frmCustomerAvailability
 					str = "INSERT INTO TEMP_Selected (SelectedID, SelectedText, UserID) SELECT CustomerID, CustomerName, " & gUserID & " AS UserID FROM VW_Customer"
 				Else
 					str = "INSERT INTO TEMP_Selected (SelectedID, SelectedText, UserID) SELECT " & cboCustomer.ID & " AS SupplierID, @SelectedText AS SupplierName, " & gUserID & " AS UserID"
-					cmd.Parameters.AddWithValue("@SelectedText", cboCustomer.SelectedText)
+					cmd.Parameters.AddWithValue("@SelectedText", cboCustomer.Text)
 				End If
 				cmd.CommandText = str
 				cmd.ExecuteNonQuery()
