@@ -107,15 +107,18 @@ Public Class frmHarvestAssessment
             Dim cmd As New Data.SqlClient.SqlCommand(strSQL, PMdb.cnn)
             cmd.Parameters.AddWithValue("@HarvestAssessmentID", LoadAssessmentID)
             Dim rdr As Data.SqlClient.SqlDataReader = cmd.ExecuteReader
-            ' With no row the IDs stay 0 and the date stays at its minimum, so nothing is selected
-            ' and previous mode is chosen.
-            If rdr.Read Then
-                intSupplierID = rdr("SupplierID")
-                intFieldID = rdr("PMFieldID")
-                intCroppingID = rdr("PMFieldCroppingID")
-                dteHarvest = rdr("HarvestDate")
-            End If
-            If Not rdr.IsClosed Then rdr.Close()
+            Try
+                ' With no row the IDs stay 0 and the date stays at its minimum, so nothing is selected
+                ' and previous mode is chosen.
+                If rdr.Read Then
+                    intSupplierID = rdr("SupplierID")
+                    intFieldID = rdr("PMFieldID")
+                    intCroppingID = rdr("PMFieldCroppingID")
+                    dteHarvest = rdr("HarvestDate")
+                End If
+            Finally
+                If Not rdr.IsClosed Then rdr.Close()
+            End Try
 
             Call SystemFunctions.SelectComboItem(cboSupplier, intSupplierID, True)
             cboSupplier.Enabled = False
@@ -700,9 +703,9 @@ Public Class frmHarvestAssessment
                                     SystemFunctions.SelectComboItem(cbo, SystemFunctions.NullToZero(dr.Item(cbo.Tag), 0), True)
                                 Else
                                     If dr.Item(cbo.Tag) Is System.DBNull.Value Then
-                                        cbo.SelectedText = ""
+                                        cbo.Text = ""
                                     Else
-                                        cbo.SelectedText = dr.Item(cbo.Tag)
+                                        cbo.Text = dr.Item(cbo.Tag)
                                     End If
                                 End If
                             ElseIf TypeOf ctrl Is DateTimePicker Then
@@ -872,10 +875,11 @@ Public Class frmHarvestAssessment
 
     ''' <summary>
     ''' Inserts when the assessment is new or chkLogNew is ticked; otherwise updates the row in
-    ''' place. In edit mode the Finally closes with OK whichever way the Try ends.
+    ''' place. In edit mode the Finally closes with OK once the save has completed.
     ''' </summary>
     Private Sub SaveAssessment()
         If Not ValidateData() Then Exit Sub
+        Dim blnSaved As Boolean = False
         SystemFunctions.Hourglass(True)
         Try
             Dim cls As New clsColumnList("PM_FieldHarvestAssessment")
@@ -935,11 +939,12 @@ Public Class frmHarvestAssessment
             MessageBox.Show(myCaptions.ReadCaption("MSG_0108"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Call FillPreviousGrid()
             Call BindAssessment(AssessmentID)
+            blnSaved = True
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmHarvestAssessment SaveAssessment", eErrorLevel.System, "", False)
         Finally
             SystemFunctions.Hourglass(False)
-            If LoadAssessmentID > 0 Then
+            If LoadAssessmentID > 0 AndAlso blnSaved Then
                 DialogResult = Windows.Forms.DialogResult.OK
                 Close()
             End If
@@ -1172,8 +1177,10 @@ Public Class frmHarvestAssessment
                 Dim strSql As String
                 If rdoCurrent.Checked Then
                     strSql = "SELECT PMFieldCroppingID, CropDisplayText FROM VW_CW_FieldCropping WHERE (PMFieldID = @PMFieldID) AND (HarvestDate > DATEADD(day, - 1, GETDATE()) OR HarvestDate IS NULL) ORDER BY CropDisplayText"
+                    grpAssessment.Enabled = True
                 Else
                     strSql = "SELECT PMFieldCroppingID, CropDisplayText + ' (' + CONVERT(nvarchar(4),DATEPART(year,DrillDate)) + ')' FROM VW_CW_FieldCropping WHERE (PMFieldID = @PMFieldID) AND (HarvestDate < DATEADD(day, + 1, GETDATE()) OR HarvestDate IS NULL) ORDER BY DATEPART(year,DrillDate) DESC,CropDisplayText"
+                    grpAssessment.Enabled = False
                 End If
 
                 Dim cmd As New SqlClient.SqlCommand(strSql, PMdb.cnn)
