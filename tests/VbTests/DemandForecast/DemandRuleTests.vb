@@ -288,6 +288,36 @@ Namespace DemandForecast
         End Sub
 
         <Fact>
+        Public Sub ForecastView_NextYearWeeksFollowThisYearsWeeks()
+            Using d As New DemandData
+                Dim strCustomer As String = Unique("DF ny customer")
+                Dim intCustomer As Integer = d.Customer(strCustomer)
+                Dim intStock As Integer = d.StockCode(Unique("DFNY"), "Next year swede", 1)
+                Dim intYear As Integer = Today.Year
+                d.Demand(intCustomer, intStock, DemandData.WeekMonday(1, intYear), 10)
+                d.Demand(intCustomer, intStock, DemandData.WeekMonday(1, intYear + 1), 40)
+
+                Answer(Sub()
+                           Dim frm As Form = ShowScreen("frmViewDemandForecast")
+                           Try
+                               Choose(Ctl(Of FlatComboBox)(frm, "cboWeekFrom"), "52/" & (intYear - 1))
+                               Choose(Ctl(Of FlatComboBox)(frm, "cboWeekTo"), "2/" & (intYear + 1))
+                               Choose(Ctl(Of FlatComboBox)(frm, "cboSelect"), strCustomer)
+                               Raise(frm, "btnFill_Click", Nothing, EventArgs.Empty)
+                               Dim grid As C1FlexGrid = Ctl(Of C1FlexGrid)(frm, "flexDemand")
+                               Dim r As Integer = FindRow(grid, 0, intCustomer)
+                               ' Column 4 is week 52 of last year, 6 week 1 of this year and 59 week 1 of next year.
+                               Assert.Equal(DemandData.WeekMonday(1, intYear + 1), CDate(grid.GetData(1, 59)))
+                               Assert.Equal("10.00", grid.GetData(r, 6))
+                               Assert.Equal("40.00", grid.GetData(r, 59))
+                           Finally
+                               CloseScreen(frm)
+                           End Try
+                       End Sub, "OK")
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub DemandSetup_HarvestWeekPast53IsRefused()
             Using d As New DemandData
                 Dim strRegion As String = Unique("DF hw region")
