@@ -318,6 +318,34 @@ Namespace DemandForecast
         End Sub
 
         <Fact>
+        Public Sub DemandGrowthCurve_DurationAxisSpansShortestToLongest()
+            Using d As New DemandData
+                Dim strRegion As String = Unique("DF ax region")
+                Dim intRegion As Integer = d.Region(strRegion)
+                Dim strCode As String = Unique("DFAX")
+                Dim intStock As Integer = d.StockCode(strCode, "Axis beans", 1)
+                ' Both drillings fall in one drill week: 90 and 95 days before harvest.
+                d.Setup(intRegion, intStock, 30, 90, 20000)
+                d.Setup(intRegion, intStock, 31, 95, 22000)
+
+                Answer(Sub()
+                           Dim frm As Form = ShowScreen("frmDemandGrowthCurve")
+                           Try
+                               Choose(Ctl(Of FlatComboBox)(frm, "cboSelectStockCode"), strCode & " - Axis beans")
+                               Choose(Ctl(Of FlatComboBox)(frm, "cboSelectRegion"), strRegion)
+                               Raise(frm, "btnFill_Click", Ctl(Of Control)(frm, "btnFill"), EventArgs.Empty)
+                               Dim chart As C1.Win.C1Chart.C1Chart = Ctl(Of C1.Win.C1Chart.C1Chart)(frm, "chartGC")
+                               ' Padded by 5 days each way.
+                               Assert.Equal(85.0, chart.ChartArea.AxisY.Min)
+                               Assert.Equal(100.0, chart.ChartArea.AxisY.Max)
+                           Finally
+                               CloseScreen(frm)
+                           End Try
+                       End Sub, "Yes", "OK")
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub DemandSetup_HarvestWeekPast53IsRefused()
             Using d As New DemandData
                 Dim strRegion As String = Unique("DF hw region")
