@@ -23,7 +23,7 @@ Public Class frmDemandGrowthCurve
         SystemFunctions.FillStockCodeCombo(Me.cboSelectStockCode, False, 1)
 
         Dim cmd As SqlClient.SqlCommand
-        Dim rdr As SqlClient.SqlDataReader
+        Dim rdr As SqlClient.SqlDataReader = Nothing
         Dim sSQL As String
         Dim cboRow As RentaRio.FlatComboBoxItem
 
@@ -54,12 +54,15 @@ Public Class frmDemandGrowthCurve
 
             rdr.Close()
 
-            SystemFunctions.Hourglass(False)
-
         Catch excep As SqlClient.SqlException
             Call ErrLog.WriteToErrLog(excep, "frmDemandGrowthCurve FillCombos SqlException", eErrorLevel.high, "", False)
         Catch excep As Exception
             Call ErrLog.WriteToErrLog(excep, "frmDemandGrowthCurve FillCombos", eErrorLevel.high, "", False)
+        Finally
+            If Not rdr Is Nothing Then
+                If Not rdr.IsClosed Then rdr.Close()
+            End If
+            SystemFunctions.Hourglass(False)
         End Try
     End Sub
 
