@@ -66,7 +66,7 @@ Public Class frmPrintDispatch
             ' The command is reused, so @UserID stays attached and also feeds the insert.
             cmd.CommandText = sql
             cmd.Parameters.AddWithValue("@SelectedID", cboDispatch.ID())
-            cmd.Parameters.AddWithValue("@SelectedText", cboDispatch.SelectedText)
+            cmd.Parameters.AddWithValue("@SelectedText", cboDispatch.Text)
             cmd.ExecuteNonQuery()
 
             Dim ReportName As String = "DispatchNoteReport"
