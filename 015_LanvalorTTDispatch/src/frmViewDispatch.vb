@@ -151,7 +151,7 @@ Public Class frmViewDispatch
             cmdDelete.Parameters.AddWithValue("@SelectedID", cboDispatch.ID())
             ' AddWithValue with Nothing sends no value and the command fails, so a missing text
             ' becomes an empty string.
-            cmdDelete.Parameters.AddWithValue("@SelectedText", If(cboDispatch.SelectedText, ""))
+            cmdDelete.Parameters.AddWithValue("@SelectedText", If(cboDispatch.Text, ""))
             cmdDelete.ExecuteNonQuery()
 
             Dim cmd As New SqlClient.SqlCommand
