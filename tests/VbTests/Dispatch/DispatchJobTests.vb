@@ -77,6 +77,19 @@ Namespace Dispatch
         End Sub
 
         <Fact>
+        Public Sub DispatchEntry_WithoutAddRightsOpensTheSitesFirstLorry()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            ' A user who may not add lorries gets no "add" entry, so the site's lorry is first in the list.
+            UserGlobals.blnScreenAdd = False
+            Ui.Run(Sub(ui)
+                       Dim f = OpenDispatch(s)
+                       Assert.Equal(dispatchID, ProcurementScreens.Combo(f, "cboDispatch").ID)
+                       Assert.Equal("LR" & s.Tag, Ctl(Of TextBox)(f, "txtLorryReg").Text)
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub LoadPallet_PartOfTheBatchGoesOnTheLorryAgainstTheOrderLine()
             Dim s As New DispatchScenario()
             Dim dispatchID = s.AddDispatch()
