@@ -90,6 +90,18 @@ Namespace Dispatch
         End Sub
 
         <Fact>
+        Public Sub PalletTab_OffersTheNextPositionOfTheOpenedLorry()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            s.AddLoad(dispatchID, 30, 3, position:=2)
+            Ui.Run(Sub(ui)
+                       Dim f = OpenDispatch(s, dispatchID)
+                       ' Position 2 of this lorry is loaded, so 3 is next.
+                       Assert.Equal(3, ProcurementScreens.Combo(f, "cboPosition").ID)
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub LoadPallet_PartOfTheBatchGoesOnTheLorryAgainstTheOrderLine()
             Dim s As New DispatchScenario()
             Dim dispatchID = s.AddDispatch()
