@@ -102,6 +102,40 @@ Namespace SupplyForecast
         End Sub
 
         <Fact>
+        Public Sub HarvestAssessment_ShowsTheGrowthStageOfEachAssessmentOpened()
+            Using s As New SupplyScreens
+                Dim intStock As Integer = s.StockCode()
+                Dim strCrop As String = CStr(SupplyScreens.Scalar("SELECT CropCode FROM CW_Crop WHERE Crop = 'Lettuce'"))
+                Dim intFarmer As Integer, gField As Guid, gCrop As Guid
+                Dim intSupplier As Integer = s.Grower(s.Region(), intFarmer)
+                Dim intField As Integer = s.Field(intFarmer, gField)
+                s.Cropping(intField, strCrop, Today.AddDays(-50), Today.AddDays(20), 2, gCrop)
+                Dim intEarly As Integer = 0
+                For Each strStage As String In {"Early", "Late"}
+                    Dim id As Integer = s.Insert("PM_FieldHarvestAssessment", "HarvestAssessmentID", "PMFieldCroppingGUID, StockCodeID, IsCurrent, RecordStatus, AssessmentDate, EndDate, GrowthStage, QAScore, TargetCut, YieldAmount, UserID, Updated",
+                                                 "'" & gCrop.ToString & "', " & intStock & ", 1, 0, " & SupplyScreens.SQLDate(Today) & ", " & SupplyScreens.SQLDate(Today.AddDays(7)) & ", '" & strStage & "', 1, 50, 20, 1, NOW()")
+                    If intEarly = 0 Then intEarly = id
+                Next
+
+                Dim frm As Form = s.ShowScreen("frmHarvestAssessment", 5102)
+                Try
+                    SupplyScreens.Choose(SupplyScreens.Ctl(Of FlatComboBox)(frm, "cboSupplier"), intSupplier)
+                    ' The field's only cropping is picked with it and its latest assessment shown.
+                    SupplyScreens.Choose(SupplyScreens.Ctl(Of FlatComboBox)(frm, "cboField"), intField)
+                    Dim cbo As FlatComboBox = SupplyScreens.Ctl(Of FlatComboBox)(frm, "cboGrowthStage")
+                    Assert.Equal("Late", cbo.Text)
+                    ' Opening the other one from the list shows its stage instead.
+                    Dim grid As C1FlexGrid = SupplyScreens.Ctl(Of C1FlexGrid)(frm, "flexPrevious")
+                    grid.Row = FindRow(grid, grid.Cols("HarvestAssessmentID").Index, intEarly)
+                    SupplyScreens.Raise(frm, "flexPrevious_DoubleClick", grid, EventArgs.Empty)
+                    Assert.Equal("Early", cbo.Text)
+                Finally
+                    SupplyScreens.CloseScreen(frm)
+                End Try
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub HarvestAssessment_ListsTheStockCodesOfASeededCrop()
             Using s As New SupplyScreens
                 ' The sample's Lettuce crop, which the sample's stock code LET is cut from.
