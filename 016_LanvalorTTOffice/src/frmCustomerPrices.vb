@@ -219,7 +219,7 @@ Public Class frmCustomerPrices
         With Me.flexRaw
             ' Row 0 is the header, and rows without a positive ID were never saved, so neither can
             ' be deleted.
-            If .Row > 0 And Common.SystemFunctions.NullToZero(.Item(.Row, 0), 0) > 0 Then
+            If .Row > 0 AndAlso Common.SystemFunctions.NullToZero(.Item(.Row, 0), 0) > 0 Then
                 If MessageBox.Show(Common.SystemGlobals.myCaptions.ReadCaption("MSG_0006"), SystemGlobals.MyApp, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
                     cT = New Common.clsColumnList(Me.flexRaw.Tag)
                     ' The row is only marked by RecordStatus, not removed from the table.
