@@ -303,7 +303,7 @@ RestartLevels:
 
         With flexLocations
             ' This skips the header row and the unsaved blank row.
-            If .Row > 0 And NullToZero(.Item(.Row, 0), 0) > 0 Then
+            If .Row > 0 AndAlso NullToZero(.Item(.Row, 0), 0) > 0 Then
                 If MessageBox.Show(myCaptions.ReadCaption("MSG_0006"), MyApp, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
 
                     Try
