@@ -249,7 +249,7 @@ Partial Public Class frmMachineryAdmin
         objGrid = flexItems
         With objGrid
             '1. check there is a row to delete
-            If .Row > 0 And NullToZero(objGrid(.Row, 0), 0) > 0 Then
+            If .Row > 0 AndAlso NullToZero(objGrid(.Row, 0), 0) > 0 Then
                 If MessageBox.Show(myCaptions.ReadCaption("MSG_0006"), MyApp, MessageBoxButtons.YesNo, _
                         MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
 
