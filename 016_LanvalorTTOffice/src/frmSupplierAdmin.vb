@@ -543,7 +543,7 @@ GetParents:
 		With flexSuppliers
 			' Row 0 is the heading row, and a key of zero is the unsaved blank row; neither can be
 			' deleted.
-			If .Row > 0 And NullToZero(.Item(.Row, 0), 0) > 0 Then
+			If .Row > 0 AndAlso NullToZero(.Item(.Row, 0), 0) > 0 Then
 				If MessageBox.Show(myCaptions.ReadCaption("MSG_0006"), MyApp, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
 					Dim ColList As New clsColumnList("PM_Supplier")
 					' The record is only marked removed. Every query here filters on RecordStatus
