@@ -253,7 +253,7 @@ Private Sub btnDelete_Click(ByVal sender As Object, ByVal e As System.EventArgs)
     With flexCurrent
         ' Row 0 is the header, and a key of zero marks the unsaved blank row, so neither can be
         ' deleted.
-        If .Row > 0 And NullToZero(.Item(.Row, 0), 0) > 0 Then
+        If .Row > 0 AndAlso NullToZero(.Item(.Row, 0), 0) > 0 Then
             If MessageBox.Show(myCaptions.ReadCaption("MSG_0006"), MyApp, _
                 MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
 
