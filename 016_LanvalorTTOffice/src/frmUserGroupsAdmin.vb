@@ -168,7 +168,7 @@ Public Class frmUserGroupsAdmin
         With flexUserGroups
             ' Row 0 is the caption row and a row without an ID was never saved, so both are
             ' skipped.
-            If .Row > 0 And NullToZero(.Item(.Row, 0), 0) > 0 Then
+            If .Row > 0 AndAlso NullToZero(.Item(.Row, 0), 0) > 0 Then
                 ' Button2 makes No the default answer.
                 If MessageBox.Show(myCaptions.ReadCaption("MSG_0006"), MyApp, MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = DialogResult.Yes Then
                     'delete group
