@@ -410,7 +410,7 @@ Reorder:
     With flexCustomers
       ' Row 0 is the caption row. An ID of 0 or NULL is the unsaved blank row, which cannot be
       ' deleted.
-      If .Row > 0 And _
+      If .Row > 0 AndAlso _
         SystemFunctions.NullToZero(.Item(.Row, 0)) > 0 Then
         If MessageBox.Show(Common.SystemGlobals.myCaptions.ReadCaption("MSG_0006"), SystemGlobals.MyApp, _
                            MessageBoxButtons.YesNo, MessageBoxIcon.Question, _
