@@ -455,7 +455,7 @@ Reorder:
       ByVal e As System.Windows.Forms.KeyEventArgs) Handles flexCustomers.KeyUp
     If e.KeyCode = Keys.Delete Then
       ' Don't allow edit by delete key
-      If Not UserGlobals.blnScreenEdit Then Exit Sub
+      If Not blnCanEdit Then Exit Sub
 
       With flexCustomers
         Dim strFieldName As String = .Cols(.Col).UserData.ToString
