@@ -108,6 +108,29 @@ Namespace TTOffice
             End Try
         End Sub
 
+        ''' <summary>A saved root location given a parent in the grid is stored under it, one level below (LocationLevel 2).</summary>
+        <Fact>
+        Public Sub Locations_AParentPickedInTheGridIsSavedWithTheChildLevel()
+            TTCore.TTDatabase.Open()
+            Dim strParent As String = NewName("L"), strChild As String = NewName("M")
+            TTCore.TTDatabase.Scalar("INSERT INTO PM_Location (LocationName, LocationLevel) VALUES ('" & strParent & "', 1)")
+            TTCore.TTDatabase.Scalar("INSERT INTO PM_Location (LocationName, LocationLevel) VALUES ('" & strChild & "', 1)")
+            Dim idParent As Integer = CInt(TTCore.TTDatabase.Scalar("SELECT LocationID FROM PM_Location WHERE LocationName = '" & strParent & "'"))
+            Dim idChild As Integer = CInt(TTCore.TTDatabase.Scalar("SELECT LocationID FROM PM_Location WHERE LocationName = '" & strChild & "'"))
+            Try
+                Ui.Run(Sub(ui)
+                           Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(Open(1104, ";frmLocationAdmin;True"), "flexLocations")
+                           TypeAt(grid, FindRow(grid, "LocationID", idChild), "ParentLocationID", strParent)
+                           CloseAll()
+                       End Sub)
+                Assert.Equal(idParent, CInt(TTCore.TTDatabase.Scalar("SELECT ParentLocationID FROM PM_Location WHERE LocationID = " & idChild)))
+                Assert.Equal(2, CInt(TTCore.TTDatabase.Scalar("SELECT LocationLevel FROM PM_Location WHERE LocationID = " & idChild)))
+            Finally
+                Remove("PM_Location", "LocationID", idChild)
+                Remove("PM_Location", "LocationID", idParent)
+            End Try
+        End Sub
+
         ''' <summary>A grid menu item (013 GridFunctions) as the menu runs it: the click on the grid makes it the current grid.</summary>
         Private Shared Sub GridMenu(ByVal grid As C1.Win.C1FlexGrid.C1FlexGrid, ByVal pItem As EventHandler)
             GetType(Control).GetMethod("OnMouseClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(grid, {New MouseEventArgs(MouseButtons.Left, 1, 5, 5, 0)})
