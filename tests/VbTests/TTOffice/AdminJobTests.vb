@@ -260,6 +260,32 @@ Namespace TTOffice
             End Try
         End Sub
 
+        ''' <summary>A price added by picking a stock code on the add row is saved with the row's default dates, the current year.</summary>
+        <Fact>
+        Public Sub SupplierPrices_ANewPriceIsSavedWithItsDefaultDates()
+            TTCore.TTDatabase.Open()
+            Dim strStock As String = Nothing
+            Dim intStock As Integer = NewStockCode(strStock)
+            Dim strSupplier As String = NewName("P")
+            TTCore.TTDatabase.Scalar("INSERT INTO PM_Supplier (SupplierName) VALUES ('" & strSupplier & "')")
+            Dim intSupplier As Integer = CInt(TTCore.TTDatabase.Scalar("SELECT SupplierID FROM PM_Supplier WHERE SupplierName = '" & strSupplier & "'"))
+            Try
+                Ui.Run(Sub(ui)
+                           Dim f As Form = Open(11102, ";frmSupplierPrices;True")
+                           Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexRaw")
+                           Procurement.ProcurementScreens.SelectByID(Ctl(Of RentaRio.FlatComboBox)(f, "cboSupplier"), intSupplier)
+                           TypeAt(grid, grid.Rows.Count - 1, "StockCodeID", strStock)
+                           CloseAll()
+                       End Sub)
+                Assert.Equal(CObj(New Date(Date.Today.Year, 1, 1)), TTCore.TTDatabase.Scalar("SELECT DateFrom FROM PM_SupplierPrice WHERE SupplierID = " & intSupplier))
+                Assert.Equal(CObj(New Date(Date.Today.Year, 12, 31)), TTCore.TTDatabase.Scalar("SELECT DateTo FROM PM_SupplierPrice WHERE SupplierID = " & intSupplier))
+            Finally
+                TTCore.TTDatabase.Scalar("DELETE FROM PM_SupplierPrice WHERE SupplierID = " & intSupplier)
+                Remove("PM_StockCode", "StockCodeID", intStock)
+                Remove("PM_Supplier", "SupplierID", intSupplier)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
