@@ -286,6 +286,32 @@ Namespace TTOffice
             End Try
         End Sub
 
+        ''' <summary>A unit cost typed on the add row before its stock code is picked is saved with the new price.</summary>
+        <Fact>
+        Public Sub CustomerPrices_ACostTypedBeforeTheStockCodeIsSaved()
+            TTCore.TTDatabase.Open()
+            Dim strStock As String = Nothing
+            Dim intStock As Integer = NewStockCode(strStock)
+            Dim strCustomer As String = NewName("C")
+            TTCore.TTDatabase.Scalar("INSERT INTO PM_Customer (CustomerName) VALUES ('" & strCustomer & "')")
+            Dim intCustomer As Integer = CInt(TTCore.TTDatabase.Scalar("SELECT CustomerID FROM PM_Customer WHERE CustomerName = '" & strCustomer & "'"))
+            Try
+                Ui.Run(Sub(ui)
+                           Dim f As Form = Open(11101, ";frmCustomerPrices;True")
+                           Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexRaw")
+                           Procurement.ProcurementScreens.SelectByID(Ctl(Of RentaRio.FlatComboBox)(f, "cboCustomer"), intCustomer)
+                           TypeAt(grid, grid.Rows.Count - 1, "UnitCost", "2.75")
+                           TypeAt(grid, grid.Rows.Count - 1, "StockCodeID", strStock)
+                           CloseAll()
+                       End Sub)
+                Assert.Equal(2.75, CDbl(SystemFunctions.NullToZero(TTCore.TTDatabase.Scalar("SELECT UnitCost FROM PM_CustomerPrice WHERE CustomerID = " & intCustomer), 0)))
+            Finally
+                TTCore.TTDatabase.Scalar("DELETE FROM PM_CustomerPrice WHERE CustomerID = " & intCustomer)
+                Remove("PM_StockCode", "StockCodeID", intStock)
+                Remove("PM_Customer", "CustomerID", intCustomer)
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
