@@ -123,12 +123,14 @@ Public Class frmCertificateAdmin
                     cl.AddFieldValue(CStr(.Cols(e.Col).UserData), .Item(e.Row, e.Col), False)
                     cl.ExecuteUpdate(PMdb.cnn, "CertificateID = " & .Item(e.Row, 0), True)
                 Else                                                        'New, insert
-                    ' The row is inserted only once it has a name. Earlier edits to other columns
-                    ' on the new row are not saved.
+                    ' The row is inserted only once it has a name, with the other columns already
+                    ' filled on the new row.
                     If Not SystemFunctions.IsNull(.Item(e.Row, 1)) Then
                         cl.AddFieldValue("CertificateName", .Item(e.Row, 1), False)
                         ' Column 1 is already added as CertificateName, so it is not added twice.
-                        If e.Col > 1 Then cl.AddFieldValue(CStr(.Cols(e.Col).UserData), .Item(e.Row, e.Col), False)
+                        For i As Integer = 2 To .Cols.Count - 1
+                            If Not SystemFunctions.IsNull(.Item(e.Row, i)) Then cl.AddFieldValue(CStr(.Cols(i).UserData), .Item(e.Row, i), False)
+                        Next
                         .Item(e.Row, 0) = cl.ExecuteAppend(PMdb.cnn, "CertificateID")
                         .Rows.Add()
                     End If
@@ -175,14 +177,17 @@ Public Class frmCertificateAdmin
                     cl.ExecuteUpdate(PMdb.cnn, "SupplierCertificateID = " & .Item(e.Row, 0), True)
 
                 Else                                                        'New, insert
-                    ' The row is inserted only once a certificate is chosen. Values typed into
-                    ' other columns before that are not saved.
+                    ' The row is inserted only once a certificate is chosen, with the values typed
+                    ' into other columns before that.
                     If Not SystemFunctions.IsNull(.Item(e.Row, 1)) Then
+                        cl = New clsColumnList("PM_SupplierCertificate")
                         cl.AddFieldValue("SupplierID", cboSupplier.ID, False)
                         cl.AddFieldValue("CertificateID", .Item(e.Row, 1), False)
                         ' Column 1 was already added as CertificateID, so only other columns are
                         ' added here to avoid naming the field twice.
-                        If e.Col > 1 Then cl.AddFieldValue(CStr(.Cols(e.Col).UserData), .Item(e.Row, e.Col), False)
+                        For i As Integer = 2 To .Cols.Count - 1
+                            If Not SystemFunctions.IsNull(.Item(e.Row, i)) Then cl.AddFieldValue(CStr(.Cols(i).UserData), .Item(e.Row, i), False)
+                        Next
                         ' The new ID is stored in column 0 so later edits on this row update
                         ' instead of inserting again. A fresh blank row then takes the next entry.
                         .Item(e.Row, 0) = cl.ExecuteAppend(PMdb.cnn, "SupplierCertificateID")
