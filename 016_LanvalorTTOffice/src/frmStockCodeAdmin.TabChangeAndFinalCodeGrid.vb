@@ -287,6 +287,10 @@ Partial Public Class frmStockCodeAdmin
                         ' Columns 1 and 2 are already in the insert, so the edited field is added
                         ' only when it lies beyond them.
                         If e.Col > 2 Then cols.AddFieldValue(CStr(.Cols(e.Col).UserData), .Item(e.Row, e.Col))
+                        ' Other columns already filled in on this row go into the insert too.
+                        For intCol As Integer = 3 To .Cols.Count - 1
+                            If intCol <> e.Col AndAlso Not IsNull(.Item(e.Row, intCol)) Then cols.AddFieldValue(CStr(.Cols(intCol).UserData), .Item(e.Row, intCol))
+                        Next
                         .Item(e.Row, 0) = cols.ExecuteAppend(PMdb.cnn, "StockCodeID")
                         .Item(e.Row, "ShowInProcurement") = True
                         .Item(e.Row, "ShowInProduction") = True
