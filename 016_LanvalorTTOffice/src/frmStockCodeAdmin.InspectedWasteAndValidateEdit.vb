@@ -203,6 +203,13 @@ Partial Public Class frmStockCodeAdmin
                         cols.AddFieldValue(flex.Cols(e.Col).UserData, flex.Item(e.Row, e.Col), False)
                     End If
 
+                    ' Other columns already filled in on this row go into the insert too.
+                    For intCol As Integer = 3 To flex.Cols.Count - 1
+                        If intCol <> e.Col AndAlso flex.Cols(intCol).Name <> "NonStock" AndAlso Not IsNull(flex.Item(e.Row, intCol)) Then
+                            cols.AddFieldValue(flex.Cols(intCol).UserData, flex.Item(e.Row, intCol), False)
+                        End If
+                    Next
+
                     flex.Item(e.Row, 0) = cols.ExecuteAppend(PMdb.cnn, "StockCodeID")
                     flex.Rows.Add()
 
