@@ -108,8 +108,10 @@ Partial Public Class frmStockCodeAdmin
             sdr.Close()
             Hourglass(False)
         Catch ex As SqlException
+            Hourglass(False)
             ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin FillStockCodeCombo SqlException", eErrorLevel.Normal, "", False)
         Catch ex As Exception
+            Hourglass(False)
             ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin FillStockCodeCombo", eErrorLevel.Normal, "", False)
         End Try
     End Sub
