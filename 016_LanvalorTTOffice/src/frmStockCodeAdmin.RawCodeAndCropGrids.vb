@@ -485,9 +485,11 @@ Partial Public Class frmStockCodeAdmin
 			Hourglass(False)
 
 		Catch mySqlEx As SqlException
+			Hourglass(False)
 			ErrLog.WriteToErrLog(mySqlEx, "frmStockCodeAdmin GetStockGroupCombo SqlException", eErrorLevel.normal, "", False)
 
 		Catch myEx As Exception
+			Hourglass(False)
 			ErrLog.WriteToErrLog(myEx, "frmStockCodeAdmin GetStockGroupCombo", eErrorLevel.normal, "", False)
 
 		End Try
