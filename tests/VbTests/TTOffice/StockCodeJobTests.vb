@@ -93,6 +93,23 @@ Namespace TTOffice
                    End Sub)
         End Sub
 
+        <Fact>
+        Public Sub RawGroupTypedBeforeCodeIsSaved()
+            Ui.Run(Sub(ui)
+                       Dim f As Form = Open(1103, ";frmStockCodeAdmin;True")
+                       Try
+                           Dim strGroup As String = NewName("G")
+                           Dim id As Integer = AddCode(f, "tabRaw", "flexRaw", 1, "StockCodeGroup", strGroup, "StockCode", Nothing, "Description", "Raw test")
+                           Assert.Equal(strGroup, Convert.ToString(TTCore.TTDatabase.Scalar("SELECT StockCodeGroup FROM PM_StockCode WHERE StockCodeID = " & id)))
+                       Finally
+                           CloseAll()
+                           For Each id As Integer In ids
+                               Remove("PM_StockCode", "StockCodeID", id)
+                           Next
+                       End Try
+                   End Sub)
+        End Sub
+
     End Class
 
 End Namespace
