@@ -110,6 +110,28 @@ Namespace TTOffice
                    End Sub)
         End Sub
 
+        <Fact>
+        Public Sub InspectedGroupTypedBeforeCodeIsSaved()
+            Ui.Run(Sub(ui)
+                       Dim f As Form = Open(1103, ";frmStockCodeAdmin;True")
+                       Try
+                           Dim tbc = Ctl(Of TabControl)(f, "tbcStockCodes")
+                           tbc.SelectedTab = tbc.TabPages("tabInspected")
+                           Ui.Pump()
+                           Dim insp = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexInspected")
+                           Dim strGroup As String = NewName("G")
+                           ' Sample raw code 1 (990_Sample) is the parent.
+                           Dim id As Integer = AddCode(f, "tabInspected", "flexInspected", 2, "StockCodeGroup", strGroup, "ParentStockCodeID", MapText(insp, "ParentStockCodeID", 1), "StockCode", Nothing, "Description", "Inspected test")
+                           Assert.Equal(strGroup, Convert.ToString(TTCore.TTDatabase.Scalar("SELECT StockCodeGroup FROM PM_StockCode WHERE StockCodeID = " & id)))
+                       Finally
+                           CloseAll()
+                           For Each id As Integer In ids
+                               Remove("PM_StockCode", "StockCodeID", id)
+                           Next
+                       End Try
+                   End Sub)
+        End Sub
+
     End Class
 
 End Namespace
