@@ -132,6 +132,27 @@ Namespace TTOffice
                    End Sub)
         End Sub
 
+        <Fact>
+        Public Sub SubGroupListOnNewRowWithoutGroup()
+            Ui.Run(Sub(ui)
+                       Dim f As Form = Open(1103, ";frmStockCodeAdmin;True")
+                       Try
+                           Dim id As Integer = AddCode(f, "tabRaw", "flexRaw", 1, "StockCode", Nothing, "Description", "Raw test")
+                           Dim strSub As String = NewName("S")
+                           TTCore.TTDatabase.Scalar("UPDATE PM_StockCode SET StockCodeSubGroup = '" & strSub & "' WHERE StockCodeID = " & id)
+                           Dim raw = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexRaw")
+                           ' The add row has no group yet: its sub-group list offers every raw sub-group.
+                           TypeAt(raw, raw.Rows.Count - 1, "StockCodeSubGroup", strSub)
+                           Assert.Contains("|" & strSub, raw.Cols(Col(raw, "StockCodeSubGroup")).ComboList)
+                       Finally
+                           CloseAll()
+                           For Each id As Integer In ids
+                               Remove("PM_StockCode", "StockCodeID", id)
+                           Next
+                       End Try
+                   End Sub)
+        End Sub
+
     End Class
 
 End Namespace
