@@ -99,8 +99,12 @@ Public Class frmPrintHarvestAllocation
 
         Catch SqlExcp As SqlClient.SqlException
             ErrLog.WriteToErrLog(SqlExcp, "frmPrintConsignments btnPreview_Click SelectData SqlException", eErrorLevel.high)
+            Hourglass(False)
+            Exit Sub
         Catch Excp As Exception
             ErrLog.WriteToErrLog(Excp, "frmPrintConsignments btnPreview_Click SelectData", eErrorLevel.high)
+            Hourglass(False)
+            Exit Sub
         End Try
 
         If radHarvestAllocation.Checked Then
