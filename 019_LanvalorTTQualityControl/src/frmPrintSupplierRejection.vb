@@ -97,7 +97,7 @@ Public Class frmPrintSupplierRejection
                 ' This command still carries @UserID from the delete above, so only the
                 ' supplier parameters are added here. A new command would need @UserID again.
                 cmd.Parameters.AddWithValue("@SupplierID", cboSupplier.ID)
-                cmd.Parameters.AddWithValue("@SupplierName", cboSupplier.SelectedText)
+                cmd.Parameters.AddWithValue("@SupplierName", cboSupplier.Text)
             End If
             cmd.CommandText = strSQL
             cmd.ExecuteNonQuery()
