@@ -46,6 +46,25 @@ Namespace Procurement
         End Sub
 
         <Fact>
+        Public Sub TickingACropWithAnUnconfirmedSprayRecordAsksFirst_NoLeavesItUnallocated()
+            Dim s As New ProcurementScenario()
+            ProcurementFixture.Exec("UPDATE CW_FieldCropping SET Unconfirmed = 1 WHERE PMFieldCroppingGUID = @p0", s.CroppingGuid)
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.No
+                       Dim f = OpenLine(s)
+                       SelectByID(Combo(f, "cboHarvestCrew"), s.CrewA)
+                       Click(f, "tbtnSave")
+                       Dim flex = Grid(f, "flexHarvestAllocation")
+                       Dim r = FindRow(flex, "PMFieldCroppingGUID", s.CroppingGuid)
+                       ClickCheck(flex, r, "Allocated")
+                       Assert.Contains(ui.Messages, Function(m) m.Contains("unconfirmed spray record"))
+                       Assert.False(CBool(flex(r, "Allocated")))
+                   End Sub)
+            Assert.Equal(0L, CLng(ProcurementFixture.Scalar("SELECT COUNT(*) FROM PM_HarvestAllocationItems i JOIN PM_HarvestAllocation a ON a.HarvestAllocationID = i.HarvestAllocationID " &
+                                                            "WHERE a.ConsignmentItemID = @p0 AND i.RecordStatus < 201", s.ConsignmentItemID)))
+        End Sub
+
+        <Fact>
         Public Sub NewHarvestDateAsksFirst_NoKeepsTheOldDate_YesClosesTheCrops()
             Dim s As New ProcurementScenario()
             Dim allocationID = s.AddAllocation()
