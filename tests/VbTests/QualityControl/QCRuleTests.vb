@@ -92,6 +92,30 @@ Namespace QualityControl
         End Sub
 
         <Fact>
+        Public Sub StockQAStatus_FailingIsCheckedAgainstTheTickedBatchNotTheClickedRow()
+            Dim d As New QCData()
+            Dim bc2 = d.Batch("B", 300, 360)
+            Dim msgs As List(Of String) = Nothing
+            Ui.Run(Sub(ui)
+                       Dim f = QCData.Open("frmStockQAStatus")
+                       QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboQAStatus"), 0)
+                       QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboLocation"), d.LocationID)
+                       Dim flex = QCData.Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexStock")
+                       QCData.Tick(flex, d.Barcode)
+                       ' Then the larger batch's row is clicked, not ticked.
+                       flex.Select(GridInput.FindRow(flex, "Barcode", bc2), 1)
+                       GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(flex, New Object() {EventArgs.Empty})
+                       QCData.SelectID(QCData.Ctl(Of ComboBox)(f, "cboAction"), 3)
+                       QCData.Ctl(Of TextBox)(f, "txtQuantity").Text = "250"
+                       QCData.Ctl(Of TextBox)(f, "txtComments").Text = "QA " & d.Tag
+                       QCData.Click(f, "btnUpdateStock")
+                       msgs = ui.Messages
+                   End Sub)
+            Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0039"), msgs)
+            Assert.Equal("", d.Actions(d.Barcode))
+        End Sub
+
+        <Fact>
         Public Sub StockQAStatus_FailingSeveralBatchesRejectsEachInFullAndClosesThem()
             Dim d As New QCData()
             Dim bc2 = d.Batch("B", 50, 60)
