@@ -165,6 +165,15 @@ Namespace QualityControl
         End Sub
 
         <Fact>
+        Public Sub RejectWeights_UpdatingTwiceActsOnTheBatchOnce()
+            Dim d As New QCData()
+            Dim id = d.Check(20, 4, 30)
+            EditWeights(id, "Reject Weight", "12", Sub(flex, r) QCData.Click(flex.FindForm(), "btnUpdate"))
+            Assert.Equal("5:8:0.4", d.Actions(d.Barcode))
+            Assert.Equal(99.6D, d.Total(d.Barcode, d.Produce))
+        End Sub
+
+        <Fact>
         Public Sub RejectWeights_AnExportedCheckCannotBeEdited()
             Dim d As New QCData()
             Dim id = d.Check(20, 4, 30, 1, True)
