@@ -57,6 +57,17 @@ Namespace Procurement
         End Sub
 
         <Fact>
+        Public Sub HarvestAllocation_OpenedWithNoConsignmentShowsTheFirstListedLine()
+            Dim s As New ProcurementScenario()
+            Ui.Run(Sub(ui)
+                       Dim f = Open(Of Form)("frmHarvestAllocation")
+                       Dim previous = Grid(f, "flexPrevious")
+                       Assert.True(previous.Row > 0 AndAlso CInt(previous(previous.Row, 2)) > 0, "a line is selected")
+                       Assert.NotEqual("", f.Controls.Find("lblStockCode", True)(0).Text)
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub HarvestAllocation_CopyGivesTheTickedCrewTheAllocationAndItsCrops()
             Dim s As New ProcurementScenario()
             s.AddAllocation()
