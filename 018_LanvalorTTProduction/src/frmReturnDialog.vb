@@ -250,7 +250,7 @@ End Sub
                 If Not IsNumeric(.Editor.Text) Then
                     MsgBox(SystemGlobals.myCaptions.ReadCaption("MSG_0014"), MsgBoxStyle.Critical, AppGlobals.MyApp)
                     e.Cancel = True
-                ElseIf Val(.Editor.Text) > .GetData(e.Row, e.Col + 1) Then
+                ElseIf CDbl(.Editor.Text) > .GetData(e.Row, e.Col + 1) Then
                     MsgBox(SystemGlobals.myCaptions.ReadCaption("MSG_0039"), MsgBoxStyle.Critical, AppGlobals.MyApp)
                     e.Cancel = True
                 End If
