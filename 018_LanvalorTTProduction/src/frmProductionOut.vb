@@ -856,6 +856,7 @@ Public Class frmProductionOut
                     .OutputID = OutputID
                     frmAccept.ShowDialog()
                 End With
+                frmAccept.Dispose()
 
                 ' Runs only after a successful insert, so a failed save keeps the operator's
                 ' entries.
