@@ -593,6 +593,7 @@ Public Class frmProductionWaste
                     Dim frm As New StockControl.frmProductionAccept
                     frm.OutputID = lngOutputID
                     frm.ShowDialog()
+                    frm.Dispose()
                 Else
                     MsgBox(SystemGlobals.myCaptions.ReadCaption("MSG_0057"), MsgBoxStyle.Information, AppGlobals.myApp)
                 End If
