@@ -74,6 +74,36 @@ Namespace Production
                    End Sub)
         End Sub
 
+        <Fact>
+        Public Sub ProductionIn_ReturnFromAnotherBatchKeepsTheLoadedBatchToBook()
+            Dim d As New ProductionData()
+            Dim strReturned = d.Batch(100, 250)
+            d.BookIn(strReturned, 100, 250)
+            ProcurementFixture.Exec("UPDATE PM_StockBatch SET Closed = 1 WHERE Barcode = @p0", strReturned)
+            Dim strBarcode = d.Batch(100, 250)
+            Ui.Run(Sub(ui)
+                       ui.Answer = Function(dlg)
+                                       If dlg.Name = "frmReturnDialog" Then
+                                           TypeAt(StockData.Grid(dlg, "flexUnits"), 2, 3, "30")
+                                           StockData.Ctl(Of Button)(dlg, "btnConfirm").PerformClick()
+                                           Return True
+                                       End If
+                                       dlg.Close()
+                                       Return True
+                                   End Function
+                       Dim f = OpenIn(d)
+                       ProductionData.Pick(f, "cboStockItem", d.BatchID(strBarcode))
+                       TypeAt(StockData.Grid(f, "flexUnits"), 2, 3, "40")
+                       ' The earlier booking of the other batch is partly returned, then the loaded batch is booked.
+                       StockData.ClickRow(StockData.Grid(f, "flexInfo"), 1)
+                       StockData.Click(f, "btnReturnProduct")
+                       StockData.Click(f, "btnLogProduction")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0052"), ui.Messages)
+                   End Sub)
+            Assert.Equal(30D, d.Quantity(strReturned, d.Raw))
+            Assert.Equal(60D, d.Quantity(strBarcode, d.Raw))
+        End Sub
+
         ' ---------------------------------------------------------------- output against input, and the yield
 
         ''' <summary>Opens production out on the site, its line and started job, and enters a pallet of this net weight.</summary>
