@@ -230,6 +230,21 @@ Namespace Production
         End Sub
 
         <Fact>
+        Public Sub ProductionJobs_SavedJobKeepsItsEmptyDepotAndDisplayUntilDates()
+            Dim d As New ProductionData()
+            Ui.Run(Sub(ui)
+                       Dim f = ProductionData.Open("frmProductionJobs")
+                       Dim prev = StockData.Grid(f, "flexPrevious")
+                       StockData.ClickRow(prev, RowOf(prev, d.JobID))
+                       ProductionData.Tool(f, "tbtnSave")
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0052"), ui.Messages)
+                   End Sub)
+            Dim job = ProcurementFixture.Table("SELECT DepotDate, DUDate FROM PM_ProductionJob WHERE ProductionJobID = @p0", d.JobID)
+            Assert.Equal(DBNull.Value, job.Rows(0)("DepotDate"))
+            Assert.Equal(DBNull.Value, job.Rows(0)("DUDate"))
+        End Sub
+
+        <Fact>
         Public Sub TraceDateCodes_ProductionAndHarvestDatesBothGetTheirCode()
             Dim d As New ProductionData()
             Dim dayLine As Date = Date.Today.AddDays(400 + New Random().Next(3000))
