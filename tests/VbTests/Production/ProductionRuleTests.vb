@@ -245,6 +245,19 @@ Namespace Production
         End Sub
 
         <Fact>
+        Public Sub ProductionJobs_ListFilterLeavesTheOpenJobsStatus()
+            Dim d As New ProductionData()
+            Ui.Run(Sub(ui)
+                       Dim f = ProductionData.Open("frmProductionJobs")
+                       Dim prev = StockData.Grid(f, "flexPrevious")
+                       StockData.ClickRow(prev, RowOf(prev, d.JobID))
+                       ProductionData.Pick(f, "cboShowStatus", 2)
+                       ProductionData.Tool(f, "tbtnSave")
+                   End Sub)
+            Assert.Equal(1, CInt(ProcurementFixture.Scalar("SELECT JobStatus FROM PM_ProductionJob WHERE ProductionJobID = @p0", d.JobID)))
+        End Sub
+
+        <Fact>
         Public Sub TraceDateCodes_ProductionAndHarvestDatesBothGetTheirCode()
             Dim d As New ProductionData()
             Dim dayLine As Date = Date.Today.AddDays(400 + New Random().Next(3000))
