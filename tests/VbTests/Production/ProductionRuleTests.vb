@@ -117,6 +117,20 @@ Namespace Production
         End Function
 
         <Fact>
+        Public Sub ProductionOut_ReopenedOnTheLastSiteSelectsTheStartedJobsUnit()
+            Dim d As New ProductionData()
+            Ui.Run(Sub(ui)
+                       ProductionData.Pick(ProductionData.Open("frmProductionOut"), "cboLocation", d.Site)
+                       ' Opened again from the menu, the screen comes back on the site used last.
+                       SystemGlobals.Forms.CloseAll()
+                       Dim f = ProductionData.Open("frmProductionOut")
+                       Assert.Equal(d.Site, ProductionData.Combo(f, "cboLocation").ID)
+                       Assert.Equal(d.Box, ProductionData.Combo(f, "cboUnitType").ID)
+                       Assert.Equal("20", StockData.Ctl(Of TextBox)(f, "txtQuantity").Text)
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub ProductionOut_OutputBeyondTheWeightBookedInIsAskedAndNoStopsIt()
             Dim d As New ProductionData(pBatchProduction:=True)
             Dim strBarcode = d.Batch(100, 600)
