@@ -131,6 +131,18 @@ Namespace Production
         End Sub
 
         <Fact>
+        Public Sub ProductionOut_ReopenedOnTheLastSiteWithoutAStartedJobCannotAccept()
+            Dim d As New ProductionData(pLineStatus:=1)
+            Ui.Run(Sub(ui)
+                       ProductionData.Pick(ProductionData.Open("frmProductionOut"), "cboLocation", d.Site)
+                       SystemGlobals.Forms.CloseAll()
+                       Dim f = ProductionData.Open("frmProductionOut")
+                       Assert.Equal(d.Site, ProductionData.Combo(f, "cboLocation").ID)
+                       Assert.False(StockData.Ctl(Of Button)(f, "btnAccept").Enabled)
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub ProductionOut_OutputBeyondTheWeightBookedInIsAskedAndNoStopsIt()
             Dim d As New ProductionData(pBatchProduction:=True)
             Dim strBarcode = d.Batch(100, 600)
