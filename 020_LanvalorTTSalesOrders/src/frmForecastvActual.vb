@@ -995,8 +995,8 @@ OnExit:
             If flexForecast.Row <> flexForecast.RowSel Or _
                     flexForecast.Col <> flexForecast.ColSel Then
 
-                For iCol = flexForecast.Col To flexForecast.ColSel
-                    For iRow = flexForecast.Row To flexForecast.RowSel
+                For iCol = Math.Min(flexForecast.Col, flexForecast.ColSel) To Math.Max(flexForecast.Col, flexForecast.ColSel)
+                    For iRow = Math.Min(flexForecast.Row, flexForecast.RowSel) To Math.Max(flexForecast.Row, flexForecast.RowSel)
 
                         If IsNumeric(flexForecast.GetData(iRow, iCol)) Then
                             dSum = dSum + NullToZero(flexForecast.GetData(iRow, iCol), 0)
