@@ -100,6 +100,25 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub SalesForecast_ADepotsSecondEditOfADayUpdatesItsForecastLine()
+            Dim d As New SalesData()
+            Dim day As Date = Date.Today.AddDays(1)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesJobTests.OpenForecast(d).FindForm()
+                       SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.DepotID)
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexForecast")
+                       Dim r = SalesData.FindRow(flex, 1, d.DepotID, 3, d.Product)
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "40")
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "60")
+                   End Sub)
+            ' The depot's order carries its head customer as CustomerID: the line is found through the depot.
+            Dim lines = ProcurementFixture.Table("SELECT i.QuantityOrdered FROM PM_SalesOrder o JOIN PM_SalesOrderItems i ON i.SalesOrderID = o.SalesOrderID " &
+                                                 "WHERE o.DepotID = @p0 AND o.OrderStatus = 1", d.DepotID).Rows
+            Assert.Equal({60D}, lines.Cast(Of DataRow).Select(Function(x) CDec(x("QuantityOrdered"))).ToArray())
+        End Sub
+
+        <Fact>
         Public Sub SalesForecast_DoubleClickOnAFinalProductsMixIconOpensItsMixForTheCustomer()
             Dim d As New SalesData()
             Dim mix As Lanvalor.TT.StockControl.frmStockCodeMixAdmin = Nothing
