@@ -119,6 +119,23 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub SalesForecast_TwoForecastLinesOfADayShowTheirUnitPriceNotItsSum()
+            Dim d As New SalesData()
+            Dim day As Date = Date.Today.AddDays(1)
+            d.Order(1, day, 30, 1.5D)
+            d.Order(1, day, 20, 1.5D)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesJobTests.OpenForecast(d).FindForm()
+                       SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.DepotID)
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexForecast")
+                       Dim r = SalesData.FindRow(flex, 1, d.DepotID, 3, d.Product)
+                       Assert.Equal(50D, CDec(flex(r, SalesData.DayCol(flex, "Prov", day))))
+                       Assert.Equal(1.5D, CDec(flex(r, SalesData.DayCol(flex, "UnitCost", day))))
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub SalesForecast_DoubleClickOnAFinalProductsMixIconOpensItsMixForTheCustomer()
             Dim d As New SalesData()
             Dim mix As Lanvalor.TT.StockControl.frmStockCodeMixAdmin = Nothing
