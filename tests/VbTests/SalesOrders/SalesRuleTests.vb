@@ -222,6 +222,20 @@ Namespace SalesOrders
                    End Sub)
         End Sub
 
+        <Fact>
+        Public Sub CustomerStock_AFillWithNoLinesStillNamesTheColumnsAndLogsNoError()
+            Dim d As New SalesData()
+            Dim lngLog As Long = ProcurementFixture.ErrorLogLength()
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmCustomerStock")
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboCustomer"), d.DepotID)
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexItems")
+                       Assert.Contains("QuantityOrdered", Enumerable.Range(0, flex.Cols.Count).Select(Function(c) flex.Cols(c).Name))
+                   End Sub)
+            Assert.DoesNotContain("FillCustomerStocksGrid", ProcurementFixture.ErrorsSince(lngLog))
+        End Sub
+
         ' ---------------------------------------------------------------- forecast v actual
         <Fact>
         Public Sub ForecastvActual_MonthWithCustomerStocksShowsWhatTheClosedOrdersHadAcceptedAndRejected()
