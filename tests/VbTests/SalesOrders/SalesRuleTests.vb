@@ -318,6 +318,30 @@ Namespace SalesOrders
                    End Sub)
         End Sub
 
+        ' ---------------------------------------------------------------- view sales forecast
+        <Fact>
+        Public Sub ViewSalesForecast_ByWeekCountsTheWholeFirstWeekAndTheGrandTotalOnce()
+            Dim d As New SalesData()
+            Dim week = SystemFunctions.GetWeekStartDate(Date.Today.AddDays(14))
+            d.Order(1, week, 60)
+            d.Order(1, week.AddDays(3), 15)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmViewSalesForecast")
+                       ' From a Wednesday: the week's column still starts on its Monday.
+                       SalesData.Ctl(Of DateTimePicker)(f, "dtpTo").Value = week.AddDays(4)
+                       SalesData.Ctl(Of DateTimePicker)(f, "dtpFrom").Value = week.AddDays(2)
+                       SalesData.Ctl(Of ComboBox)(f, "cboGroupBy").SelectedIndex = 1
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboFilterBy"), 2)
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboSelect"), d.DepotID)
+                       Dim flex = SalesData.Grid(f, "flexForecast")
+                       Dim r = SalesData.FindRow(flex, 0, d.DepotID, 2, d.Product)
+                       Assert.True(r > 0, "the depot's product has a row")
+                       Assert.Equal(75D, CDec(flex(r, 4)))
+                       ' The grand total row (row 1) carries the total of every period once.
+                       Assert.Equal(75D, CDec(flex(1, 3)))
+                   End Sub)
+        End Sub
+
         ' ---------------------------------------------------------------- dispatches and printing
         <Fact>
         Public Sub ViewDispatch_ListsAHeadCustomersConfirmedOrdersButNotItsForecasts()
