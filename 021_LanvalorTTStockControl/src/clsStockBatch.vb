@@ -501,7 +501,7 @@ Public Class clsStockBatch
                 StockBatchID = 0
             End If
 
-            If BatchExists(Barcode) Then
+            If StockBatchID > 0 AndAlso BatchExists(Barcode) Then
 
                 ' Returns item.
                 ' -------------
@@ -703,7 +703,7 @@ Public Class clsStockBatch
 
             End If
 
-            If BatchExists(Barcode) Then
+            If StockBatchID > 0 AndAlso BatchExists(Barcode) Then
 
                 ' Selected item.
                 ' --------------
