@@ -220,7 +220,7 @@ Partial Public Class frmAdjustStock
                 & " AS ID, @SelectedText AS Text, " & gUserID & " AS UserID"
                 ' The parameter is added to the command that already ran the DELETE. CommandText
                 ' is swapped below, so the INSERT reuses the same command.
-                cmd.Parameters.AddWithValue("@SelectedText", cboLocation.SelectedText)
+                cmd.Parameters.AddWithValue("@SelectedText", cboLocation.Text)
             End If
 
 
