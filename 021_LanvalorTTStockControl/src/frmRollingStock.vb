@@ -142,7 +142,7 @@ Public Class frmRollingStock
             cmdSelection.Parameters.AddWithValue("@UserID", gUserID)
             If cboLocation.SelectedIndex > 0 Then
                 cmdSelection.Parameters.AddWithValue("@SelectedID", cboLocation.ID)
-                cmdSelection.Parameters.AddWithValue("@SelectedText", cboLocation.SelectedText)
+                cmdSelection.Parameters.AddWithValue("@SelectedText", cboLocation.Text)
             End If
             cmdSelection.ExecuteNonQuery()
 
