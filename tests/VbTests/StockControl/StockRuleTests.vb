@@ -34,6 +34,18 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub IntakeBatch_FailsForAnIntakeWithNoRecordAfterAnotherBatchWasLoaded()
+            StockData.Quietly(Sub()
+                Dim d As New StockData()
+                Dim bc = d.Batch("INT", d.LocationA, 50, 100)
+                Dim batch As New clsStockBatch
+                Assert.True(batch.BatchExists(bc))
+                Dim gi = CInt(ProcurementFixture.Scalar("SELECT COALESCE(MAX(GoodsIntakeID), 0) + 1 FROM PM_GoodsIntake"))
+                Assert.False(batch.CreateBatchIntake(gi))
+            End Sub)
+        End Sub
+
+        <Fact>
         Public Sub ProductionBatch_ReturnOutputStartsCheckedWithTheOutputsQuantities()
             StockData.Quietly(Sub()
                 Dim d As New StockData()
