@@ -81,6 +81,19 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub Adjustments_ThatUseUpTheItemLeaveItsTotalsAtZero()
+            StockData.Quietly(Sub()
+                Dim d As New StockData()
+                Dim bc = d.Batch("INT", d.LocationA, 50, 100)
+                Dim batch As New clsStockBatch
+                Assert.True(batch.BatchExists(bc))
+                batch.PrimaryItem.AddAdjustment(-50, -100, "all used")
+                Assert.Equal(0.0F, batch.PrimaryItem.Quantity)
+                Assert.Equal(0.0F, batch.PrimaryItem.NetWeight)
+            End Sub)
+        End Sub
+
+        <Fact>
         Public Sub TransferBatch_MovesTheBatchAndLogsTheMoveOnEachItemWithoutChangingStock()
             StockData.Quietly(Sub()
                 Dim d As New StockData()
