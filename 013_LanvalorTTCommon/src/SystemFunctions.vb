@@ -476,6 +476,18 @@ Public Module SystemFunctions
     End Function
 
     ''' <summary>
+    ''' Sets a control's text from a scale's DataReceived handler, which runs on the port's thread: the
+    ''' change is handed to the control's own thread.
+    ''' </summary>
+    Public Sub SetTextFromPort(ByVal pControl As Control, ByVal pText As String)
+        If pControl.InvokeRequired Then
+            pControl.BeginInvoke(New Action(Of Control, String)(AddressOf SetTextFromPort), pControl, pText)
+        Else
+            pControl.Text = pText
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Opens the port, waits up to 3 seconds for the scale's output and reads the weight from it.
     ''' </summary>
     Private Function ReadWeightFromPort(ByVal pPortName As String, ByVal pSource As String) As Single

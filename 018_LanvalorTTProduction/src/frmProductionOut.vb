@@ -1314,7 +1314,7 @@ Exit_cmdAccept_Click:
                     sngWeight = SystemFunctions.GetWeightFromText(strInstring)
                 End If
 
-                SetGrossWeightText(sngWeight.ToString)
+                SystemFunctions.SetTextFromPort(txtGrossWeight, sngWeight.ToString)
 
                 ' Only a positive weight ends monitoring and closes the port; zero or negative
                 ' readings keep listening, and an empty read clears the gross weight.
@@ -1323,7 +1323,7 @@ Exit_cmdAccept_Click:
                     blnMonitorCOMPort = False
                 End If
             Else
-                SetGrossWeightText("")
+                SystemFunctions.SetTextFromPort(txtGrossWeight, "")
             End If
 
         Catch ex As Exception
@@ -1331,14 +1331,6 @@ Exit_cmdAccept_Click:
             COMScales.Close()
         End Try
 
-    End Sub
-
-    Private Sub SetGrossWeightText(ByVal strText As String)
-        If txtGrossWeight.InvokeRequired Then
-            txtGrossWeight.BeginInvoke(New Action(Of String)(AddressOf SetGrossWeightText), strText)
-        Else
-            txtGrossWeight.Text = strText
-        End If
     End Sub
 
 

@@ -839,7 +839,7 @@ Public Class frmProductionWaste
                 Else
                     f = SystemFunctions.GetWeightFromText(data)
                 End If
-                SetGrossWeightText(f.ToString())
+                SystemFunctions.SetTextFromPort(txtGrossWeight, f.ToString())
                 ' Only a positive reading closes the port and ends monitoring. Zero or negative
                 ' readings keep listening, and each one overwrites the gross weight.
                 If f > 0 Then
@@ -847,7 +847,7 @@ Public Class frmProductionWaste
                     blnMonitorCOMPort = False
                 End If
             Else
-                SetGrossWeightText("")
+                SystemFunctions.SetTextFromPort(txtGrossWeight, "")
 
             End If
 
@@ -857,13 +857,6 @@ Public Class frmProductionWaste
             COMScales.Close()
         End Try
 
-    End Sub
-    Private Sub SetGrossWeightText(ByVal strText As String)
-        If Me.InvokeRequired Then
-            Me.BeginInvoke(New Action(Of String)(AddressOf SetGrossWeightText), strText)
-        Else
-            txtGrossWeight.Text = strText
-        End If
     End Sub
     Private Sub lnkGrossWeight_LinkClicked(ByVal sender As System.Object, ByVal e As System.Windows.Forms.LinkLabelLinkClickedEventArgs) Handles lnkGrossWeight.LinkClicked
         Try

@@ -26,6 +26,7 @@ Public Class frmPrintSupplierRejection
     End Sub
 
     Private Sub frmPrintSupplierRejection_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Dim rdrQA As SqlClient.SqlDataReader = Nothing
 
         Try
             Call InitialiseModule()
@@ -39,14 +40,12 @@ Public Class frmPrintSupplierRejection
 
             '** Populate the list of QC Actions, and set them all as checked by default
             Dim cmdQA As SqlClient.SqlCommand
-            Dim rdrQA As SqlClient.SqlDataReader
             Dim strQA As String
             Dim ch As ListViewItemID
 
             strQA = "SELECT * FROM APP_QAAction WHERE SupplierRejectionReport = 1"
             cmdQA = New SqlClient.SqlCommand(strQA, PMdb.cnn)
             rdrQA = cmdQA.ExecuteReader
-            Try
             If rdrQA.HasRows Then
                 Do While rdrQA.Read
                     ch = New ListViewItemID
@@ -55,13 +54,12 @@ Public Class frmPrintSupplierRejection
                     lstActions.Items.Add(ch, True)
                 Loop
             End If
-            Finally
-            ' The reader is closed so that later commands can use the same PMdb connection.
-            If Not rdrQA.IsClosed Then rdrQA.Close()
-            End Try
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "frmPrintSupplierRejection_Load", Common.eErrorLevel.Warning)
+        Finally
+            ' The reader is closed so that later commands can use the same PMdb connection.
+            If Not rdrQA Is Nothing AndAlso Not rdrQA.IsClosed Then rdrQA.Close()
         End Try
     End Sub
 

@@ -319,7 +319,7 @@ Partial Public Class frmAdjustStock
                     SngResult = GetWeightFromText(strGrossWeight)
                 End If
 
-                SetGrossWeightText(SngResult.ToString)
+                SystemFunctions.SetTextFromPort(txtGrossWeight, SngResult.ToString)
 
 
                 ' The port is closed only on a positive reading; a zero or negative reading keeps
@@ -332,7 +332,7 @@ Partial Public Class frmAdjustStock
                 End If
 
             Else
-                SetGrossWeightText("")
+                SystemFunctions.SetTextFromPort(txtGrossWeight, "")
 
             End If
 
@@ -346,14 +346,6 @@ Partial Public Class frmAdjustStock
         End Try
 
 
-    End Sub
-
-    Private Sub SetGrossWeightText(ByVal strText As String)
-        If Me.InvokeRequired Then
-            Me.BeginInvoke(New Action(Of String)(AddressOf SetGrossWeightText), strText)
-        Else
-            txtGrossWeight.Text = strText
-        End If
     End Sub
 
 #End Region

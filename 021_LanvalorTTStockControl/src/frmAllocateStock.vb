@@ -58,9 +58,9 @@ Public Class frmAllocateStock
 #Region " Fill Grid Combos "
 
     Private Sub FillOrdersCombo()
+        Dim datReader As SqlDataReader = Nothing
 
         Try
-            Dim datReader As SqlDataReader = Nothing
             Dim strSQL As String
 
             With cboOrder
@@ -78,21 +78,13 @@ Public Class frmAllocateStock
                                                                 " AND (OrderStatus = 2)" & _
                                                                 " ORDER BY SalesOrderID DESC"
                     Dim Command As New SqlCommand(strSQL, PMdb.cnn)
-                    Try
-                        Command.Parameters.Add(New SqlParameter("@CustomerID", cboCustomer.ID))
-                        datReader = Command.ExecuteReader()
+                    Command.Parameters.Add(New SqlParameter("@CustomerID", cboCustomer.ID))
+                    datReader = Command.ExecuteReader()
 
-                        Do While datReader.Read
-                            .Items.Add(New FlatComboBoxItem(datReader("OrderRef") & " (" & datReader("OrderDate") & ")", "", "", "", datReader("SalesOrderID")))
-                        Loop
-                        datReader.Close()
-                    Finally
-                        If Not datReader Is Nothing Then
-                            If Not datReader.IsClosed Then
-                                datReader.Close()
-                            End If
-                        End If
-                    End Try
+                    Do While datReader.Read
+                        .Items.Add(New FlatComboBoxItem(datReader("OrderRef") & " (" & datReader("OrderDate") & ")", "", "", "", datReader("SalesOrderID")))
+                    Loop
+                    datReader.Close()
                 End If
             End With
 
@@ -100,6 +92,12 @@ Public Class frmAllocateStock
             ErrLog.WriteToErrLog(SQLExcep, "frmAllocateStock FillOrdersCombo SqlException", eErrorLevel.SqlExceptn, "", False)
         Catch Excep As Exception
             ErrLog.WriteToErrLog(Excep, "frmAllocateStock FillOrdersCombo", eErrorLevel.SqlExceptn, "", False)
+        Finally
+            If Not datReader Is Nothing Then
+                If Not datReader.IsClosed Then
+                    datReader.Close()
+                End If
+            End If
         End Try
 
     End Sub

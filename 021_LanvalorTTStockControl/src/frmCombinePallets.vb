@@ -176,15 +176,7 @@ Public Class frmCombinePallets
                     Exit Sub
                 End If
                 Dim dFreight As Decimal = 0
-                If Len(Me.txtTotalFreight.Text) > 0 Then
-                    If IsNumeric(Me.txtTotalFreight.Text) Then
-                        dFreight = CDec(Me.txtTotalFreight.Text)
-                    Else
-                        MessageBox.Show(SystemGlobals.myCaptions.ReadCaption("MSG_0168"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                        Me.txtTotalFreight.Focus()
-                        Exit Sub
-                    End If
-                End If
+                If Not ReadFreight(dFreight, Me.txtTotalFreight) Then Exit Sub
                 Dim sSQLAdd As String
                 Dim SQLCmdAdd As SqlClient.SqlCommand
                 ' The insert, the adjustment and the header update are not in a transaction. An
@@ -404,15 +396,7 @@ Public Class frmCombinePallets
                 Next
                 ' A blank freight is stored as 0. The update path below checks the value the
                 ' same way.
-                If Len(Me.txtTotalFreight.Text) > 0 Then
-                    If IsNumeric(Me.txtTotalFreight.Text) Then
-                        ITotalFreight = CDec(Me.txtTotalFreight.Text)
-                    Else
-                        MessageBox.Show(SystemGlobals.myCaptions.ReadCaption("MSG_0168"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                        Me.txtBarcode.Focus()
-                        Exit Sub
-                    End If
-                End If
+                If Not ReadFreight(ITotalFreight, Me.txtBarcode) Then Exit Sub
             End If
 
             SystemFunctions.Hourglass(True)
@@ -430,15 +414,7 @@ Public Class frmCombinePallets
             Else
                 ' The update path runs none of the checks above except the freight check below;
                 ' a blank freight is stored as 0.
-                If Len(Me.txtTotalFreight.Text) > 0 Then
-                    If IsNumeric(Me.txtTotalFreight.Text) Then
-                        ITotalFreight = CDec(Me.txtTotalFreight.Text)
-                    Else
-                        MessageBox.Show(SystemGlobals.myCaptions.ReadCaption("MSG_0168"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
-                        Me.txtTotalFreight.Focus()
-                        Exit Sub
-                    End If
-                End If
+                If Not ReadFreight(ITotalFreight, Me.txtTotalFreight) Then Exit Sub
                 sSQL = "UPDATE PM_StockBatch " & _
                        "SET BatchRef = @BatchRef, E_Numeric1 = @E_Numeric1 " & _
                        "WHERE StockbatchID = @StockBatchID "
@@ -456,6 +432,23 @@ Public Class frmCombinePallets
 
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Reads the freight box into pFreight; a blank box leaves it as it is. Text that is not a number
+    ''' is refused with a message, and the focus goes to pFocus.
+    ''' </summary>
+    Private Function ReadFreight(ByRef pFreight As Decimal, ByVal pFocus As Control) As Boolean
+        If Len(Me.txtTotalFreight.Text) > 0 Then
+            If IsNumeric(Me.txtTotalFreight.Text) Then
+                pFreight = CDec(Me.txtTotalFreight.Text)
+            Else
+                MessageBox.Show(SystemGlobals.myCaptions.ReadCaption("MSG_0168"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                pFocus.Focus()
+                Return False
+            End If
+        End If
+        Return True
+    End Function
 
     ''' <summary>
     ''' Each selection reloads the grid and overwrites the reference and freight boxes.

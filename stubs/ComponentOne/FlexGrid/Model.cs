@@ -240,7 +240,8 @@ namespace C1.Win.C1FlexGrid
     public class CellRange
     {
         readonly C1FlexGridBase grid;
-        public int r1, c1, r2, c2;
+        public int r1, r2;
+        internal int c1, c2;
         internal CellRange(C1FlexGridBase g, int row1, int col1, int row2, int col2)
         { grid = g; r1 = Math.Min(row1, row2); r2 = Math.Max(row1, row2); c1 = Math.Min(col1, col2); c2 = Math.Max(col1, col2); }
         public object Data
