@@ -380,7 +380,7 @@ Partial Public Class frmDispatch
         End Try
     End Sub
 
-    Private Sub FlatComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDepartureAirport.SelectedIndexChanged
+    Private Sub cboDepartureAirport_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cboDepartureAirport.SelectedIndexChanged
 
     End Sub
 

@@ -240,7 +240,7 @@ ERROR_HANDLER:
 
 #Region " Form Events "
 
-    Private Sub frmPackagingReceived_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
+    Private Sub frmPackagingIssued_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         FillLocation()
         FillStockCode()
         ClearAll()
