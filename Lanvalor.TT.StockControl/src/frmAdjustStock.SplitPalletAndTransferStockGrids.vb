@@ -73,7 +73,7 @@ Partial Public Class frmAdjustStock
                     Do Until Not dr.Read
                         ' Type 11 lines are never shown. The split adds them to the new batch
                         ' separately.
-                        If dr("StockTypeID") = 11 Then Continue Do
+                        If dr("StockTypeID") = eStockType.Pallets Then Continue Do
                         row = .Rows.Add
 
                         ' A mark of 1 means loaded and unedited. The caption row gets no mark.
@@ -164,7 +164,7 @@ Partial Public Class frmAdjustStock
 
                 If dr.HasRows Then
                     Do Until Not dr.Read
-                        If dr("StockTypeID") = 11 Then Continue Do
+                        If dr("StockTypeID") = eStockType.Pallets Then Continue Do
                         row = .Rows.Add
 
                         row.UserData = 1

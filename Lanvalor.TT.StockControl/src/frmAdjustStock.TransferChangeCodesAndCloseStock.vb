@@ -433,7 +433,7 @@ Partial Public Class frmAdjustStock
 
     Private Sub flexItems_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles flexItems.BeforeEdit
         'Must be a pallet or pallet wrap
-        If flexItems.Rows(e.Row).Item("StockTypeID") = 10 Or flexItems.Rows(e.Row).Item("StockTypeID") = 11 Then
+        If flexItems.Rows(e.Row).Item("StockTypeID") = eStockType.SecondaryPack Or flexItems.Rows(e.Row).Item("StockTypeID") = eStockType.Pallets Then
             'Only allow user to update the quanties columns
             If flexItems.Cols(e.Col).Name = "TotalQuantity" Or flexItems.Cols(e.Col).Name = "AdjustQuantity" Then
                 e.Cancel = False
