@@ -2,7 +2,7 @@ Public Enum eBarcodeEngine
     Standard = 1
     Homegrown = 2
     AppliedPrecision = 3
-    ' 019 scans with Regular, which reads barcodes as Standard does.
+    ' Lanvalor.TT.QualityControl's frmRejectCheck scans with Regular, which reads barcodes as Standard does.
     Regular = Standard
 End Enum
 

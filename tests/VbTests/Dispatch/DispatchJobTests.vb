@@ -285,7 +285,7 @@ Namespace Dispatch
 
         ''' <summary>
         ''' Print GDN shows the print screen as a dialog (ShowDialog); its Print hides it and previews the note in the main
-        ''' window (013 frmReports): the preview and the Dispatch screen behind it stay usable.
+        ''' window (Lanvalor.TT.Common frmReports): the preview and the Dispatch screen behind it stay usable.
         ''' </summary>
         <Fact>
         Public Sub PrintGDN_ThePreviewAndTheScreenBehindStayUsable()

@@ -67,7 +67,7 @@ Namespace Dispatch
     End Class
 
     ''' <summary>
-    ''' Opens the Dispatch screens as T&amp;T Office does (013 Forms.Show of the form in Lanvalor.TT.Dispatch.dll from
+    ''' Opens the Dispatch screens as T&amp;T Office does (Lanvalor.TT.Common's Forms.Show of the form in Lanvalor.TT.Dispatch.dll from
     ''' AppPath) and works their controls.
     ''' </summary>
     Public Module DispatchScreens

@@ -446,7 +446,7 @@ Namespace StockControl
             Assert.Equal(d.LocationA, CInt(ProcurementFixture.Scalar("SELECT MIN(SelectedID) FROM TEMP_Selected WHERE UserID = 1")))
         End Sub
 
-        ''' <summary>The detail of a dozen batches takes two pages: Next in the preview (013 frmReports) shows page 2 in its page box.</summary>
+        ''' <summary>The detail of a dozen batches takes two pages: Next in the preview (Lanvalor.TT.Common frmReports) shows page 2 in its page box.</summary>
         <Fact>
         Public Sub PrintCurrentStock_NextShowsThePageNumberInThePreviewsPageBox()
             Dim d As New StockData()
