@@ -471,7 +471,7 @@ Public Class frmCustomerStock
     ''' to PM_CustomerStock. If a save throws, the error is logged, the user is told, and the
     ''' grid keeps the edited value.
     ''' </summary>
-    Private Sub flexDispatch_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles flexItems.AfterEdit
+    Private Sub flexItems_AfterEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles flexItems.AfterEdit
         Try
             With flexItems
                 If myGridSettings.CanAutosizeCol(e.Col) Then .AutoSizeCol(e.Col, 2)
@@ -545,7 +545,7 @@ Public Class frmCustomerStock
     ''' Editing is allowed only for the listed columns. Dispatch quantities are editable only
     ''' while HasDispatchData is 0, and the last row, the totals, is never editable.
     ''' </summary>
-    Private Sub flexDispatch_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles flexItems.BeforeEdit
+    Private Sub flexItems_BeforeEdit(ByVal sender As Object, ByVal e As C1.Win.C1FlexGrid.RowColEventArgs) Handles flexItems.BeforeEdit
         Try
             lBottomRow = flexItems.BottomRow
 
