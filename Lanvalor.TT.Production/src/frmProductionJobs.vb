@@ -391,7 +391,7 @@ Public Class frmProductionJobs
         End If
     End Sub
 
-    Private Sub cboSupplier_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtJobRef.LostFocus, cboLocation.LostFocus, cboStockCode.LostFocus, txtQuantity.LostFocus, txtPackout.LostFocus, txtComments.LostFocus, cboTeam.LostFocus, cboCustomer.LostFocus, cboPriority.LostFocus, cboStatus.LostFocus
+    Private Sub ctrl_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtJobRef.LostFocus, cboLocation.LostFocus, cboStockCode.LostFocus, txtQuantity.LostFocus, txtPackout.LostFocus, txtComments.LostFocus, cboTeam.LostFocus, cboCustomer.LostFocus, cboPriority.LostFocus, cboStatus.LostFocus
         sender.BackColor = SystemColors.Window
     End Sub
 
