@@ -119,7 +119,7 @@ Public Class frmViewSalesForecast
 
         Hourglass(True)
 
-        Dim sdrNominalCode As SqlDataReader = Nothing
+        Dim sdrForecast As SqlDataReader = Nothing
 
         Try
             With flexForecast
@@ -236,19 +236,19 @@ Public Class frmViewSalesForecast
                 End If
                 strSQL = strSQL & " ORDER BY " & .Cols(1).Name & ", " & .Cols(3).Name & ", OrderDate"
 
-                Dim sqlNominalCode As New SqlCommand(strSQL, PMdb.cnn)
-                sqlNominalCode.Parameters.AddWithValue("@DateFrom", datFromDate)
-                sqlNominalCode.Parameters.AddWithValue("@DateTo", EndOfDate(datToDate))
+                Dim cmdForecast As New SqlCommand(strSQL, PMdb.cnn)
+                cmdForecast.Parameters.AddWithValue("@DateFrom", datFromDate)
+                cmdForecast.Parameters.AddWithValue("@DateTo", EndOfDate(datToDate))
                 ' This parameter is added for every query, but only the product group filter's
                 ' text refers to it.
-                sqlNominalCode.Parameters.AddWithValue("@StockCodeGroup", Me.cboSelect.Text)
-                sdrNominalCode = sqlNominalCode.ExecuteReader
+                cmdForecast.Parameters.AddWithValue("@StockCodeGroup", Me.cboSelect.Text)
+                sdrForecast = cmdForecast.ExecuteReader
 
-                If sdrNominalCode.HasRows Then
+                If sdrForecast.HasRows Then
                     Dim PeriodValue As String = "QuantityOrdered"
                     If Me.rdoUnitQuantity.Checked Then PeriodValue = "UnitQuantity"
 
-                    While sdrNominalCode.Read
+                    While sdrForecast.Read
 
                         Dim r As Row = Nothing
                         Dim d1 As Date, d2 As Date
@@ -257,7 +257,7 @@ Public Class frmViewSalesForecast
                             r = CType(.Rows(f), Row)
                             ' A row is keyed on the values in columns 0 and 2. Each distinct pair
                             ' gets its own row.
-                            If ConvString(r(0)) = ConvString(sdrNominalCode.Item(.Cols(0).Name)) And r(2) = sdrNominalCode.Item(.Cols(2).Name) Then Exit For
+                            If ConvString(r(0)) = ConvString(sdrForecast.Item(.Cols(0).Name)) And r(2) = sdrForecast.Item(.Cols(2).Name) Then Exit For
                             r = Nothing
                         Next
                         ' IF NC row is not present, Create one
@@ -265,7 +265,7 @@ Public Class frmViewSalesForecast
                             r = .Rows.Add
                             ' The frozen cells are copied from the reader by column name.
                             For icol As Integer = 0 To .Cols.Frozen - 1
-                                r.Item(icol) = sdrNominalCode.Item(flexForecast.Cols(icol).Name)
+                                r.Item(icol) = sdrForecast.Item(flexForecast.Cols(icol).Name)
                             Next
                         End If
                         ' The order goes into the column where start <= OrderDate < start + 1 or 7
@@ -273,9 +273,9 @@ Public Class frmViewSalesForecast
                         For f As Integer = .Cols.Frozen To .Cols.Count - 2
                             d1 = CDate(.Cols(f).UserData)
                             d2 = d1.AddDays(intDateInc)
-                            If sdrNominalCode.Item("OrderDate") >= d1 And sdrNominalCode.Item("OrderDate") < d2 Then
+                            If sdrForecast.Item("OrderDate") >= d1 And sdrForecast.Item("OrderDate") < d2 Then
 
-                                r(f) += sdrNominalCode.Item(PeriodValue)
+                                r(f) += sdrForecast.Item(PeriodValue)
                                 Exit For
                             End If
                         Next
@@ -283,7 +283,7 @@ Public Class frmViewSalesForecast
                     End While
 
                 End If
-                sdrNominalCode.Close()
+                sdrForecast.Close()
 
                 ' Totals Column
                 For f0 As Integer = 1 To .Rows.Count - 1
@@ -323,9 +323,9 @@ Public Class frmViewSalesForecast
             ErrLog.WriteToErrLog(ex, "frmViewSalesForecast FillForecastGrid", eErrorLevel.Severe, "", False)
         Finally
             ' Closes the reader if an early exit or error left it open on the shared connection.
-            If Not sdrNominalCode Is Nothing Then
-                If sdrNominalCode.IsClosed = False Then
-                    sdrNominalCode.Close()
+            If Not sdrForecast Is Nothing Then
+                If sdrForecast.IsClosed = False Then
+                    sdrForecast.Close()
                 End If
             End If
             ' Redraw is turned back on in every path, including the early exits.
