@@ -2,7 +2,7 @@ Imports Lanvalor.TT.StockControl
 
 ''' <summary>
 ''' The QA status a reject check flags its records with (PM_ArrivalQACheck.QAFlag,
-''' PM_StockBatchQAAction.QAFlag and the batch's QAStatus): APP_QAStatus IDs, as 021's eQAStatus.
+''' PM_StockBatchQAAction.QAFlag and the batch's QAStatus): APP_QAStatus IDs, as Lanvalor.TT.StockControl's eQAStatus.
 ''' Integer constants, as clsColumnList.AddFieldValue writes a number only for a numeric value.
 ''' </summary>
 Public NotInheritable Class eStockItemQAStatus
