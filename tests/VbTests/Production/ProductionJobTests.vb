@@ -281,7 +281,7 @@ Namespace Production
             Ui.Run(Sub(ui)
                        ui.Answer = Function(dlg)
                                        If dlg.Name <> "frmProductionAccept" AndAlso dlg.GetType().Name <> "frmProductionAccept" Then Return False
-                                       labelOf = CType(CObj(dlg), Lanvalor.TT.StockControl.frmProductionAccept).OutputID
+                                       labelOf = CType(dlg, Lanvalor.TT.StockControl.frmProductionAccept).OutputID
                                        dlg.Close()
                                        Return True
                                    End Function
