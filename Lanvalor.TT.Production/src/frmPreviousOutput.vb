@@ -150,7 +150,7 @@ Public Class frmPreviousOutput
 
                     ' Deletion is refused when the highest movement source among the batch's live
                     ' items is 12.
-                    If intHighestStatus = 12 Then
+                    If intHighestStatus = Lanvalor.TT.StockControl.eMovementSource.Dispatched Then
                         MessageBox.Show(myCaptions.ReadCaption("MSG_0065"), MyApp, MessageBoxButtons.OK, MessageBoxIcon.Error)
                         Exit Sub
                     End If

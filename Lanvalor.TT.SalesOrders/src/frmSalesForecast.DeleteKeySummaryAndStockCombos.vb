@@ -74,7 +74,7 @@ Partial Public Class frmSalesForecast
             Call CalcSummaryData()
             ' KeyValue 70 is the F key. The shortcut only acts when the current column is named
             ' Ref.
-            If (e.Control And e.Alt) And (e.KeyValue = 70) And flexForecast.Cols(flexForecast.Col).Name = "Ref" Then '  ctrl-alt-f
+            If (e.Control And e.Alt) And (e.KeyValue = Keys.F) And flexForecast.Cols(flexForecast.Col).Name = "Ref" Then '  ctrl-alt-f
                 With flexForecast
                     If .Row > 0 Then
                         oCopyRow = .Rows(.Row)
