@@ -214,7 +214,7 @@ Public Class frmTraceBarcode
 
     End Sub
 
-    Private Sub txtBarcode_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtBarcode.KeyDown
+    Private Sub txtBarcode_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles txtBarcode.KeyDown
         If e.KeyCode = Keys.Enter Then TraceBarcode()
     End Sub
 
@@ -511,7 +511,7 @@ Public Class frmTraceBarcode
         End Try
     End Sub
 
-    Private Sub flexSource_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles flexLinked.DoubleClick
+    Private Sub flexLinked_DoubleClick(ByVal sender As Object, ByVal e As System.EventArgs) Handles flexLinked.DoubleClick
         ' Row 0 is the header. Column 1 must hold the linked barcode in the procedure's column
         ' order.
         If flexLinked.Row > 0 Then
@@ -520,7 +520,7 @@ Public Class frmTraceBarcode
         End If
     End Sub
 
-    Private Sub btnPrint_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrintLabel.Click
+    Private Sub btnPrintLabel_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnPrintLabel.Click
         Dim myBatch As New clsStockBatch
 
         ' This check uses the text as typed, not the batch found by the last trace.
