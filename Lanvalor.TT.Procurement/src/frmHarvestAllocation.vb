@@ -722,7 +722,7 @@ Public Class frmHarvestAllocation
         sender.BackColor = Color.Yellow
     End Sub
 
-    Private Sub cboSupplier_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboHarvestCrew.LostFocus, txtComments.LostFocus, cboPriority.LostFocus
+    Private Sub ctrl_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles cboHarvestCrew.LostFocus, txtComments.LostFocus, cboPriority.LostFocus
         sender.BackColor = SystemColors.Window
     End Sub
 
