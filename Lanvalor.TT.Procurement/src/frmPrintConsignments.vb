@@ -65,11 +65,11 @@ Public Class frmPrintConsignments
             ' earlier selection.
             ccmd.ExecuteNonQuery()
         Catch sqlex As SqlException
-            ErrLog.WriteToErrLog(sqlex, "frmPrintConsignments btnPreview_Click SelectData SqlException", 2, "", False)
+            ErrLog.WriteToErrLog(sqlex, "frmPrintConsignments btnPreview_Click SelectData SqlException", eErrorLevel.Medium, "", False)
             Hourglass(False)
             Exit Sub
         Catch ex As Exception
-            ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click SelectData", 2, "", False)
+            ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click SelectData", eErrorLevel.Medium, "", False)
             Hourglass(False)
             Exit Sub
         End Try
@@ -128,7 +128,7 @@ Public Class frmPrintConsignments
                             rptdt.WriteXmlSchema("C:\Work Files\Development\GLTT\Procurement\Reports\ConsignmentBarcode.xsd")
                             rptdt.Dispose()
                         Catch ex As Exception
-                            ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click DEBUG", 1, "", True)
+                            ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click DEBUG", eErrorLevel.Low, "", True)
                         End Try
                     End If
 
@@ -138,15 +138,15 @@ Public Class frmPrintConsignments
                         .ViewReport(rpt, "rptConsignmentBarcode", Me, True, Nothing, Nothing, Nothing, Nothing)
                     End With
                 Catch sqlex As SqlException
-                    ErrLog.WriteToErrLog(sqlex, "frmPrintConsignments btnPreview_Click SqlException", 2, "", False)
+                    ErrLog.WriteToErrLog(sqlex, "frmPrintConsignments btnPreview_Click SqlException", eErrorLevel.Medium, "", False)
                 Catch ex As Exception
-                    ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click", 2, "", False)
+                    ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click", eErrorLevel.Medium, "", False)
                 End Try
             End If
         Catch sqlex As SqlException
-            ErrLog.WriteToErrLog(sqlex, "frmPrintConsignments btnPreview_Click SqlException", 2, "", False)
+            ErrLog.WriteToErrLog(sqlex, "frmPrintConsignments btnPreview_Click SqlException", eErrorLevel.Medium, "", False)
         Catch ex As Exception
-            ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click", 2, "", False)
+            ErrLog.WriteToErrLog(ex, "frmPrintConsignments btnPreview_Click", eErrorLevel.Medium, "", False)
         End Try
 
         ' Every exception above is caught, so the cursor is always restored.
@@ -193,7 +193,7 @@ Public Class frmPrintConsignments
             End With
             rsData.Close()
         Catch ex As Exception
-            ErrLog.WriteToErrLog(ex, "frmPrintConsignments FillConsignmentCombo", 1, "", False)
+            ErrLog.WriteToErrLog(ex, "frmPrintConsignments FillConsignmentCombo", eErrorLevel.Low, "", False)
         Finally
             ' Closes the reader if an exception left it open, because it holds the shared
             ' connection.
