@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The yield units (APP_Unit rows with UnitType 4) that the demand setup converts into a yield per
-''' hectare. The numbers are their UnitIDs, the same ones 022 frmSupplyConfig tests (9, 10, 11, 23).
+''' hectare. The numbers are their UnitIDs, the same ones frmSupplyConfig in Lanvalor.TT.SupplyForecast tests (9, 10, 11, 23).
 ''' </summary>
 Public Enum eFieldUnit
     ''' <summary>The yield per unit is already the yield per hectare.</summary>

@@ -8,7 +8,7 @@ Imports DemandForecast.DemandScreens
 Namespace DemandForecast
 
     ''' <summary>
-    ''' One test per 014 job, each through the screen T&amp;T Office opens for it (menu rows 5001-5007, 013 Forms.Show).
+    ''' One test per Demand Forecast job, each through the screen T&amp;T Office opens for it (menu rows 5001-5007, Lanvalor.TT.Common's Forms.Show).
     ''' </summary>
     Public Class DemandJobTests
 

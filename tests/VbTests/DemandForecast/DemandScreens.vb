@@ -7,7 +7,7 @@ Imports RentaRio
 Namespace DemandForecast
 
     ''' <summary>
-    ''' Opens the 014 screens as T&amp;T Office does from their menu rows (LoadFormPermissions, then 013 Forms.Show
+    ''' Opens the Demand Forecast screens as T&amp;T Office does from their menu rows (LoadFormPermissions, then Lanvalor.TT.Common's Forms.Show
     ''' loading Lanvalor.TT.DemandForecast.dll from AppPath into an MDI parent) and reaches their controls and handlers
     ''' by name, the way a user's clicks reach them.
     ''' </summary>
@@ -111,7 +111,7 @@ Namespace DemandForecast
         End Function
 
         ''' <summary>
-        ''' Inserts a row and returns its new ID (MAX of pIDField, as 013 clsColumnList does).
+        ''' Inserts a row and returns its new ID (MAX of pIDField, as Lanvalor.TT.Common's clsColumnList does).
         ''' </summary>
         Public Function Insert(ByVal pTable As String, ByVal pIDField As String, ByVal pColumns As String, ByVal pValues As String) As Integer
             Exec("INSERT INTO " & pTable & " (" & pColumns & ") VALUES (" & pValues & ")")

@@ -179,7 +179,7 @@ Namespace Procurement
     End Class
 
     ''' <summary>
-    ''' Opens the Procurement screens as T&amp;T Office does (013 Forms.Show loading Lanvalor.TT.Procurement.dll from
+    ''' Opens the Procurement screens as T&amp;T Office does (Lanvalor.TT.Common's Forms.Show loading Lanvalor.TT.Procurement.dll from
     ''' AppPath) and works their controls as a user does.
     ''' </summary>
     Public Module ProcurementScreens

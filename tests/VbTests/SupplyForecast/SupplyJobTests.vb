@@ -7,7 +7,7 @@ Imports Xunit
 Namespace SupplyForecast
 
     ''' <summary>
-    ''' One test per 022 job, each through the screen T&amp;T Office opens for it (menu rows 5101-5105, 013 Forms.Show),
+    ''' One test per Supply Forecast job, each through the screen T&amp;T Office opens for it (menu rows 5101-5105, Lanvalor.TT.Common's Forms.Show),
     ''' against ProduceManager_Dist through the SQL Server stand-in.
     ''' </summary>
     Public Class SupplyJobTests

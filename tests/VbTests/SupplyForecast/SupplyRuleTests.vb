@@ -7,7 +7,7 @@ Imports Xunit
 Namespace SupplyForecast
 
     ''' <summary>
-    ''' The rules the 022 jobs rest on: week numbering across a year end, the supply setup's copies and yield, and the
+    ''' The rules the Supply Forecast jobs rest on: week numbering across a year end, the supply setup's copies and yield, and the
     ''' growth curve's yield axis.
     ''' </summary>
     Public Class SupplyRuleTests

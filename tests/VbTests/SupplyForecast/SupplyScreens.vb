@@ -7,7 +7,7 @@ Imports RentaRio
 Namespace SupplyForecast
 
     ''' <summary>
-    ''' Opens the 022 screens as T&amp;T Office's MenuAction does (LoadFormPermissions for the menu row, then 013 Forms.Show
+    ''' Opens the Supply Forecast screens as T&amp;T Office's MenuAction does (LoadFormPermissions for the menu row, then Lanvalor.TT.Common's Forms.Show
     ''' loading Lanvalor.TT.SupplyForecast.dll from AppPath into an MDI parent) and reaches their controls and handlers
     ''' by name, as a user's clicks reach them. Rows a test makes are given names of its own and removed afterwards.
     ''' </summary>

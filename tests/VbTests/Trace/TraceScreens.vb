@@ -7,7 +7,7 @@ Imports VbTests.Procurement
 Namespace Trace
 
     ''' <summary>
-    ''' Opens the Trace screens as T&amp;T Office does (013 Forms.Show loading Lanvalor.TT.Trace.dll from AppPath, as a menu
+    ''' Opens the Trace screens as T&amp;T Office does (Lanvalor.TT.Common's Forms.Show loading Lanvalor.TT.Trace.dll from AppPath, as a menu
     ''' row or /ACTION=Lanvalor.TT.Trace;frm...;True does) and reads their grids. Working the controls and answering
     ''' message boxes is the Procurement tests' Ui and ProcurementScreens.
     ''' </summary>
