@@ -584,13 +584,13 @@ Public Class frmDemandConfig
     ''' matching case leaves txtYieldPerHa as it was.
     ''' </summary>
     Private Sub UpdateTotalYield(ByVal sender As Object, ByVal e As System.EventArgs) Handles txtDrillWidth.TextChanged, txtPlantDensity.TextChanged, txtYieldPerUnit.TextChanged, cboYieldUnit.SelectedIndexChanged, txtHarvestPer.TextChanged
-        Dim sngPlantDensity As Single
+        Dim sngYieldPerUnit As Single
         Dim sngHarvestPer As Single
         Dim cboItem As FlatComboBoxItem
 
-        ' sngPlantDensity is read from txtYieldPerUnit, not txtPlantDensity; every formula below
+        ' sngYieldPerUnit is read from txtYieldPerUnit; every formula below
         ' multiplies by this yield per unit.
-        sngPlantDensity = NullToZero(txtYieldPerUnit.Text, 0)
+        sngYieldPerUnit = NullToZero(txtYieldPerUnit.Text, 0)
         sngHarvestPer = NullToZero(txtHarvestPer.Text, 0)
 
         ' Set harvest percentage
@@ -602,26 +602,26 @@ Public Class frmDemandConfig
             sngHarvestPer = 1
         End If
 
-        If sngPlantDensity > 0 And cboYieldUnit.SelectedIndex <> -1 Then
+        If sngYieldPerUnit > 0 And cboYieldUnit.SelectedIndex <> -1 Then
             ' Get selected item's ID
             cboItem = CType(cboYieldUnit.SelectedItem, FlatComboBoxItem)
             Select Case cboItem.ID
 
                 Case eFieldUnit.t_ha
-                    txtYieldPerHa.Text = FormatNumber(sngPlantDensity, 1)
+                    txtYieldPerHa.Text = FormatNumber(sngYieldPerUnit, 1)
 
                 Case eFieldUnit.kg_m2
                     If sngHarvestPer > 0 And NullToZero(txtDrillWidth.Text, 0) > 0 Then
                         ' Drill width 1.5, harvest 80% and 2 per unit give 1.5 x 5000 x 0.8 x 2 =
                         ' 12000.0.
-                        txtYieldPerHa.Text = FormatNumber((NullToZero(txtDrillWidth.Text, 0) * 5000) * sngHarvestPer * sngPlantDensity, 1)
+                        txtYieldPerHa.Text = FormatNumber((NullToZero(txtDrillWidth.Text, 0) * 5000) * sngHarvestPer * sngYieldPerUnit, 1)
                     End If
 
                 Case eFieldUnit.Plant_per_m2
                     If sngHarvestPer > 0 And NullToZero(txtPlantDensity.Text, 0) > 0 Then
                         ' Plant density 40000, harvest 90% and 0.5 per unit give 40000 x 0.9 x 0.5
                         ' = 18000.0.
-                        txtYieldPerHa.Text = FormatNumber((NullToZero(txtPlantDensity.Text, 0) * sngHarvestPer * sngPlantDensity), 1)
+                        txtYieldPerHa.Text = FormatNumber((NullToZero(txtPlantDensity.Text, 0) * sngHarvestPer * sngYieldPerUnit), 1)
                     End If
 
                 Case eFieldUnit.Ft_Box
@@ -629,7 +629,7 @@ Public Class frmDemandConfig
                         ' Bed width 2, harvest 50% and 3 per unit give (10000 / 2) x 0.5 x 3 =
                         ' 7500.0. A zero bed width skips this case, so there is no division by
                         ' zero.
-                        txtYieldPerHa.Text = FormatNumber(((10000 / NullToZero(txtBedWidth.Text, 0)) * sngHarvestPer * sngPlantDensity), 1)
+                        txtYieldPerHa.Text = FormatNumber(((10000 / NullToZero(txtBedWidth.Text, 0)) * sngHarvestPer * sngYieldPerUnit), 1)
                     End If
             End Select
 
@@ -1121,7 +1121,7 @@ Public Class frmDemandConfig
         Dim flexrow As Row
         Dim intYieldUnit As Long
         Dim sngHarvestPer As Single
-        Dim sngPlantDensity As Single
+        Dim sngYieldPerUnit As Single
 
         ' Get the selected row object
         flexrow = flexDemandEdit.Rows(updateRow)
@@ -1139,7 +1139,7 @@ Public Class frmDemandConfig
             Case "HarvestPer", "DrillWidth", "PlantDensity", "YieldPerUnit", "UnitID"
                 ' Default yield per hectare needs to be updated as well
                 Try
-                    sngPlantDensity = NullToZero(flexrow("YieldPerUnit"), 0)
+                    sngYieldPerUnit = NullToZero(flexrow("YieldPerUnit"), 0)
                     sngHarvestPer = NullToZero(flexrow("HarvestPer"), 0)
 
                     ' Set harvest percentage
@@ -1152,21 +1152,21 @@ Public Class frmDemandConfig
                     intYieldUnit = NullToZero(flexrow("UnitID"), 0)
 
                     ' A UnitID of 0 falls to the plant density formula below.
-                    If sngPlantDensity > 0 And intYieldUnit > 0 Then
+                    If sngYieldPerUnit > 0 And intYieldUnit > 0 Then
                         Select Case intYieldUnit
                             Case eFieldUnit.t_ha
-                                flexrow("DefaultYield") = FormatNumber(sngPlantDensity, 1)
+                                flexrow("DefaultYield") = FormatNumber(sngYieldPerUnit, 1)
                             Case eFieldUnit.kg_m2
                                 If sngHarvestPer > 0 And NullToZero(flexrow("DrillWidth"), 0) > 0 Then
-                                    flexrow("DefaultYield") = FormatNumber((NullToZero(flexrow("DrillWidth"), 0) * 5000) * sngHarvestPer * sngPlantDensity, 1)
+                                    flexrow("DefaultYield") = FormatNumber((NullToZero(flexrow("DrillWidth"), 0) * 5000) * sngHarvestPer * sngYieldPerUnit, 1)
                                 End If
                             Case eFieldUnit.Plant_per_m2
                                 If sngHarvestPer > 0 And NullToZero(flexrow("PlantDensity"), 0) > 0 Then
-                                    flexrow("DefaultYield") = FormatNumber((NullToZero(flexrow("PlantDensity"), 0) * sngHarvestPer * sngPlantDensity), 1)
+                                    flexrow("DefaultYield") = FormatNumber((NullToZero(flexrow("PlantDensity"), 0) * sngHarvestPer * sngYieldPerUnit), 1)
                                 End If
                             Case eFieldUnit.Ft_Box
                                 If sngHarvestPer > 0 And NullToZero(flexrow("BedWidth"), 0) > 0 Then
-                                    flexrow("DefaultYield") = FormatNumber(((10000 / NullToZero(flexrow("BedWidth"), 0)) * sngHarvestPer * sngPlantDensity), 1)
+                                    flexrow("DefaultYield") = FormatNumber(((10000 / NullToZero(flexrow("BedWidth"), 0)) * sngHarvestPer * sngYieldPerUnit), 1)
                                 End If
                         End Select
                         ' DefaultYield is saved even when no case matched, writing back its
