@@ -190,7 +190,7 @@ Namespace Procurement
             Ui.Pump()
             Dim f = SystemGlobals.Forms.GetLoadedForm(name)
             Assert.NotNull(f)
-            Return CType(CObj(f), T)
+            Return CType(f, T)
         End Function
 
         Public Function Grid(ByVal f As Form, ByVal name As String) As C1.Win.C1FlexGrid.C1FlexGrid
