@@ -1,4 +1,5 @@
 using RentaRio.Lanvalor.QC.HelpersAndExtensions.Helpers.Security;
+using RentaRio.Lanvalor.QC.HelpersAndExtensions.Helpers.Security.Enumerators;
 using Xunit;
 
 namespace CSharpTests
@@ -6,10 +7,10 @@ namespace CSharpTests
     public class PasswordHasherTests
     {
         [Theory]
-        [InlineData(0)] // Rc4
-        [InlineData(1)] // Md5
-        [InlineData(2)] // Sha2
-        [InlineData(3)] // Bcrypt
+        [InlineData((int)HashType.Rc4)]
+        [InlineData((int)HashType.Md5)]
+        [InlineData((int)HashType.Sha2)]
+        [InlineData((int)HashType.Bcrypt)]
         public void HashedPasswordValidatesAndWrongPasswordIsRefused(int hashType)
         {
             var hasher = new PasswordHasher();
