@@ -39,20 +39,20 @@ namespace Infragistics.UltraChart.Resources.Appearance
 		#region Add
 		public TitleAppearance Add
 			(
-			TitleAppearance mvAvgApp
+			TitleAppearance titleApp
 				)
 				
 		{
 			// Null entries are still stored below; only non-null items get the component, and
 			// nothing is attached when the collection has no component.
-			if (mvAvgApp != null && component != null)
+			if (titleApp != null && component != null)
 			{
-				mvAvgApp.SetComponent(component);
+				titleApp.SetComponent(component);
 				
 			}
 				
-			InnerList.Add (mvAvgApp);
-			return mvAvgApp;
+			InnerList.Add (titleApp);
+			return titleApp;
 		}
 		
 		#endregion // Add
