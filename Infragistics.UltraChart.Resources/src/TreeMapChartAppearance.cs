@@ -130,10 +130,10 @@ namespace Infragistics.UltraChart.Resources.Appearance
 		#region Data members
 
 		/// <summary>
-		/// Field starts at 6 to match DefaultValue(6) on Margin and DEFAULT_MARGIN;
+		/// Field starts at DEFAULT_MARGIN, the DefaultValue on Margin;
 		/// ShouldSerializeMargin and Reset use the constant.
 		/// </summary>
-		private int _margin = 6;
+		private int _margin = DEFAULT_MARGIN;
 		private int[] _indexOrder = DEFAULT_INDEXORDER;
 		private LabelStyle _labelStyle = DEFAULT_LABELSTYLE;
 		private int _sizeValueIndex = DEFAULT_SIZEVALUEINDEX;
@@ -164,7 +164,7 @@ namespace Infragistics.UltraChart.Resources.Appearance
 		[
 		LocalizedDescription("SR_TreeMapChartAppearance_Margin"),
 		NotifyParentProperty(true),
-		DefaultValue(6),
+		DefaultValue(DEFAULT_MARGIN),
 		DesignerSerializationVisibility(DesignerSerializationVisibility.Visible),
 		PersistenceMode(PersistenceMode.InnerProperty)
 		]
