@@ -16,23 +16,23 @@ namespace LanvalorStorage.ClientLibrary
             _apiEndPoint = apiEndPoint.TrimEnd('/');
         }
 
-        public FileDto DownloadFile(Guid cloudFileId, Application application, string uploadingUsersId, string uploadingUsersIpAddr, string apiKey, string secret)
+        public FileDto DownloadFile(Guid cloudFileId, Application application, string downloadingUsersId, string downloadingUsersIpAddr, string apiKey, string secret)
         {
-            return GetFileFromApi<FileDto>(cloudFileId, application, uploadingUsersId, uploadingUsersIpAddr, apiKey, secret);
+            return GetFileFromApi<FileDto>(cloudFileId, application, downloadingUsersId, downloadingUsersIpAddr, apiKey, secret);
         }
 
-        public FileWithUrlDto GetFileUrl(Guid cloudFileId, Application application, string uploadingUsersId, string uploadingUsersIpAddr, string apiKey, string secret)
+        public FileWithUrlDto GetFileUrl(Guid cloudFileId, Application application, string downloadingUsersId, string downloadingUsersIpAddr, string apiKey, string secret)
         {
-            return GetFileFromApi<FileWithUrlDto>(cloudFileId, application, uploadingUsersId, uploadingUsersIpAddr, apiKey, secret);
+            return GetFileFromApi<FileWithUrlDto>(cloudFileId, application, downloadingUsersId, downloadingUsersIpAddr, apiKey, secret);
         }
 
-        private T GetFileFromApi<T>(Guid cloudFileId, Application application, string uploadingUsersId, string uploadingUsersIpAddr, string apiKey, string secret)
+        private T GetFileFromApi<T>(Guid cloudFileId, Application application, string downloadingUsersId, string downloadingUsersIpAddr, string apiKey, string secret)
         {
             try
             {
                 var client = CreateClient(_apiEndPoint);
 
-                var request = BuildDownloadRequest(cloudFileId.ToString(), application.ToString(), uploadingUsersId, uploadingUsersIpAddr, apiKey, secret, (typeof(T) == typeof(FileWithUrlDto)));
+                var request = BuildDownloadRequest(cloudFileId.ToString(), application.ToString(), downloadingUsersId, downloadingUsersIpAddr, apiKey, secret, (typeof(T) == typeof(FileWithUrlDto)));
 
                 var requestSender = new GenericRequestSender();
 
