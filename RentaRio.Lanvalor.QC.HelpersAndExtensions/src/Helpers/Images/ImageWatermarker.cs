@@ -80,7 +80,7 @@ namespace RentaRio.Lanvalor.QC.HelpersAndExtensions.Helpers.Images
             bitmap.Save(msNew, format);
             // The bytes are copied out before disposal, so the returned stream stands alone and
             // starts at position 0.
-            byte[] testBytes = msNew.ToArray();
+            byte[] stampedBytes = msNew.ToArray();
 
             // Tidy up
             img.Dispose();
@@ -88,7 +88,7 @@ namespace RentaRio.Lanvalor.QC.HelpersAndExtensions.Helpers.Images
             bitmap.Dispose();
             g.Dispose();
 
-            return new MemoryStream(testBytes);
+            return new MemoryStream(stampedBytes);
         }
     }
 }
