@@ -59,7 +59,7 @@ Public Class clsQASSpecReport
 					Dim txt As String = ConvString(row("LookupText")).ToUpper
 					' A QAFlagID of 1 gives fldGreen and 2 gives fldAmber. Any other value,
 					' including zero, gives fldRed.
-					Dim fn = IIf(QAFlagID = 1, "fldGreen", IIf(QAFlagID = 2, "fldAmber", "fldRed"))
+					Dim fn = IIf(QAFlagID = eQAFlag.Green, "fldGreen", IIf(QAFlagID = eQAFlag.Amber, "fldAmber", "fldRed"))
 					Dim fld = Rpt.ExistingField(fn)
 					If fld IsNot Nothing Then fld.Text = txt
 				Next row

@@ -89,8 +89,8 @@ Partial Public Class clsResponse
                     If Not IsNull(dr("QAFlagID")) Then
                         ' Flag 3 counts as a fail and flag 2 as a flag. Other flag values are
                         ' ignored.
-                        If dr("QAFlagID") = 3 Then myFailCount += 1
-                        If dr("QAFlagID") = 2 Then myFlagCount += 1
+                        If dr("QAFlagID") = eQAFlag.Red Then myFailCount += 1
+                        If dr("QAFlagID") = eQAFlag.Amber Then myFlagCount += 1
                     End If
                     myScoreValue = NullToZero(dr("Score"))
                     myScoreTotal += myScoreValue

@@ -456,8 +456,8 @@ Partial Public Class clsResponse
             ' Recommended flag 3 is counted as a fail and flag 2 as advisory. Rows without a flag
             ' count toward intCount only.
             If Not SystemGlobals.IsNull(r("Recommended_QAFlagID")) Then
-                If r("Recommended_QAFlagID") = 3 Then intFail += 1
-                If r("Recommended_QAFlagID") = 2 Then intAdvisory += 1
+                If r("Recommended_QAFlagID") = eQAFlag.Red Then intFail += 1
+                If r("Recommended_QAFlagID") = eQAFlag.Amber Then intAdvisory += 1
             End If
         Next
 

@@ -137,13 +137,13 @@ Partial Public Class clsResponse
                                     Case 1
                                         'ASPRC-151 - changed job to response
                                         'ASPRC-149
-                                        If ReponseRow.Item("QAFlagID") = 3 Then
+                                        If ReponseRow.Item("QAFlagID") = eQAFlag.Red Then
                                             SupplierSend = True
                                         End If
                                     Case 2
                                         SupplierSend = True
                                     Case 3
-                                        If ReponseRow.Item("QAFlagID") = 3 Then
+                                        If ReponseRow.Item("QAFlagID") = eQAFlag.Red Then
                                             SupplierSend = True
                                         ElseIf ReponseRow.Item("NumAttachments") > 0 Then
                                             SupplierSend = True
