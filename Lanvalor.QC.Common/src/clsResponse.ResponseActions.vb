@@ -462,25 +462,25 @@ Partial Public Class clsResponse
         Next
 
         Select Case summaryId
-            Case 1  'Count
+            Case Enumerators.SampleSummaryType.Count
                 Return CType(intCount, Single)
-            Case 2 'Min
+            Case Enumerators.SampleSummaryType.Minimum
                 Return sngMin
-            Case 3 'Max
+            Case Enumerators.SampleSummaryType.Maximum
                 Return sngMax
             ' Example: readings 2, 3 and 5 with 2 decimal places give 10 / 3 = 3.33. With no rows
             ' this returns Nothing, not 0.
-            Case 4 ' Average
+            Case Enumerators.SampleSummaryType.Average
                 If intCount < 1 Then
                     Return Nothing
                 Else
                     Return CType(Math.Round(sngTotal / intCount, intDecimalPlaces), Single)
                 End If
-            Case 5 'Total
+            Case Enumerators.SampleSummaryType.Total
                 Return sngTotal
-            Case 6 'Fail count
+            Case Enumerators.SampleSummaryType.CountOfRed 'Fail count
                 Return CType(intFail, Single)
-            Case 7 'Fail %
+            Case Enumerators.SampleSummaryType.PercentRed 'Fail %
                 If intCount > 0 Then
                     ' Example: 1 fail in 3 samples at 2 places gives 33.33. An empty set gives 0.
                     Return CType(Math.Round(intFail / intCount * 100, intDecimalPlaces), Single)
@@ -489,7 +489,7 @@ Partial Public Class clsResponse
                 End If
             ' Drops one lowest and one highest reading before averaging. Example: 2, 5, 6, 9 gives
             ' (22 - 2 - 9) / 2 = 5.5. With one or two readings nothing is dropped.
-            Case 8 'Trimmed average
+            Case Enumerators.SampleSummaryType.AverageIgnoreMinMax 'Trimmed average
                 If intCount < 1 Then
                     Return Nothing
                 ElseIf intCount > 2 Then
@@ -497,9 +497,9 @@ Partial Public Class clsResponse
                 Else
                     Return CType(Math.Round(sngTotal / intCount, intDecimalPlaces), Single)
                 End If
-            Case 10 'Advisory count
+            Case Enumerators.SampleSummaryType.CountOfAmber 'Advisory count
                 Return CType(intAdvisory, Single)
-            Case 9 'Advisory %
+            Case Enumerators.SampleSummaryType.PercentAmber 'Advisory %
                 If intCount > 0 Then
                     Return CType(Math.Round(intAdvisory / intCount * 100, intDecimalPlaces), Single)
                 Else
