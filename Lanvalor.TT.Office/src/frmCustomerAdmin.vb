@@ -118,7 +118,7 @@ Public Class frmCustomerAdmin
       ' Set the first Combobox entry (the blank value)
       cboCustomer.Clear()
       ' Key 0 is the blank choice. AfterEdit turns it into NULL.
-      cboCustomer.Add(0, Common.SystemGlobals.myCaptions.ReadCaption(CStr(23)))
+      cboCustomer.Add(0, Common.SystemGlobals.myCaptions.ReadCaption(CStr(eCaptionList.Default)))
       While myReader.Read()
         cboCustomer.Add(myReader("CustomerID"), myReader("CustomerName"))
       End While

@@ -71,7 +71,7 @@ Partial Public Class frmRegionAdmin
             Dim dr As SqlClient.SqlDataReader = cmd.ExecuteReader
             cboRegion.Clear()
             ' Key 0 lets a region have no parent.
-            cboRegion.Add(0, myCaptions.ReadCaption(23))
+            cboRegion.Add(0, myCaptions.ReadCaption(CStr(eCaptionList.Default)))
             Do While dr.Read()
                 cboRegion.Add(dr("RegionID"), dr("RegionName"))
             Loop

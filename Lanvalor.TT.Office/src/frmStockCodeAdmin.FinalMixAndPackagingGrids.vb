@@ -100,7 +100,7 @@ Partial Public Class frmStockCodeAdmin
             With Me.cboStockCode
                 .Clear()
                 ' Key 0 gives rows without a stock code a readable entry in the dropdown.
-                .Add(0, myCaptions.ReadCaption(23))
+                .Add(0, myCaptions.ReadCaption(CStr(eCaptionList.Default)))
                 While sdr.Read
                     .Add(sdr("StockCodeID"), sdr("DisplayTextUnit"))
                 End While

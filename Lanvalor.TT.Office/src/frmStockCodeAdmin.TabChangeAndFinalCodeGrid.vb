@@ -147,7 +147,7 @@ Partial Public Class frmStockCodeAdmin
             cbo = cboFinalUnit
             cbo.Clear()
             ' Key 0 comes first as the empty choice; AfterEdit turns 0 into DBNull.
-            cbo.Add(0, myCaptions.ReadCaption(23))
+            cbo.Add(0, myCaptions.ReadCaption(CStr(eCaptionList.Default)))
             Do While rdr.Read
                 cbo.Add(rdr("UnitID"), rdr("UnitName"))
             Loop

@@ -187,7 +187,7 @@ Public Class frmSupplierAdmin
 
 			cboRegion.Clear()
 			' Key 0 is the no-selection entry; AfterEdit turns it back into null before saving.
-			cboRegion.Add(0, myCaptions.ReadCaption(CStr(23)))
+			cboRegion.Add(0, myCaptions.ReadCaption(CStr(eCaptionList.Default)))
 			While rdr.Read()
 				cboRegion.Add(rdr("RegionID"), rdr("RegionName"))
 			End While
@@ -222,7 +222,7 @@ Public Class frmSupplierAdmin
 			rdr = cmd.ExecuteReader
 
 			cboSupplier.Clear()
-			cboSupplier.Add(0, myCaptions.ReadCaption(CStr(23)))
+			cboSupplier.Add(0, myCaptions.ReadCaption(CStr(eCaptionList.Default)))
 			While rdr.Read()
 				cboSupplier.Add(rdr("SupplierID"), rdr("SupplierName"))
 			End While
