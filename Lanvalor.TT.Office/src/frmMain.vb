@@ -344,10 +344,10 @@ Public Class frmMain
         ' Load menu stuff
         For Each myObj As ToolStripItem In tsMain.Items
           If TypeOf myObj Is ToolStripDropDownButton Then
-            moduleDD = CType(DirectCast(myObj, ToolStripDropDownButton), ToolStripDropDownButtonID)
+            moduleDD = CType(myObj, ToolStripDropDownButtonID)
 
             ' Buttons with no items show no drop-down arrow.
-            If moduleDD.DropDownItems.Count = 0 Then DirectCast(moduleDD, ToolStripDropDownButton).ShowDropDownArrow = False
+            If moduleDD.DropDownItems.Count = 0 Then moduleDD.ShowDropDownArrow = False
 
             ' The button is disabled once the PMModule expiry date is before today.
             If CType(myObj, ToolStripDropDownButtonID).ID = 5 Then         ' Schedule Button
