@@ -10,7 +10,7 @@ Public Module ClassGlobals
     ''' 10 text picked from a list, 12 calculated text (the codes frmSearch's editors and grid use).
     ''' </summary>
     Friend Enum cData
-        xString = 1
+        xBoolean = 1
         xInteger = 3
         xDouble = 5
         xCurrency = 6

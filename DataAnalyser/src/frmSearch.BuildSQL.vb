@@ -121,8 +121,8 @@ Partial Public Class frmSearch
                                     End If
                             End Select
                             Select Case Val(.GetData(j, SelectOption.FieldDataType))
-                                Case ClassGlobals.cData.xString
-                                    ' String fields only add a condition for "Yes" (= 1) or "No"
+                                Case ClassGlobals.cData.xBoolean
+                                    ' Yes/no fields only add a condition for "Yes" (= 1) or "No"
                                     ' (= 0). Any other value adds nothing to WHERE but still
                                     ' appears in the tooltip.
                                     If .GetData(j, SelectOption.Filter) = "Yes" Then
