@@ -56,19 +56,19 @@ Partial Public Class frmSearch
                         ' not listed here, or non-numeric values that Val turns into 0, leave the
                         ' column's DataType unchanged.
                         Select Case Val(GridDataTypes.Item(i + 1))
-                            Case 1
+                            Case ClassGlobals.cData.xBoolean
                                 .Cols(i).DataType = GetType(Boolean)
-                            Case 3
+                            Case ClassGlobals.cData.xInteger
                                 .Cols(i).DataType = GetType(Long)
                                 .Cols(i).Format = "0"
-                            Case 5, 6
+                            Case ClassGlobals.cData.xDouble, ClassGlobals.cData.xCurrency
                                 .Cols(i).DataType = GetType(Double)
                                 .Cols(i).Format = "#,##0.00#"
-                            Case 8
+                            Case ClassGlobals.cData.xDate
                                 .Cols(i).DataType = GetType(Date)
-                            Case 10
+                            Case ClassGlobals.cData.xList
                                 .Cols(i).DataType = GetType(String)
-                            Case 12
+                            Case ClassGlobals.cData.xCalculation
                                 .Cols(i).DataType = GetType(String)
                         End Select
                     Next

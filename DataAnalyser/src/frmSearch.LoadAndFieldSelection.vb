@@ -282,7 +282,7 @@ Partial Public Class frmSearch
 
 			Select Case iDataType
 
-				Case 10, 12
+				Case ClassGlobals.cData.xList, ClassGlobals.cData.xCalculation
 
 					Select Case .Col
 
@@ -310,7 +310,7 @@ Partial Public Class frmSearch
 
 					End Select
 
-				Case 1
+				Case ClassGlobals.cData.xBoolean
 
 					Select Case .Col
 
@@ -320,7 +320,7 @@ Partial Public Class frmSearch
 							.ComboList = "|Yes|No"
 					End Select
 
-				Case 3, 5, 6				'... Numeric
+				Case ClassGlobals.cData.xInteger, ClassGlobals.cData.xDouble, ClassGlobals.cData.xCurrency				'... Numeric
 
 					Select Case .Col
 
@@ -331,7 +331,7 @@ Partial Public Class frmSearch
 
 					End Select
 
-				Case 8				'... Date
+				Case ClassGlobals.cData.xDate				'... Date
 
 					Select Case .Col
 
