@@ -335,7 +335,7 @@ Public Class clsErrorLog
                 ErrorLevel = eErrorLevel.Low
             Else
                 ' A missing level is set to 1 and stored back into the settings.
-                If mySettings("ErrorLevel") = Nothing Then mySettings("ErrorLevel") = 1
+                If mySettings("ErrorLevel") = Nothing Then mySettings("ErrorLevel") = eErrorLevel.Low
                 ErrorLevel = mySettings("ErrorLevel")
             End If
         Catch ex As Exception

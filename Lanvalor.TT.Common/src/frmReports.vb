@@ -198,7 +198,7 @@ Public Class frmReports
 
                 ' Without a saved zoom, 100 percent is used and stored.
                 If mySettings("PreviewZoom") = Nothing Then
-                    mySettings("PreviewZoom") = 100
+                    mySettings("PreviewZoom") = eZoomLevel.zm100
                     myZoom = eZoomLevel.zm100
                 Else
                     myZoom = CInt(mySettings("PreviewZoom"))
