@@ -417,14 +417,14 @@ Partial Public Class frmAssessment
                 End If
 
             ElseIf lookupId = 2 Then
-                Dim intReceivedCrateID As Integer
+                Dim intSupplierID As Integer
                 Dim cell As UltraGridCell = headerRow.Cells("Response")
-                intReceivedCrateID = IntHeaderLookup(1)
-                Dim LotLocation As Single
-                LotLocation = NullToZero(cell.Value)
+                intSupplierID = IntHeaderLookup(1)
+                Dim stockCodeID As Single
+                stockCodeID = NullToZero(cell.Value)
                 ' This row is colour only and never fails. NoColour restores the row's base
                 ' colours instead of mapping a colour.
-                Dim oQAFlagID As eQAFlag = _response.GetPreviousWorstQAFlag(intReceivedCrateID, LotLocation)
+                Dim oQAFlagID As eQAFlag = _response.GetPreviousWorstQAFlag(intSupplierID, stockCodeID)
                 If oQAFlagID = eQAFlag.NoColour Then
                     ResetCellColour(cell)
                 Else
