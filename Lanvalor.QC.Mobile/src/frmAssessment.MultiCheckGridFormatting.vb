@@ -264,7 +264,7 @@ Partial Public Class frmAssessment
                                 ' Header grid rows supply answers from earlier in the assessment,
                                 ' which filter this lookup.
                                 Dim uga As UltraGrid = gridHeader
-                                Dim grid As UltraGridRow
+                                Dim headerRow As UltraGridRow
 
                                 Dim responseColumn As String = "Response"
 
@@ -284,10 +284,10 @@ Partial Public Class frmAssessment
 
 
                                         ''Search for a header row that sources a response to the current parameter
-                                        For Each grid In uga.Rows
+                                        For Each headerRow In uga.Rows
                                             ' Only header rows with a non-null response can supply
                                             ' a value. The first match wins.
-                                            If grid.Cells("SourceObjectColumn").Value.ToString = lookupString AndAlso Not IsNull(grid.Cells(responseColumn).Value) Then
+                                            If headerRow.Cells("SourceObjectColumn").Value.ToString = lookupString AndAlso Not IsNull(headerRow.Cells(responseColumn).Value) Then
                                                 ''We've found a match. Assign the value of the response to the lookup command parameter,
                                                 ''only if the lookup source is triggered
                                                 If Not AssessmentHeaderSourceTriggers.ContainsKey(lookupString & "|" &
@@ -297,9 +297,9 @@ Partial Public Class frmAssessment
                                                 ' as stored.
                                                 Select Case cmdCB.Parameters(i).DbType
                                                     Case DbType.DateTime
-                                                        cmdCB.Parameters(i).Value = CDate(grid.Cells(responseColumn).Value)
+                                                        cmdCB.Parameters(i).Value = CDate(headerRow.Cells(responseColumn).Value)
                                                     Case Else
-                                                        cmdCB.Parameters(i).Value = grid.Cells(responseColumn).Value
+                                                        cmdCB.Parameters(i).Value = headerRow.Cells(responseColumn).Value
                                                 End Select
                                                 Exit For
                                             End If
