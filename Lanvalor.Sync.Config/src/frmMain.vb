@@ -396,9 +396,9 @@ Public Class frmMain
             If SyncClient.SyncDownloadsRemainingText.Length > 0 Then
               ' The value is a number of seconds, not a flag. It is 20 when Sync_AutoContinue is
               ' 1, and 0 otherwise, meaning no auto continue.
-              Dim blnAutoContinue As Integer = If(SystemGlobals.IsNull(_syncConfig.GetConfigSetting("Sync_AutoContinue")), 0, If(_syncConfig.GetConfigSetting("Sync_AutoContinue") = 1, 20, 0))
+              Dim intAutoContinueSeconds As Integer = If(SystemGlobals.IsNull(_syncConfig.GetConfigSetting("Sync_AutoContinue")), 0, If(_syncConfig.GetConfigSetting("Sync_AutoContinue") = 1, 20, 0))
               ' There are more records to download
-              If SystemGlobals.CustomMessageBox(If(blnAutoContinue > 0, SyncClient.SyncDownloadsRemainingText.ToString & vbCrLf & " Auto continue in " & blnAutoContinue & " seconds", SyncClient.SyncDownloadsRemainingText.ToString), SystemGlobals.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Information, Windows.Forms.MessageBoxDefaultButton.Button1, 0, blnAutoContinue) = Windows.Forms.DialogResult.Yes Then
+              If SystemGlobals.CustomMessageBox(If(intAutoContinueSeconds > 0, SyncClient.SyncDownloadsRemainingText.ToString & vbCrLf & " Auto continue in " & intAutoContinueSeconds & " seconds", SyncClient.SyncDownloadsRemainingText.ToString), SystemGlobals.ApplicationName, MessageBoxButtons.YesNo, MessageBoxIcon.Information, Windows.Forms.MessageBoxDefaultButton.Button1, 0, intAutoContinueSeconds) = Windows.Forms.DialogResult.Yes Then
                 ' Each Yes nests another full call with a fresh SyncClient. One stack frame is
                 ' added per remaining batch until the user answers No or no downloads remain.
                 btnSyncLight_Click(sender, e)     ' The temporary solution as we allow the user to interact with the UI while syncing we cannot guarantee that the sync client will still be valid at this junction
