@@ -172,7 +172,7 @@ Partial Public Class frmAssessment
             ' Applied after the corrective-action prompt, so header lookup 56 can only worsen the
             ' saved flag. It never changes which corrective action opened.
             If SupplierApprovalMobileAction = 2 Then
-                Dim result As Integer = IntHeaderLookup(56)
+                Dim result As Integer = IntHeaderLookup(clsDataLookup.eDataLookupID.SupplierApproval)
                 _response.RecommendedFlag = WorstFlag(_response.RecommendedFlag, result)
             End If
 
@@ -345,7 +345,7 @@ Partial Public Class frmAssessment
         Try
 
             '' Put Assessment Guidance in place
-            Dim stockCode = IdTextPairHeaderLookup(2)
+            Dim stockCode = IdTextPairHeaderLookup(clsDataLookup.eDataLookupID.Stockcode)
             ' The filter option shows only once an assessment is chosen and filtering is allowed.
             Me.chkFilterByAssessment.Visible = pAssessmentId > 0 And _canFilterByAssessment
             ' Guidance, links and spec are cleared first, so an assessment without guidance

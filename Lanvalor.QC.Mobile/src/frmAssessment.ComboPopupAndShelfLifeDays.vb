@@ -82,13 +82,13 @@ Partial Public Class frmAssessment
             If gridHeader.ActiveCell.IsInEditMode Then
                 gridHeader.PerformAction(UltraGridAction.CommitRow)
             End If
-            Dim intSuppID As Integer = IntHeaderLookup(1)
+            Dim intSuppID As Integer = IntHeaderLookup(clsDataLookup.eDataLookupID.Supplier)
             If intSuppID = 0 Then
                 CustomMessageBox(myResources.LookupResource("MSG_SelectComboItem"), ApplicationName, MessageBoxButtons.OK, MessageBoxIcon.Exclamation, MessageBoxDefaultButton.Button1)
                 Exit Sub
             End If
 
-            Dim supplierFilter As KeyValuePair(Of Integer, String) = IdTextPairHeaderLookup(2)
+            Dim supplierFilter As KeyValuePair(Of Integer, String) = IdTextPairHeaderLookup(clsDataLookup.eDataLookupID.Stockcode)
 
             ' A missing history range setting counts as zero days, so the report covers only today
             ' from midnight.

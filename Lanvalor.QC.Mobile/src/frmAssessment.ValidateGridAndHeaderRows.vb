@@ -181,7 +181,7 @@ Partial Public Class frmAssessment
                 iQuantityReceived = CType(NullToZero(headerRow.Cells("Response").Value), Integer)
 
                 Dim iQuantityOrdered As Integer
-                iQuantityOrdered = IntHeaderLookup(36)
+                iQuantityOrdered = IntHeaderLookup(clsDataLookup.eDataLookupID.Quantityordered)
 
                 ' A missing, null or zero ordered quantity skips the check, since no limit can be
                 ' derived.
@@ -419,7 +419,7 @@ Partial Public Class frmAssessment
             ElseIf lookupId = 2 Then
                 Dim intSupplierID As Integer
                 Dim cell As UltraGridCell = headerRow.Cells("Response")
-                intSupplierID = IntHeaderLookup(1)
+                intSupplierID = IntHeaderLookup(clsDataLookup.eDataLookupID.Supplier)
                 Dim stockCodeID As Single
                 stockCodeID = NullToZero(cell.Value)
                 ' This row is colour only and never fails. NoColour restores the row's base
