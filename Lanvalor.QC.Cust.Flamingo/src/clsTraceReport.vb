@@ -15,8 +15,7 @@ Public Class clsTraceReport
         Try
             Rpt.LoadReportXmlFile("Lanvalor.QC.Cust.Flamingo.dll", "FlamingoReports.xml")
 
-            Dim objData As DataTable = SystemGlobals.myDb.ExecuteQuery("CUST_FH_RPT_TraceReport", New With {.UserID = UserID, .SupplierID = SupplierID, .SupplierRef = SupplierRef}, 300)
-            Rpt.ReportDataTable = objData
+            Rpt.ReportDataTable = SystemGlobals.myDb.ExecuteQuery("CUST_FH_RPT_TraceReport", New With {.UserID = UserID, .SupplierID = SupplierID, .SupplierRef = SupplierRef}, 300)
             Rpt.ReportName = "TraceReport"
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "clsTraceReport InitialiseReport", eErrorLevel.High, "", False, 0)
