@@ -263,7 +263,6 @@ Partial Public Class frmAssessment
                                 cmdCB = _lookup.GetLookupCommand(multiRow.Cells("DataTypeID").Value, intLookupID)
                                 ' Header grid rows supply answers from earlier in the assessment,
                                 ' which filter this lookup.
-                                Dim uga As UltraGrid = gridHeader
                                 Dim headerRow As UltraGridRow
 
                                 Dim responseColumn As String = "Response"
@@ -284,7 +283,7 @@ Partial Public Class frmAssessment
 
 
                                         ''Search for a header row that sources a response to the current parameter
-                                        For Each headerRow In uga.Rows
+                                        For Each headerRow In gridHeader.Rows
                                             ' Only header rows with a non-null response can supply
                                             ' a value. The first match wins.
                                             If headerRow.Cells("SourceObjectColumn").Value.ToString = lookupString AndAlso Not IsNull(headerRow.Cells(responseColumn).Value) Then
