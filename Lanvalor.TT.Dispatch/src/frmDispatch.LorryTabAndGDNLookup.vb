@@ -174,7 +174,7 @@ Partial Public Class frmDispatch
 
                 ' This placeholder has ID 0 and is selected by default, so index 0 means no pallet
                 ' type was chosen.
-                .Items.Add(New FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(23), "", "", "", 0))
+                .Items.Add(New FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(eCaptionList.Default)), "", "", "", 0))
 
                 While sdrData.Read()
                     cboItem = New FlatComboBoxItem(sdrData("StockCode") & " - " & sdrData("Description"), "", "", "", CInt(sdrData("StockCodeID")))

@@ -148,7 +148,7 @@ Public Class frmProductionIn
                     ' Non-batch locations get a "None" entry with ID 0 at the top, preselected, so
                     ' intake can be booked without a job.
                     If blnBatchProduction = False Then
-                        .Items.Add(New FlatComboBoxItem(myCaptions.ReadCaption(CStr(23)), "", "", "", 0))
+                        .Items.Add(New FlatComboBoxItem(myCaptions.ReadCaption(CStr(eCaptionList.Default)), "", "", "", 0))
                     End If
 
                     While dr.Read

@@ -473,7 +473,7 @@ Public Class frmProductionOut
                 .Items.Clear()
                 ' Entry 0 (caption 23, ID 0) stands for no unit. btnAccept writes UnitStockCodeID
                 ' only when the index is above 0.
-                .Items.Add(New RentaRio.FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(23), , , , 0))
+                .Items.Add(New RentaRio.FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(eCaptionList.Default)), , , , 0))
 
                 While sdrStock.Read
                     myItem = New RentaRio.FlatComboBoxItem(sdrStock("DisplayText"), , , , sdrStock("StockCodeID"))
@@ -501,7 +501,7 @@ Public Class frmProductionOut
             With cboPalletType
                 .BeginUpdate()
                 .Items.Clear()
-                .Items.Add(New RentaRio.FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(23), , , , 0))
+                .Items.Add(New RentaRio.FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(eCaptionList.Default)), , , , 0))
 
                 While sdrStock.Read
                     myItem = New RentaRio.FlatComboBoxItem(sdrStock("StockCode") & " - " & sdrStock("Description"), , , , sdrStock("StockCodeID"))

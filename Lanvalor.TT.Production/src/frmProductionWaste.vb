@@ -144,7 +144,7 @@ Public Class frmProductionWaste
                     .BeginUpdate()
                     ' Index 0 is a placeholder with ID 0. Handlers treat SelectedIndex > 0 or ID >
                     ' 0 as a real choice.
-                    .Items.Add(New FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(23)), "", "", "", 0))
+                    .Items.Add(New FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(eCaptionList.Default)), "", "", "", 0))
                     Do While rdr.Read
                         Dim strReader As String = ""
                         If Not SystemFunctions.IsNull(rdr("JobRef")) Then strReader = Trim(CStr(rdr("JobRef")))
@@ -257,7 +257,7 @@ Public Class frmProductionWaste
                 .BeginUpdate()
                 .Items.Clear()
 
-                .Items.Add(New FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(23)), "", "", "", 0))
+                .Items.Add(New FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(eCaptionList.Default)), "", "", "", 0))
 
                 Do While rdr.Read
                     cboitem = New FlatComboBoxItem(CStr(rdr("DisplayText")), "", "", "", CInt(rdr("StockCodeID")))
@@ -279,7 +279,7 @@ Public Class frmProductionWaste
                 .BeginUpdate()
                 .Items.Clear()
 
-                .Items.Add(New FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(23)), "", "", "", 0))
+                .Items.Add(New FlatComboBoxItem(SystemGlobals.myCaptions.ReadCaption(CStr(eCaptionList.Default)), "", "", "", 0))
 
                 Do While rdr.Read
                     cboitem = New FlatComboBoxItem(CStr(rdr("StockCode") & " - " & rdr("Description")), "", "", "", CInt(rdr("StockCodeID")))

@@ -381,7 +381,7 @@ Public Class frmHarvestAssessment
                     sngRowWidth = 2
                 End If
                 If SystemFunctions.IsNull(rdr("ProposedEHD")) Then
-                    lbllProposedSafeharvest.Text = myCaptions.ReadCaption(CStr(23))
+                    lbllProposedSafeharvest.Text = myCaptions.ReadCaption(CStr(eCaptionList.Default))
                     dteSafeHarvest = Nothing
                 Else
                     dteSafeHarvest = rdr("ProposedEHD")
@@ -391,7 +391,7 @@ Public Class frmHarvestAssessment
                 ' the date is Nothing even if ProposedEHD was set; ProposedEHD is shown only in
                 ' its label.
                 If SystemFunctions.IsNull(rdr("EHD")) Then
-                    lblSafeHarvest.Text = myCaptions.ReadCaption(CStr(23))
+                    lblSafeHarvest.Text = myCaptions.ReadCaption(CStr(eCaptionList.Default))
                     dteSafeHarvest = Nothing
                 Else
                     dteSafeHarvest = rdr("EHD")
@@ -402,7 +402,7 @@ Public Class frmHarvestAssessment
                 intDefStockCode = CInt(SystemFunctions.NullToZero(rdr("DefaultStockCodeID"), 0))
                 sngSeedRate = SystemFunctions.NullToZero(rdr("SeedRate"), 0)
                 If sngSeedRate <= 0 Then
-                    lblSeedRate.Text = myCaptions.ReadCaption(CStr(23))
+                    lblSeedRate.Text = myCaptions.ReadCaption(CStr(eCaptionList.Default))
                 Else
                     lblSeedRate.Text = FormatNumber(sngSeedRate, 0)
                 End If
