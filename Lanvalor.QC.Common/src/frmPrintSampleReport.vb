@@ -75,7 +75,7 @@ Public Class frmPrintSampleReport
         End Try
     End Sub
 
-    Private Sub cboType_ItemNotInList(sender As Object, e As Infragistics.Win.UltraWinEditors.ValidationErrorEventArgs) Handles cboAssessment.ItemNotInList
+    Private Sub cboAssessment_ItemNotInList(sender As Object, e As Infragistics.Win.UltraWinEditors.ValidationErrorEventArgs) Handles cboAssessment.ItemNotInList
         ' This handler is named for cboType but handles cboAssessment. In VB an empty string
         ' compares equal to Nothing, so the user can leave a cleared combo.
         If e.InvalidText = Nothing Then e.RetainFocus = False

@@ -491,7 +491,7 @@ Public Class frmTracePackCode
         ctrl.BackColor = SystemColors.Window
     End Sub
 
-    Private Sub btnReport_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGetData.EnabledChanged
+    Private Sub btnGetData_EnabledChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnGetData.EnabledChanged
 
     End Sub
 
