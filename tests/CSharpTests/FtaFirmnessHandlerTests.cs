@@ -74,6 +74,34 @@ namespace CSharpTests
         }
 
         [Fact]
+        public void SetUpThenInitialiseLeavesOneServerRunning()
+        {
+            var port = Path.GetTempFileName();
+            Environment.SetEnvironmentVariable("FTA_READINGS", port);
+            var readiness = new List<bool>();
+            var errors = new List<Exception>();
+            var handler = Fta(readiness, errors);
+            try
+            {
+                // Setup's server waits on its message box while the user reads it; initialise starts the reading server.
+                handler.UserSetupInstrument();
+                Thread.Sleep(3000);
+                handler.UserInitializeInstrument();
+                Assert.Empty(errors);
+                Assert.Equal(new[] { true }, readiness);
+                for (var i = 0; i < 50 && ServersRunning() > 1; i++) Thread.Sleep(100);
+                Assert.Equal(1, ServersRunning());
+            }
+            finally
+            {
+                handler.Dispose();
+                Environment.SetEnvironmentVariable("FTA_READINGS", null);
+                File.Delete(port);
+            }
+            Assert.True(ServerStopped());
+        }
+
+        [Fact]
         public void SamplesDialogOffersSetUpInitialiseAndProbeUp()
         {
             var handler = InstrumentHandlerResolver.ResolveHandler((int)Instrument.QuaribexFtaPressure);

@@ -165,8 +165,8 @@ namespace InstrumentHandlers.QuaribexFta
             try
             {
                 // An existing connection is dropped and its process killed first, so only one
-                // helper runs per handler.
-                if (!(_ftaNewReadingService is null))
+                // helper runs per handler; setup starts a helper without a connection.
+                if (!(_ftaNewReadingService is null) || !(_ftaWcfServiceProcess is null))
                 {
                     _ftaNewReadingService = null;
                     ShutDownWcfServiceProcess();
