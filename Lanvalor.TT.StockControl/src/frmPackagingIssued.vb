@@ -432,7 +432,7 @@ ERROR_HANDLER:
     Private Sub flexItems_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles flexItems.KeyUp
 
         If e.KeyCode <> Keys.Delete Then Exit Sub
-        If HasPermission(ePermissionType.SciencePrecisionWeighReprint, True) = False Then Exit Sub
+        If HasPermission(ePermissionType.Delete, True) = False Then Exit Sub
 
         If MessageBox.Show(myCaptions.ReadCaption("MSG_0006"), "Warning", MessageBoxButtons.YesNo, MessageBoxIcon.Question, MessageBoxDefaultButton.Button2) = Windows.Forms.DialogResult.Yes Then
             Dim cmd As SqlCommand

@@ -397,6 +397,25 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub PackagingIssued_DeleteNeedsTheDeleteRight()
+            Dim d As New StockData()
+            Dim pkc = "PKC" & d.Tag
+            Dim id = ProcurementFixture.Insert("INSERT INTO PM_StockBatch (LocationID, Barcode, BatchType, UserID) VALUES (@p0, @p1, 2, 1)", d.LocationA, pkc)
+            Dim issue = ProcurementFixture.Insert("INSERT INTO PM_StockBatchMovements (StockItemID, MovementSource, Quantity, MovementDate) VALUES (@p0, 110, -25, NOW())", d.AddItem(id, d.Box, 200, 0, Nothing))
+            ' A user who may edit this screen but not delete on it.
+            UserGlobals.blnScreenDelete = False
+            Ui.Run(Sub(ui)
+                       ui.MessageBoxResult = DialogResult.Yes
+                       Dim f = StockData.Open("frmPackagingIssued")
+                       Dim flex = StockData.Grid(f, "flexItems")
+                       flex.Select(GridInput.FindRow(flex, "StockMovementID", issue), 1)
+                       StockData.Key(flex, Keys.Delete)
+                       Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0099"), ui.Messages)
+                   End Sub)
+            Assert.Equal(0, CInt(ProcurementFixture.Scalar("SELECT RecordStatus FROM PM_StockBatchMovements WHERE StockMovementID = @p0", issue)))
+        End Sub
+
+        <Fact>
         Public Sub RollingStock_ShowsTodaysArrivalAndTheQuarantinedStockOfTheCode()
             Dim d As New StockData()
             d.Batch("INT", d.LocationA, 70, 140)
