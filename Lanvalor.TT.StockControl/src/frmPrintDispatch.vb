@@ -123,10 +123,10 @@ Public Class frmPrintDispatch
             SQLText = "INSERT INTO TEMP_Selected (SelectedID, SelectedText, UserID) " & _
             "SELECT DISTINCT PM_Dispatch.DispatchID, PM_Dispatch.GDN, @UserID AS UserID " & _
             "FROM PM_Dispatch INNER JOIN dbo.FNC_GetTopCustomerID() AS FNC_GetTopCustomerID_1 ON PM_Dispatch.CustomerID = FNC_GetTopCustomerID_1.CustomerID " & _
-                "WHERE PM_Dispatch.Complete=1 AND (PM_Dispatch.DispatchDate BETWEEN @DateFrom AND @DateTo) AND (FNC_GetTopCustomerID_1.CustomerID IN " & _
+                "WHERE PM_Dispatch.Complete=1 AND ((PM_Dispatch.DispatchDate BETWEEN @DateFrom AND @DateTo) AND (FNC_GetTopCustomerID_1.CustomerID IN " & _
                     "(select ID1 FROM TEMP_General WHERE UserID =@Userid )) " & _
                 "OR (PM_Dispatch.DispatchDate BETWEEN @DateFrom AND @DateTo) AND (FNC_GetTopCustomerID_1.TopCustomerID IN " & _
-                    "(select ID1 FROM TEMP_General WHERE UserID =@Userid ))"
+                    "(select ID1 FROM TEMP_General WHERE UserID =@Userid )))"
             SQLCmd = New SqlCommand(SQLText, SystemGlobals.PMdb.cnn)
 
             With SQLCmd

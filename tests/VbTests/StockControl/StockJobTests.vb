@@ -502,6 +502,24 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub PrintDispatch_LeavesOutTheIncompleteDispatchOfATickedCustomersDepot()
+            Dim d As New StockData()
+            Dim bc = d.Batch("INT", d.LocationA, 10, 20)
+            Dim cust = ProcurementFixture.Insert("INSERT INTO PM_Customer (CustomerName) VALUES (@p0)", d.Tag & " shop")
+            Dim depot = ProcurementFixture.Insert("INSERT INTO PM_Customer (CustomerName, ParentCustomerID) VALUES (@p0, @p1)", "Depot " & d.Tag, cust)
+            Dim done = ProcurementFixture.Insert("INSERT INTO PM_Dispatch (GDN, CustomerID, DispatchDate, Complete) VALUES (@p0, @p1, NOW(), 1)", d.Tag & "C", depot)
+            ProcurementFixture.Insert("INSERT INTO PM_Dispatch (GDN, CustomerID, DispatchDate, Complete) VALUES (@p0, @p1, NOW(), 0)", d.Tag & "O", depot)
+            ProcurementFixture.Exec("INSERT INTO PM_DispatchItems (DispatchID, StockItemID, Quantity, NetWeight) SELECT @p0, StockItemID, 4, 8 FROM VW_StockItems WHERE Barcode = @p1 AND StockCodeID = @p2", done, bc, d.Produce)
+            Ui.Run(Sub(ui)
+                       Dim f = StockData.Open("frmPrintDispatch")
+                       d.TickMine(StockData.Ctl(Of CheckedListBox)(f, "lstCustomers"))
+                       StockData.Click(f, "btnPreview")
+                       StockData.AssertReportShown(ui)
+                   End Sub)
+            Assert.Equal({done}, ProcurementFixture.Table("SELECT SelectedID FROM TEMP_Selected WHERE UserID = 1").Rows.Cast(Of DataRow).Select(Function(r) CInt(r(0))).ToArray())
+        End Sub
+
+        <Fact>
         Public Sub PrintLabel_OpensTheIntakeLabelScreenWhichPrintsTheBatchLabel()
             Dim d As New StockData()
             Dim bc = d.Batch("INT", d.LocationA, 10, 20)
