@@ -67,6 +67,8 @@ Public Class frmPrintDispatch
         Catch
 
         Finally
+            ' A row that fails to read skips the Close above and would leave the shared connection busy.
+            If Not (rdr Is Nothing) Then If Not rdr.IsClosed Then rdr.Close()
             SystemFunctions.Hourglass(False)
         End Try
 

@@ -520,6 +520,21 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub PrintDispatch_ACustomerWithNoNameLeavesTheSharedConnectionFree()
+            Dim d As New StockData()
+            Dim noName = ProcurementFixture.Insert("INSERT INTO PM_Customer (CustomerCode) VALUES (@p0)", d.Tag)
+            Try
+                Ui.Run(Sub(ui)
+                           StockData.Open("frmPrintDispatch")
+                           ' The next query of any screen runs on the same connection.
+                           Assert.Equal(d.Tag, CStr(New SqlClient.SqlCommand("SELECT CustomerCode FROM PM_Customer WHERE CustomerID = " & noName, SystemGlobals.PMdb.cnn).ExecuteScalar()))
+                       End Sub)
+            Finally
+                ProcurementFixture.Exec("DELETE FROM PM_Customer WHERE CustomerID = @p0", noName)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub PrintLabel_OpensTheIntakeLabelScreenWhichPrintsTheBatchLabel()
             Dim d As New StockData()
             Dim bc = d.Batch("INT", d.LocationA, 10, 20)
