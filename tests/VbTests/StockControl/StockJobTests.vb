@@ -151,6 +151,20 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub AdjustStock_LookingUpABarcodeWithoutEditRightsLeavesTheAdjustButtonsOff()
+            Dim d As New StockData()
+            Dim bc = d.Batch("INT", d.LocationA, 100, 250)
+            UserGlobals.blnScreenEdit = False
+            Ui.Run(Sub(ui)
+                       Dim f = StockData.Open("frmAdjustStock")
+                       StockData.Ctl(Of TextBox)(f, "txtBarcode").Text = bc
+                       StockData.Click(f, "btnGo")
+                       Assert.False(StockData.Ctl(Of Button)(f, "btnAdjust").Enabled)
+                       Assert.False(StockData.Ctl(Of Button)(f, "btnAdjustCodes").Enabled)
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub TransferStock_WholePalletMovesTheBatchAndRecordsTheTransfer()
             Dim d As New StockData()
             Dim bc = d.Batch("INT", d.LocationA, 60, 150)
