@@ -100,6 +100,21 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub SalesForecast_ACustomerWithNoNameLeavesTheSharedConnectionFree()
+            Dim d As New SalesData()
+            Dim noName = ProcurementFixture.Insert("INSERT INTO PM_Customer (CustomerCode) VALUES (@p0)", d.Tag)
+            Try
+                Ui.Run(Sub(ui)
+                           SalesData.Open("frmSalesForecast")
+                           ' The next query of any screen runs on the same connection.
+                           Assert.Equal(d.Tag, CStr(New SqlClient.SqlCommand("SELECT CustomerCode FROM PM_Customer WHERE CustomerID = " & noName, SystemGlobals.PMdb.cnn).ExecuteScalar()))
+                       End Sub)
+            Finally
+                ProcurementFixture.Exec("DELETE FROM PM_Customer WHERE CustomerID = @p0", noName)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub SalesForecast_ADepotsSecondEditOfADayUpdatesItsForecastLine()
             Dim d As New SalesData()
             Dim day As Date = Date.Today.AddDays(1)
