@@ -276,12 +276,13 @@ Partial Public Class frmStockCodeAdmin
 
                     ' Set some default values.
 
-                    myGrid(e.Row, "QAStatusID") = 1                                         ' Green.
-                    ' These defaults are written into grid cells only. The insert above carried
-                    ' only StockTypeID, StockCode, Description and the row's other filled columns.
-                    myGrid(e.Row, "ShowInProcurement") = True
-                    myGrid(e.Row, "ShowInProduction") = True
-                    myGrid(e.Row, "ShowInSales") = True
+                    If SystemFunctions.IsNull(myGrid(e.Row, "QAStatusID")) Then myGrid(e.Row, "QAStatusID") = 1 ' Green.
+                    ' These defaults are written into grid cells only, and only into cells the row left
+                    ' empty. The insert above carried StockTypeID, StockCode, Description and the row's
+                    ' other filled columns, so a value already chosen stays as saved.
+                    If SystemFunctions.IsNull(myGrid(e.Row, "ShowInProcurement")) Then myGrid(e.Row, "ShowInProcurement") = True
+                    If SystemFunctions.IsNull(myGrid(e.Row, "ShowInProduction")) Then myGrid(e.Row, "ShowInProduction") = True
+                    If SystemFunctions.IsNull(myGrid(e.Row, "ShowInSales")) Then myGrid(e.Row, "ShowInSales") = True
 
                     ' Add another row.
                     myGrid.Rows.Add()

@@ -111,6 +111,25 @@ Namespace TTOffice
         End Sub
 
         <Fact>
+        Public Sub RawQAStatusPickedBeforeCodeIsSavedAndShown()
+            Ui.Run(Sub(ui)
+                       Dim f As Form = Open(1103, ";frmStockCodeAdmin;True")
+                       Try
+                           Dim raw = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexRaw")
+                           ' Amber (2) is picked before the code is saved: the grid keeps it instead of the Green default.
+                           Dim id As Integer = AddCode(f, "tabRaw", "flexRaw", 1, "QAStatusID", MapText(raw, "QAStatusID", 2), "StockCode", Nothing, "Description", "Raw test")
+                           Assert.Equal(2, CInt(TTCore.TTDatabase.Scalar("SELECT QAStatusID FROM PM_StockCode WHERE StockCodeID = " & id)))
+                           Assert.Equal("2", Convert.ToString(raw(FindRow(raw, "StockCodeID", id), Col(raw, "QAStatusID"))))
+                       Finally
+                           CloseAll()
+                           For Each id As Integer In ids
+                               Remove("PM_StockCode", "StockCodeID", id)
+                           Next
+                       End Try
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub InspectedGroupTypedBeforeCodeIsSaved()
             Ui.Run(Sub(ui)
                        Dim f As Form = Open(1103, ";frmStockCodeAdmin;True")
