@@ -376,7 +376,11 @@ Partial Public Class frmAssessment
                             CheckAssessmentConstraints(False, grid)
                             Select Case NullToZero(e.Cell.Row.Cells("DataTypeID").Value)
                                 Case 3 'Date box
+                                    If IsDBNull(e.Cell.Row.Cells("Response").Value) Then
+                                        e.Cell.Row.Cells("ResponseText").Value = DBNull.Value
+                                    Else
                                     e.Cell.Row.Cells("ResponseText").Value = CDate(e.Cell.Row.Cells("Response").Value).ToShortDateString
+                                    End If
                                 Case 4, 5, 7
                                     e.Cell.Row.Cells("ResponseText").Value = e.Cell.Row.Cells("Response").Value
                                 Case 8 'Numeric data type

@@ -111,11 +111,15 @@ Partial Public Class frmAssessment
                 Case "Response"
                     CheckRowLabelCheckConstraints(e.Cell.Row)
 
-                    ' Type 3 stores the response as a short date string. Types 4, 5, 7 and 8 copy
-                    ' the raw value. All others copy the displayed text.
+                    ' Type 3 stores the response as a short date string (a cleared one as DBNull).
+                    ' Types 4, 5, 7 and 8 copy the raw value. All others copy the displayed text.
                     Select Case NullToZero(e.Cell.Row.Cells("DataTypeID").Value)
                         Case 3
+                            If IsDBNull(e.Cell.Row.Cells("Response").Value) Then
+                                e.Cell.Row.Cells("ResponseText").Value = DBNull.Value
+                            Else
                             e.Cell.Row.Cells("ResponseText").Value = CDate(e.Cell.Row.Cells("Response").Value).ToShortDateString
+                            End If
                         Case 4, 5, 7, 8
                             e.Cell.Row.Cells("ResponseText").Value = e.Cell.Row.Cells("Response").Value
                         Case Else

@@ -513,6 +513,25 @@ Namespace QCMobile
             Assert.Equal("Ripe:3", answers.Rows(9)(1).ToString & ":" & answers.Rows(9)(2).ToString)
         End Sub
 
+        ''' <summary>A date typed into the packed date and cleared again is saved with no answer, not the date cleared.</summary>
+        <Fact>
+        Public Sub PackedDate_ClearedAgain_IsSavedWithNoAnswer()
+            Dim awb = "176-" & New Random().Next(10000000, 99999999).ToString
+            QcSession.Dialogs.Answer(Function(d) TypeOf d Is frmMessageBox AndAlso DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveComplete") AndAlso DialogDriver.Reply(d, DialogResult.OK))
+            InHost(Sub(host)
+                       Dim f = QCMobileJobTests.StartIntakeCheck(host, awb)
+                       Dim packed = RowOf(DialogDriver.Ctl(Of UltraGrid)(f, "gridAssessment"), "AssessmentQuestionID", 3).Cells("Response")
+                       packed.Value = New Date(2026, 3, 14)
+                       Application.DoEvents()
+                       packed.Value = DBNull.Value
+                       Application.DoEvents()
+                       DialogDriver.Ctl(Of ToolStripButton)(f, "tbtnSave").PerformClick()
+                   End Sub, False)
+            Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+            Dim saved = Query("SELECT q.Response, q.Response_Date FROM tblResponseQuestion q JOIN tblResponseHeader h ON h.ResponseID = q.ResponseID WHERE h.Response = @p0 AND q.AssessmentQuestionID = 3", awb)
+            Assert.Equal({"", ""}, saved.Rows.Cast(Of DataRow).Single().ItemArray.Select(Function(v) v.ToString).ToArray())
+        End Sub
+
         ''' <summary>The supplier's lookup popup (its cell button) shows a picture on each of its five buttons.</summary>
         <Fact>
         Public Sub SupplierLookupPopup_ItsButtonsShowTheirPictures()
