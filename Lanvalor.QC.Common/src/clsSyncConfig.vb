@@ -388,7 +388,7 @@ Public Class clsSyncConfig
             Dim executingAssemblyFileInfo As New System.IO.FileInfo(executingAssemblyLocalPath)
             Dim keyPath As String = New System.IO.FileInfo((System.IO.Path.Combine(executingAssemblyFileInfo.DirectoryName, safename))).FullName
             SyncLog.SaveLogEntry("I", "Using RSAKeyFile: " & keyPath)
-            Dim rsa As New RSACryptoServiceProvider()
+            Dim rsa As New RSACryptoServiceProvider(2048)
             If System.IO.File.Exists(keyPath) Then
                 rsa.ImportCspBlob(System.IO.File.ReadAllBytes(keyPath))
             Else

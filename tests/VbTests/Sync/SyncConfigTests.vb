@@ -148,6 +148,23 @@ Namespace Sync
         End Sub
 
         <Fact>
+        Public Sub FirstSync_OnANewDevice_MakesA2048BitKeyPair_AndSignsIn()
+            Using SyncSession.UseMobile()
+                SyncSession.Reset()
+                ' the device's key pair for the service URL, kept beside the program
+                Dim keyFile = IO.Path.Combine(SyncSession.TestFolder, "RSA-http%3A%2F%2F127.0.0.1%3A8734%2FLanvalorSync%2FSyncService.svc.ppk")
+                IO.File.Delete(keyFile)
+                Dim seen = FirstSync(QcSession.AdminPassword, AnswerOk("User was successfully authenticated"), AnswerOk("Sync Complete!"))
+
+                Assert.Contains(seen, Function(s) s.Contains("Sync Complete!"))
+                Using rsa As New Security.Cryptography.RSACryptoServiceProvider
+                    rsa.ImportCspBlob(IO.File.ReadAllBytes(keyFile))
+                    Assert.Equal(2048, rsa.KeySize)
+                End Using
+            End Using
+        End Sub
+
+        <Fact>
         Public Sub FirstSync_WrongPassword_IsRefusedAndNothingSyncs()
             Using SyncSession.UseMobile()
                 SyncSession.Reset()
