@@ -174,8 +174,10 @@ Public Class clsAssessmentTypeCollection
                 Dim tb As DataTable = OpenDataTable(New clsDataLookup(userID).GetQASAssessmentTypeCommand())
                 For Each row As DataRow In tb.Rows
                     Dim id As Integer = row.Item("AssessmentTypeID")
-                    Dim signOff As Nullable(Of Boolean) = CType(row.Item("SignOff"), Nullable(Of Boolean))
+                    Dim signOff As Nullable(Of Boolean) = If(IsNull(row.Item("SignOff")), Nothing, CType(row.Item("SignOff"), Nullable(Of Boolean)))
                     Dim at = ByID(userID, id)
+                    ' A QAS type missing from the user's own list is left out.
+                    If at Is Nothing Then Continue For
                     ' SignOff is set on the instance ByID returns.
                     at.SignOff = signOff
                     listAT.Add(at)

@@ -56,6 +56,23 @@ Namespace QCMobile
             End Try
         End Sub
 
+        ''' <summary>The QAS check types (011 clsAssessmentTypeCollection, from QAS_QRY_AssessmentType_Combo, made here): one
+        ''' not signed off yet (SignOff null) is listed, and one missing from the user's own list of types is left out.</summary>
+        <Fact>
+        Public Sub QASTypes_OneNotSignedOffIsListed_OneNotTheUsersIsLeftOut()
+            Query("IF OBJECT_ID('QAS_QRY_AssessmentType_Combo') IS NOT NULL DROP PROCEDURE QAS_QRY_AssessmentType_Combo")
+            Query("CREATE PROCEDURE QAS_QRY_AssessmentType_Combo(UserID INT) SELECT 1 AS AssessmentTypeID, NULL AS SignOff UNION ALL SELECT 9998, NULL")
+            Try
+                QcSession.Run(Sub() Call New clsCache(Of Object)("assessmentTypeList").Clear())
+                Dim userId = QcSession.Run(Function() SystemGlobals.myUser.UserID)
+                Assert.Equal({1}, QcSession.Run(Function() clsAssessmentTypeCollection.AllQASAssessmentTypes(userId).Select(Function(t) t.ID).ToArray()))
+                Assert.True(QcSession.Run(Function() clsAssessmentTypeCollection.IsQAS(userId, 1)))
+            Finally
+                Query("IF OBJECT_ID('QAS_QRY_AssessmentType_Combo') IS NOT NULL DROP PROCEDURE QAS_QRY_AssessmentType_Combo")
+                QcSession.Run(Sub() Call New clsCache(Of Object)("assessmentTypeList").Clear())
+            End Try
+        End Sub
+
         ''' <summary>Specs kept in the database; the assessment known by the GUID, last changed a day ago.</summary>
         Private Shared Sub Arrange(specGuid As Guid)
             SetOption(1)
