@@ -69,7 +69,7 @@ Partial Public Class clsResponse
 			dt.Columns.Add("Response_Text_1", GetType(String))
 			dt.Columns.Add("Response_Boolean_1", GetType(Boolean))
 			dt.Columns.Add("Response_Date_1", GetType(Date))
-			dt.Columns.Add("Response_Numeric_1", GetType(Integer))
+			dt.Columns.Add("Response_Numeric_1", GetType(Double))
 			dt.Columns.Add("Response_SourceID_1", GetType(Integer))
 			dt.Columns.Add("Score_1", GetType(Single))
 			dt.Columns.Add("QAFlagID_1", GetType(Integer))

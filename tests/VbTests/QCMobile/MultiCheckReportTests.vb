@@ -115,6 +115,31 @@ Namespace QCMobile
             Assert.Equal("Yes|", labelled("ResponseCheck1").ToString & "|" & labelled("ResponseCheck2").ToString)
         End Sub
 
+        ''' <summary>QC Mobile's grid of a saved multi-check (011 GetAssessment_Multi), its child checks read through the
+        ''' multi lists made here: a fractional overall score is kept for the first check as for the others.</summary>
+        <Fact>
+        Public Sub MultiCheckGrid_AFractionalOverallScoreIsKeptForTheFirstCheckToo()
+            Dim m = NewMultiCheck()
+            Query("UPDATE tblResponse SET Actual_Score = 82.5 WHERE ResponseID IN (@p0, @p1)", m.Child1, m.Child2)
+            Dim lists = {"QRY_Response_MultiList", "QRY_ResponseHeader_MultiList", "QRY_ResponseQuestion_MultiList"}
+            For Each name In lists
+                Query("IF OBJECT_ID('" & name & "') IS NOT NULL DROP PROCEDURE " & name)
+            Next
+            Query("CREATE PROCEDURE QRY_Response_MultiList(ResponseID INT) SELECT c.ResponseID, c.Actual_Score, c.Actual_QAFlagID, c.Comments " &
+                  "FROM tblResponse p JOIN tblResponse c ON c.ParentResponseGUID = p.ResponseGUID WHERE p.ResponseID = ResponseID ORDER BY c.ResponseID")
+            Query("CREATE PROCEDURE QRY_ResponseHeader_MultiList(ResponseID INT) SELECT h.ResponseID, h.AssessmentHeaderID FROM tblResponseHeader h WHERE 1 = 0")
+            Query("CREATE PROCEDURE QRY_ResponseQuestion_MultiList(ResponseID INT) SELECT q.ResponseID, q.AssessmentQuestionID FROM tblResponseQuestion q WHERE 1 = 0")
+            Try
+                Dim grid = QcSession.Run(Function() New clsResponse().GetAssessment_Multi(TypeID, 9601, m.Parent))
+                Dim score = grid.AsEnumerable().Single(Function(r) r("Sys_Question").ToString = "Actual_Score")
+                Assert.Equal("82.5|82.5", score("Response_Numeric_1").ToString & "|" & score("Response_Numeric_2").ToString)
+            Finally
+                For Each name In lists
+                    Query("IF OBJECT_ID('" & name & "') IS NOT NULL DROP PROCEDURE " & name)
+                Next
+            End Try
+        End Sub
+
     End Class
 
 End Namespace
