@@ -156,10 +156,10 @@ Partial Public Class frmAssessment
                             row.Cells("Response").Style = ColumnStyle.Date
 
                         Case Enumerators.DataType.Time
-                            row.Cells("Response").Style = ColumnStyle.DateTime
+                            row.Cells("Response").Style = ColumnStyle.TimeWithSpin
 
                         Case Enumerators.DataType.DateTime
-                            row.Cells("Response").Style = ColumnStyle.TimeWithSpin
+                            row.Cells("Response").Style = ColumnStyle.DateTime
 
                         Case Enumerators.DataType.String
                             Dim editor = New EditorWithText

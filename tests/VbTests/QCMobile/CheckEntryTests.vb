@@ -532,6 +532,32 @@ Namespace QCMobile
             Assert.Equal({"", ""}, saved.Rows.Cast(Of DataRow).Single().ItemArray.Select(Function(v) v.ToString).ToArray())
         End Sub
 
+        ''' <summary>A header field for a date and time is edited with a date and time picker, one for a time of day with a time picker.</summary>
+        <Fact>
+        Public Sub HeaderDateTimeAndTimeFields_AreEditedWithTheirOwnPickers()
+            Query("INSERT IGNORE INTO tblAssessmentHeader (AssessmentHeaderID, AssessmentTypeID, HeaderText, DataTypeID, HeaderOrder) VALUES (9947, 1, 'Unloaded at', 4, 98), (9948, 1, 'Probe time', 5, 99)")
+            Try
+                QcSession.Dialogs.Answer(Function(d) False)
+                Dim shown = InHost(Function(host)
+                                       Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
+                                       Dim dates = Globalization.CultureInfo.CurrentCulture.DateTimeFormat
+                                       Dim expected = {dates.ShortDatePattern & " " & dates.ShortTimePattern, dates.ShortTimePattern}
+                                       Dim formats = {9947, 9948}.Select(Function(id)
+                                                                           grid.ActiveCell = RowOf(grid, "AssessmentHeaderID", id).Cells("Response")
+                                                                           grid.PerformAction(UltraGridAction.EnterEditMode)
+                                                                           Dim format = DirectCast(DirectCast(grid, DataGridView).EditingControl, DateTimePicker).CustomFormat
+                                                                           grid.PerformAction(UltraGridAction.ExitEditMode)
+                                                                           Return format
+                                                                       End Function).ToArray()
+                                       Return {expected, formats}
+                                   End Function, False)
+                Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+                Assert.Equal(shown(0), shown(1))
+            Finally
+                Query("DELETE FROM tblAssessmentHeader WHERE AssessmentHeaderID IN (9947, 9948)")
+            End Try
+        End Sub
+
         ''' <summary>The supplier's lookup popup (its cell button) shows a picture on each of its five buttons.</summary>
         <Fact>
         Public Sub SupplierLookupPopup_ItsButtonsShowTheirPictures()
