@@ -55,7 +55,7 @@ Partial Public Class frmAssessment
       _dtMultiCheck.Columns.Add("Response_Text_" & _totalChildChecks, GetType(String))
       _dtMultiCheck.Columns.Add("Response_Boolean_" & _totalChildChecks, GetType(Boolean))
       _dtMultiCheck.Columns.Add("Response_Date_" & _totalChildChecks, GetType(Date))
-      _dtMultiCheck.Columns.Add("Response_Numeric_" & _totalChildChecks, GetType(Integer))
+      _dtMultiCheck.Columns.Add("Response_Numeric_" & _totalChildChecks, GetType(Double))
       _dtMultiCheck.Columns.Add("Response_SourceID_" & _totalChildChecks, GetType(Integer))
       _dtMultiCheck.Columns.Add("Score_" & _totalChildChecks, GetType(Single))
       _dtMultiCheck.Columns.Add("QAFlagID_" & _totalChildChecks, GetType(Integer))

@@ -345,7 +345,7 @@ namespace RentaRio.Lanvalor.QC.Sync.Authenticate {
             // directory; listing and deleting look in the same folder.
             var ppkName = "RSA-" + pathify(serviceUrl) + ".ppk";
             var filename = new FileInfo(Path.Combine(KeyDirectory(), ppkName)).FullName;
-            var keyByServiceUrl = new RSACryptoServiceProvider();
+            var keyByServiceUrl = new RSACryptoServiceProvider(2048);
             if (File.Exists(filename)) {
                 keyByServiceUrl.ImportCspBlob(File.ReadAllBytes(filename));
             } else {

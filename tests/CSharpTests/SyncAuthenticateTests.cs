@@ -111,6 +111,7 @@ namespace CSharpTests
 
         [Fact]
         public void AuthenticateReceivesTheSharedKeyEncryptedToTheDevicesKey() {
+            foreach (var old in Directory.GetFiles(ProgramFolder, "RSA-http%3A%2F%2F127.0.0.1%3A8736*.ppk")) File.Delete(old);
             var output = Run("authenticate", ServiceUrl, "admin", EncryptToServer("Lanvalor#2026"));
             Assert.Contains("AUTH: OK", output);
 
@@ -122,6 +123,7 @@ namespace CSharpTests
                 var stored = Query("LanvalorQC", "SELECT SharedAesKey FROM SYNC_ServerKey WHERE ClientPublicKey = @p0", Convert.ToBase64String(device.ExportCspBlob(false)));
                 Assert.Equal(Convert.ToBase64String(key), stored.Rows[0][0]);
                 Assert.Equal(32, key.Length);
+                Assert.Equal(2048, device.KeySize);
             }
         }
 
