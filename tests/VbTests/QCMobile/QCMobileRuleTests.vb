@@ -130,6 +130,139 @@ Namespace QCMobile
             Assert.Equal({"1", "1", "100", "True", "3", "3", "50", "True"}, seen)
         End Sub
 
+        Private Const Instance As Reflection.BindingFlags = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+
+        ''' <summary>A control or field of the check screen, which its format may keep off the screen (by its name).</summary>
+        Private Shared Function Member(Of T)(f As Form, name As String) As T
+            Dim p = GetType(frmAssessment).GetProperty(name, Instance)
+            Return CType(If(p IsNot Nothing, p.GetValue(f), GetType(frmAssessment).GetField(name, Instance).GetValue(f)), T)
+        End Function
+
+        Private Shared Sub SetField(f As Form, name As String, value As Object)
+            GetType(frmAssessment).GetField(name, Instance).SetValue(f, value)
+        End Sub
+
+        ''' <summary>Answers "Save changes?" No when the test closes the check; OKs every other message box and lists it.</summary>
+        Private Shared Function CloseUnsaved(seen As List(Of String)) As Func(Of Form, Boolean)
+            Return Function(d)
+                       If TypeOf d IsNot frmMessageBox Then Return False
+                       If DialogDriver.TextOf(d) = SystemGlobals.myResources.LookupResource("MSG_SaveChanges") Then Return DialogDriver.Reply(d, DialogResult.No)
+                       seen.Add(DialogDriver.TextOf(d))
+                       Return DialogDriver.Reply(d, DialogResult.OK)
+                   End Function
+        End Function
+
+        ''' <summary>
+        ''' The started check taken as a multi-check of two checks (the first current) whose grid holds one question (source
+        ''' 990) of the given type and summary, answered and flagged per check; its limit: amber from 5 to 10.
+        ''' </summary>
+        Private Shared Function MultiCheckQuestion(f As Form, dataTypeId As Integer, summaryId As Object, ParamArray answers As (Text As String, Flag As Object)()) As UltraGrid
+            Dim t As New DataTable
+            For Each c In {"AssessmentSourceID", "DataTypeID", "Multi_SampleSummaryID", "SampleSummaryID", "ScoreCalculationID", "QuestionLevelID", "LookupSourceID", "QAFlagID_1", "QAFlagID_2", "Summary_QAFlagID"}
+                t.Columns.Add(c, GetType(Integer))
+            Next
+            For Each c In {"Score_1", "Score_2"}
+                t.Columns.Add(c, GetType(Single))
+            Next
+            For Each c In {"AttributeText", "Sys_Question", "DataSource", "Response_1", "Response_2", "Response_Text_1", "Response_Text_2", "Summary"}
+                t.Columns.Add(c, GetType(String))
+            Next
+            Dim r = t.NewRow()
+            r("AssessmentSourceID") = 990 : r("DataTypeID") = dataTypeId : r("Multi_SampleSummaryID") = summaryId
+            r("AttributeText") = "Firmness" : r("DataSource") = "QMS_AssessmentQuestion"
+            For i = 1 To 2
+                r("Response_" & i) = answers(i - 1).Text : r("Response_Text_" & i) = answers(i - 1).Text : r("QAFlagID_" & i) = answers(i - 1).Flag
+            Next
+            t.Rows.Add(r)
+            Dim limits As New DataTable
+            For Each c In {"AssessmentQuestionID", "QAFlagID", "Constraint_Numeric_Min", "Constraint_Numeric_Max"}
+                limits.Columns.Add(c, GetType(Integer))
+            Next
+            For Each c In {"Constraint_Formula_Min", "Constraint_Formula_Max", "Constraint_Text", "Constraint_Text_LeftChars", "Constraint_Boolean", "Constraint_Date_TypeID", "Constraint_SourceID"}
+                limits.Columns.Add(c, GetType(Object))
+            Next
+            limits.Rows.Add(990, SystemGlobals.eQAFlag.Amber, 5, 10)
+            SetField(f, "_assessmentFormat", SystemGlobals.eAssessmentFormat.MultiCheck)
+            SetField(f, "_totalChildChecks", 2)
+            SetField(f, "_currentCheckSuffix", 1)
+            SetField(f, "_dtMultiCheck", t)
+            SetField(f, "_questionConstraints", limits)
+            Dim grid = Member(Of UltraGrid)(f, "gridMultiCheck")
+            grid.DataSource = t
+            Return grid
+        End Function
+
+        ''' <summary>The multi-check summary worked out as after an answer on the first check (two decimal places, no include row).</summary>
+        Private Shared Sub UpdateSummary(f As Form, grid As UltraGrid)
+            GetType(frmAssessment).GetMethod("UpdateMultiCheckSummary", Instance).Invoke(f, {grid, New CellEventArgs(grid.Rows(0).Cells("Response_1")), 2, New DataRow() {}})
+        End Sub
+
+        <Fact>
+        Public Sub MultiCheckSummary_ChecksAnsweredWithNoFlag_LeaveTheSummaryAndItsFlagEmpty()
+            Dim seen As New List(Of String)
+            QcSession.Dialogs.Answer(CloseUnsaved(seen))
+            Dim summary = InHost(Function(host)
+                                     Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-00000001")
+                                     ' A text question answered "Firm" on both checks, neither flagged (flag 0).
+                                     Dim grid = MultiCheckQuestion(f, SystemGlobals.eDataTypes.Alphanumeric, DBNull.Value, ("Firm", 0), ("Firm", 0))
+                                     grid.Rows(0).Cells("Summary").Value = "Soft"
+                                     UpdateSummary(f, grid)
+                                     Return {grid.Rows(0).Cells("Summary").Value, grid.Rows(0).Cells("Summary_QAFlagID").Value}
+                                 End Function)
+            Assert.True(seen.Count = 0, String.Join("; ", seen))
+            Assert.Equal({DBNull.Value, DBNull.Value}, summary)
+        End Sub
+
+        <Fact>
+        Public Sub MultiCheckSummary_AverageMovedOutOfItsLimits_DropsTheFlagItHad()
+            Dim seen As New List(Of String)
+            QcSession.Dialogs.Answer(CloseUnsaved(seen))
+            Dim summaries = InHost(Function(host)
+                                       Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-00000001")
+                                       ' Firmness 3 and 11 kgf: average 7, amber; the second check's 11 corrected to 21: average 12, no limit met.
+                                       Dim grid = MultiCheckQuestion(f, SystemGlobals.eDataTypes.Decimal, 4, ("3", DBNull.Value), ("11", DBNull.Value))
+                                       UpdateSummary(f, grid)
+                                       Dim first = grid.Rows(0).Cells("Summary").Value & ":" & grid.Rows(0).Cells("Summary_QAFlagID").Value.ToString
+                                       DirectCast(grid.DataSource, DataTable).Rows(0)("Response_2") = "21"
+                                       UpdateSummary(f, grid)
+                                       Return {first, grid.Rows(0).Cells("Summary").Value & ":" & grid.Rows(0).Cells("Summary_QAFlagID").Value.ToString}
+                                   End Function)
+            Assert.True(seen.Count = 0, String.Join("; ", seen))
+            Assert.Equal({FormatNumber(7, 2) & ":2", FormatNumber(12, 2) & ":"}, summaries)
+        End Sub
+
+        <Fact>
+        Public Sub ShelfLifeCheck_RedShelfLifeFlagCompletesWithoutItsRows_OtherwiseTheRowsAreChecked()
+            Dim seen As New List(Of String)
+            QcSession.Dialogs.Answer(CloseUnsaved(seen))
+            Dim completes = InHost(Function(host)
+                                       Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-00000001")
+                                       ' A shelf-life check (its tab shown) whose one required row is not answered.
+                                       Dim rows As New DataTable
+                                       For Each c In {"AssessmentQuestionID", "DataTypeID", "DataLookupID", "CustomLookupID", "GuidanceID"}
+                                           rows.Columns.Add(c, GetType(Integer))
+                                       Next
+                                       rows.Columns.Add("ShortGuidance", GetType(String))
+                                       rows.Columns.Add("Response", GetType(String))
+                                       rows.Columns.Add("ResponseRequired", GetType(Boolean))
+                                       rows.Rows.Add(990, SystemGlobals.eDataTypes.Alphanumeric, Nothing, Nothing, Nothing, Nothing, Nothing, True)
+                                       SetField(f, "_assessmentFormat", SystemGlobals.eAssessmentFormat.ShelfLife)
+                                       Member(Of TabControl)(f, "tbcAssessment").TabPages.Add(Member(Of TabPage)(f, "tabShelfLife"))
+                                       Member(Of UltraGrid)(f, "gridShelfLife").DataSource = rows
+                                       Dim complete = Function() CBool(GetType(frmAssessment).GetMethod("ValidateAssessment", Instance).Invoke(f, {True}))
+                                       Member(Of RadioButton)(f, "radQARed").Checked = False
+                                       Member(Of RadioButton)(f, "radShelfLifeRed").Checked = True
+                                       Dim red = complete()
+                                       Dim seenOnRed = seen.Count
+                                       ' Green on the shelf-life flag, with the check's own red flag left on.
+                                       Member(Of RadioButton)(f, "radQARed").Checked = True
+                                       Member(Of RadioButton)(f, "radShelfLifeGreen").Checked = True
+                                       Return {red, seenOnRed = 0, complete()}
+                                   End Function)
+            Assert.Equal({True, True, False}, completes)
+            Assert.Equal({SystemGlobals.myResources.LookupResource("MSG_TextBlank")}, seen.ToArray())
+        End Sub
+
         <Fact>
         Public Sub NumberPad_DropsALeadingZero_PrefixesOneMinus_RefusesADecimalPointWhenWholeNumbers()
             QcSession.Dialogs.Answer(Function(d) False)
