@@ -68,7 +68,7 @@ Public Class frmPrintDispatch
 
         Finally
             ' A row that fails to read skips the Close above and would leave the shared connection busy.
-            If Not (rdr Is Nothing) Then If Not rdr.IsClosed Then rdr.Close()
+            If rdr IsNot Nothing AndAlso Not rdr.IsClosed Then rdr.Close()
             SystemFunctions.Hourglass(False)
         End Try
 
