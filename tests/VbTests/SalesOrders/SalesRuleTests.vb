@@ -107,7 +107,9 @@ Namespace SalesOrders
                 Ui.Run(Sub(ui)
                            SalesData.Open("frmSalesForecast")
                            ' The next query of any screen runs on the same connection.
-                           Assert.Equal(d.Tag, CStr(New SqlClient.SqlCommand("SELECT CustomerCode FROM PM_Customer WHERE CustomerID = " & noName, SystemGlobals.PMdb.cnn).ExecuteScalar()))
+                           Dim cmd As New SqlClient.SqlCommand("SELECT CustomerCode FROM PM_Customer WHERE CustomerID = @CustomerID", SystemGlobals.PMdb.cnn)
+                           cmd.Parameters.AddWithValue("@CustomerID", noName)
+                           Assert.Equal(d.Tag, CStr(cmd.ExecuteScalar()))
                        End Sub)
             Finally
                 ProcurementFixture.Exec("DELETE FROM PM_Customer WHERE CustomerID = @p0", noName)

@@ -118,7 +118,9 @@ Namespace TTOffice
                            Dim raw = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexRaw")
                            ' Amber (2) is picked before the code is saved: the grid keeps it instead of the Green default.
                            Dim id As Integer = AddCode(f, "tabRaw", "flexRaw", 1, "QAStatusID", MapText(raw, "QAStatusID", 2), "StockCode", Nothing, "Description", "Raw test")
-                           Assert.Equal(2, CInt(TTCore.TTDatabase.Scalar("SELECT QAStatusID FROM PM_StockCode WHERE StockCodeID = " & id)))
+                           Dim cmd As New SqlClient.SqlCommand("SELECT QAStatusID FROM PM_StockCode WHERE StockCodeID = @StockCodeID", SystemGlobals.PMdb.cnn)
+                           cmd.Parameters.AddWithValue("@StockCodeID", id)
+                           Assert.Equal(2, CInt(cmd.ExecuteScalar()))
                            Assert.Equal("2", Convert.ToString(raw(FindRow(raw, "StockCodeID", id), Col(raw, "QAStatusID"))))
                        Finally
                            CloseAll()
