@@ -104,20 +104,14 @@ Partial Public Class frmStockCodeAdmin
 
                         ' load stock areas
 
+                        ' Every area of the stock type is listed, whatever the cell already holds.
                         strCode = "SELECT DISTINCT StockCodeArea " _
                             & "FROM PM_StockCode " _
-                            & "WHERE (StockTypeID = @StockTypeID) AND (StockCodeArea IS NOT NULL) AND (@StockCodeArea IS NULL) " _
-                            & "OR (StockTypeID = @StockTypeID) AND (StockCodeArea IS NOT NULL) AND (@StockCodeArea IS NOT NULL) AND (StockCodeArea = @StockCodeArea) " _
+                            & "WHERE (StockTypeID = @StockTypeID) AND (StockCodeArea IS NOT NULL) " _
                             & "ORDER BY StockCodeArea"
 
                         cmdSub = New SqlClient.SqlCommand(strCode, PMdb.cnn)
                         cmdSub.Parameters.AddWithValue("@StockTypeID", StockTypeID)
-                        ' When the cell already holds an area, the list narrows to that one value.
-                        If .Item(e.Row, "StockCodeArea") Is Nothing = False Then
-                            cmdSub.Parameters.AddWithValue("@StockCodeArea", ZeroLenToNull(.Item(e.Row, "StockCodeArea").ToString))
-                        Else
-                            cmdSub.Parameters.AddWithValue("@StockCodeArea", DBNull.Value)
-                        End If
                         rsCode = cmdSub.ExecuteReader()
 
                         sCodeList = ""

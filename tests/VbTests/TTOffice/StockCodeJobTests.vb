@@ -174,6 +174,27 @@ Namespace TTOffice
                    End Sub)
         End Sub
 
+        <Fact>
+        Public Sub AreaListOnRowWithAreaOffersOtherAreas()
+            Ui.Run(Sub(ui)
+                       Dim f As Form = Open(1103, ";frmStockCodeAdmin;True")
+                       Try
+                           Dim strArea As String = NewName("A"), strOther As String = NewName("A")
+                           Dim id As Integer = AddCode(f, "tabRaw", "flexRaw", 1, "StockCodeArea", strArea, "StockCode", Nothing, "Description", "Raw test")
+                           AddCode(f, "tabRaw", "flexRaw", 1, "StockCodeArea", strOther, "StockCode", Nothing, "Description", "Raw test 2")
+                           Dim raw = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexRaw")
+                           ' The row already has an area: its list still offers the other raw areas.
+                           TypeAt(raw, FindRow(raw, "StockCodeID", id), "StockCodeArea", strArea)
+                           Assert.Contains("|" & strOther, raw.Cols(Col(raw, "StockCodeArea")).ComboList)
+                       Finally
+                           CloseAll()
+                           For Each id As Integer In ids
+                               Remove("PM_StockCode", "StockCodeID", id)
+                           Next
+                       End Try
+                   End Sub)
+        End Sub
+
     End Class
 
 End Namespace
