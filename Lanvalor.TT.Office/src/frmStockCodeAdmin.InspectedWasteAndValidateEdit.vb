@@ -76,9 +76,10 @@ Partial Public Class frmStockCodeAdmin
             End If
 
         Catch ex As Exception
-            ' Errors are only logged. The edited value stays in the grid even if the save
-            ' failed.
-            ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexInspected_AfterEdit", eErrorLevel.Low, "", False)
+            ' The user is told, and the grid is filled again from the table so it does not show
+            ' a value that was not saved.
+            ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexInspected_AfterEdit", eErrorLevel.High, "", False)
+            FillInspectedGrid()
         End Try
 
     End Sub
@@ -218,7 +219,8 @@ Partial Public Class frmStockCodeAdmin
             End If
 
         Catch ex As Exception
-            ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexWaste_AfterEdit", eErrorLevel.Low, "", False)
+            ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexWaste_AfterEdit", eErrorLevel.High, "", False)
+            FillWasteGrid()
         End Try
 
     End Sub

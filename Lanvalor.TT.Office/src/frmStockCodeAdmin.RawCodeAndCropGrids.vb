@@ -294,9 +294,10 @@ Partial Public Class frmStockCodeAdmin
             myGrid = Nothing
 
         Catch myEx As Exception
-            ' On failure the edited cell keeps its new value, and only the log shows that the save
-            ' did not happen.
-            ErrLog.WriteToErrLog(myEx, "frmStockCodeAdmin flexRaw_AfterEdit", eErrorLevel.information, "", False)
+            ' On failure the user is told, and the grid is filled again from the table so the
+            ' edited cell shows what is stored, not the value that was not saved.
+            ErrLog.WriteToErrLog(myEx, "frmStockCodeAdmin flexRaw_AfterEdit", eErrorLevel.High, "", False)
+            FillRawGrid()
 
         End Try
 

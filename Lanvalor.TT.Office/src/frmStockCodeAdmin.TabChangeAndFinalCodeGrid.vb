@@ -110,7 +110,8 @@ Partial Public Class frmStockCodeAdmin
                 End If
             End With
         Catch ex As Exception
-            ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexCrops_AfterEdit", eErrorLevel.Debug)
+            ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexCrops_AfterEdit", eErrorLevel.High)
+            FillRawCropGrid()
         End Try
     End Sub
 
@@ -301,7 +302,8 @@ Partial Public Class frmStockCodeAdmin
                 End If
             End With
         Catch ex As Exception
-            ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexFinal_AfterEdit", eErrorLevel.Debug)
+            ErrLog.WriteToErrLog(ex, "frmStockCodeAdmin flexFinal_AfterEdit", eErrorLevel.High)
+            FillFinalGrid()
         End Try
     End Sub
 

@@ -195,6 +195,37 @@ Namespace TTOffice
                    End Sub)
         End Sub
 
+        ''' <summary>
+        ''' A group longer than the table's column fails its update: on the raw, inspected and final tabs the user is told
+        ''' and the grid shows the stored group again, not the refused one.
+        ''' </summary>
+        <Fact>
+        Public Sub FailedUpdateIsToldAndPutBack()
+            Ui.Run(Sub(ui)
+                       Dim f As Form = Open(1103, ";frmStockCodeAdmin;True")
+                       Try
+                           Dim tbc = Ctl(Of TabControl)(f, "tbcStockCodes")
+                           tbc.SelectedTab = tbc.TabPages("tabInspected")
+                           Ui.Pump()
+                           Dim strParent As String = MapText(Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexInspected"), "ParentStockCodeID", 1)
+                           For Each t In {Tuple.Create("tabRaw", "flexRaw", 1), Tuple.Create("tabInspected", "flexInspected", 2), Tuple.Create("tabFinal", "flexFinal", 3)}
+                               Dim id As Integer = If(t.Item3 = 2, AddCode(f, t.Item1, t.Item2, t.Item3, "ParentStockCodeID", strParent, "StockCode", Nothing, "Description", "Group test " & t.Item1),
+                                                      AddCode(f, t.Item1, t.Item2, t.Item3, "StockCode", Nothing, "Description", "Group test " & t.Item1))
+                               Dim grid = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, t.Item2)
+                               ui.Messages.Clear()
+                               TypeAt(grid, FindRow(grid, "StockCodeID", id), "StockCodeGroup", New String("G"c, 101))
+                               Assert.Contains(ui.Messages, Function(m) m.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0001")))
+                               Assert.Equal("", Convert.ToString(grid(FindRow(grid, "StockCodeID", id), Col(grid, "StockCodeGroup"))))
+                           Next
+                       Finally
+                           CloseAll()
+                           For Each id As Integer In ids
+                               Remove("PM_StockCode", "StockCodeID", id)
+                           Next
+                       End Try
+                   End Sub)
+        End Sub
+
     End Class
 
 End Namespace
