@@ -800,15 +800,22 @@ Public Class frmForecastvActual
                 Dim colDemandTotal As Decimal
                 ' The totals block sums each column offset across all period blocks, excluding
                 ' the totals block itself. Only offsets 0 to 11 are written. The two uptake
-                ' percentages are filled later from the summed quantities.
+                ' percentages are filled later from the summed quantities. The price is not
+                ' summed: it is the periods' prices weighted by their demand, so that the
+                ' totals' programmed cost (demand times price, below) is the sum of the periods'.
                 For nDataRow = .Rows.Fixed To .Rows.Count - 1
                     rowData = flexForecast.Rows(nDataRow)
                     For iWeekMonth = 1 To iWeekMonthCols
                         colDemandTotal = 0
                         For iCol = .Cols.Frozen + iWeekMonth - 1 To .Cols.Count - 1 - iWeekMonthCols Step iWeekMonthCols
-                            colDemandTotal += rowData(iCol)
+                            If iWeekMonth - 1 = iPriceCol Then
+                                colDemandTotal += rowData(iCol - iPriceCol + iDemandCol) * rowData(iCol)
+                            Else
+                                colDemandTotal += rowData(iCol)
+                            End If
                         Next
                         iValue = (.Cols.Count - iWeekMonthCols + iWeekMonth - 1)
+                        If iWeekMonth - 1 = iPriceCol And rowData(iValue - iPriceCol + iDemandCol) > 0 Then colDemandTotal /= rowData(iValue - iPriceCol + iDemandCol)
                         If iWeekMonth < iAvailUptakeCol Then
                             rowData(iValue) = colDemandTotal
                         End If

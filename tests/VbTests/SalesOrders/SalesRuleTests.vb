@@ -325,6 +325,34 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub ForecastvActual_TotalsPriceIsWeightedByDemandSoTheProgrammedCostIsThePeriodsSum()
+            Dim d As New SalesData()
+            Dim year = SystemFunctions.GetISOYear(Date.Today)
+            Dim wk = Function(n As Integer) SystemFunctions.GetWeekStart(n, year).AddDays(1)
+            ProcurementFixture.Exec("INSERT INTO PM_DemandForecast (CustomerID, StockCodeID, Quantity, DateRequired) VALUES (@p0, @p1, 200, @p2)", d.DepotID, d.Product, wk(10))
+            ProcurementFixture.Exec("INSERT INTO PM_DemandForecast (CustomerID, StockCodeID, Quantity, DateRequired) VALUES (@p0, @p1, 100, @p2)", d.DepotID, d.Product, wk(11))
+            d.Order(2, wk(10), 50, 1.5D)
+            d.Order(2, wk(11), 50, 3D)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesData.Open("frmForecastvActual")
+                       SalesData.Ctl(Of RadioButton)(f, "cboShowByWeek").Checked = True
+                       For Each c In {"cboYearFrom", "cboYearTo"}
+                           SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, c), year)
+                       Next
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboWeekTo"), 11)
+                       SalesData.SelectID(SalesData.Ctl(Of ComboBox)(f, "cboWeekFrom"), 10)
+                       SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.DepotID)
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexForecast")
+                       Dim r = SalesData.FindRow(flex, 0, d.Product, 2, d.DepotID)
+                       ' The totals block is the last 14 columns: demand, programmed cost, available, price ...
+                       ' 200 at 1.5 and 100 at 3 cost 300 + 300, an average price of 2 over the 300 demanded.
+                       Dim t = flex.Cols.Count - 14
+                       Assert.Equal({300D, 600D, 2D}, {CDec(flex(r, t)), CDec(flex(r, t + 1)), CDec(flex(r, t + 3))})
+                   End Sub)
+        End Sub
+
+        <Fact>
         Public Sub ForecastvActual_FillGridWithNoCustomerTickedKeepsTheHeadingsAndShowsNoError()
             ProcurementFixture.SignIn()
             Ui.Run(Sub(ui)
