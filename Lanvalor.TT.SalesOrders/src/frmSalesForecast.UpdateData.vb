@@ -31,7 +31,6 @@ Partial Public Class frmSalesForecast
             End If
 
             OrdersColList = New clsColumnList("PM_SalesOrder")
-            OrdersColList.AddFieldValue("Comments", "Added by Sales Forecast", False)
             OrdersColList.AddFieldValue("UserID", UserGlobals.gUserID, False)
             OrdersColList.AddFieldValue("MachineName", My.Computer.Name, False)
 
@@ -132,6 +131,7 @@ Partial Public Class frmSalesForecast
                             OrdersColList.AddFieldValue("DateRequired", flexForecast.Cols.Item(pCol).UserData, False)
                             OrdersColList.AddFieldValue("DepotID", CustomerID, False)
                             OrdersColList.AddFieldValue("OrderStatus", OrderStatusEnum.osFirmOrder, False)
+                            OrdersColList.AddFieldValue("Comments", "Added by Sales Forecast", False)
                             SalesOrderID = OrdersColList.ExecuteAppend(PMdb.cnn, "SalesOrderID")
 
                         End If

@@ -153,6 +153,25 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub SalesForecast_EditingADaysForecastKeepsTheCommentOfItsOrder()
+            Dim d As New SalesData()
+            Dim day As Date = Date.Today.AddDays(1)
+            Dim so = d.OrderOf(d.Order(1, day, 30))
+            ProcurementFixture.Exec("UPDATE PM_SalesOrder SET Comments = @p0 WHERE SalesOrderID = @p1", "Call before delivery", so)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesJobTests.OpenForecast(d).FindForm()
+                       SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.DepotID)
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexForecast")
+                       Dim r = SalesData.FindRow(flex, 1, d.DepotID, 3, d.Product)
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "40")
+                   End Sub)
+            Dim o = ProcurementFixture.Table("SELECT o.Comments, i.QuantityOrdered FROM PM_SalesOrder o JOIN PM_SalesOrderItems i ON i.SalesOrderID = o.SalesOrderID " &
+                                             "WHERE o.SalesOrderID = @p0", so).Rows
+            Assert.Equal({"Call before delivery", "40"}, {Convert.ToString(o(0)("Comments")), CDec(o(0)("QuantityOrdered")).ToString("0")})
+        End Sub
+
+        <Fact>
         Public Sub SalesForecast_DoubleClickOnAFinalProductsMixIconOpensItsMixForTheCustomer()
             Dim d As New SalesData()
             Dim mix As Lanvalor.TT.StockControl.frmStockCodeMixAdmin = Nothing
