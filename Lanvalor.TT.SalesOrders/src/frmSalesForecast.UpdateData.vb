@@ -63,10 +63,10 @@ Partial Public Class frmSalesForecast
                 ' (OrderStatus 1) for the same day, whichever of them exist.
                 Case "Ref" ' Add Ref to existing order or create new Firm (Sales) order and save reference.
 
-                    PrevSalesOrderID = NullToZero(PMdb.DLookup("SalesOrderID", "VW_SalesOrders", "OrderStatus=2 AND (CustomerID=" & CustomerID & " OR " & CustomerID & "=0) AND (StockCodeID=" & StockCodeID & " OR " & StockCodeID & "=0) AND dbo.FNC_TrimDate(DateRequired) = " & SQLDate(CDate(flexForecast.Cols.Item(pCol).UserData), True)), 0)
+                    PrevSalesOrderID = NullToZero(PMdb.DLookup("SalesOrderID", "VW_SalesOrders", "OrderStatus=2 AND (DepotID=" & CustomerID & " OR " & CustomerID & "=0) AND (StockCodeID=" & StockCodeID & " OR " & StockCodeID & "=0) AND dbo.FNC_TrimDate(DateRequired) = " & SQLDate(CDate(flexForecast.Cols.Item(pCol).UserData), True)), 0)
 
                     If PrevSalesOrderID > 0 Then
-                        SalesItemID = NullToZero(PMdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & PrevSalesOrderID & " AND (StockCodeID=" & StockCodeID & " OR " & StockCodeID & " =0) AND (CustomerID=" & CustomerID & " OR " & CustomerID & "=0) "), 0)
+                        SalesItemID = NullToZero(PMdb.DLookup("SalesItemID", "VW_SalesOrders", "SalesOrderID=" & PrevSalesOrderID & " AND (StockCodeID=" & StockCodeID & " OR " & StockCodeID & " =0) AND (DepotID=" & CustomerID & " OR " & CustomerID & "=0) "), 0)
                         ' Always call the "Edit" Customer Grid
                         SalesItemsColList = New clsColumnList("PM_SalesOrderItems")
                         SalesItemsColList.AddFieldValue("ItemRef", ConvString(flexForecast.Item(pRow, pCol)), False)

@@ -153,6 +153,27 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub SalesForecast_ADepotsRefIsSavedOnItsConfirmedAndItsForecastLineOfTheDay()
+            Dim d As New SalesData()
+            Dim day As Date = Date.Today.AddDays(1)
+            Dim confirmed = d.Order(2, day, 70)
+            Ui.Run(Sub(ui)
+                       Dim f = SalesJobTests.OpenForecast(d).FindForm()
+                       SalesData.Tick(SalesData.Ctl(Of CheckedListBox)(f, "lstCustomers"), d.DepotID)
+                       SalesData.Click(f, "btnFillGrid")
+                       Dim flex = SalesData.Grid(f, "flexForecast")
+                       Dim r = SalesData.FindRow(flex, 1, d.DepotID, 3, d.Product)
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "40")
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Ref", day), "PO" & d.Tag)
+                   End Sub)
+            ' Both lines are the depot's, though their orders' head customer (the view's CustomerID) is not.
+            Dim forecastRef = ProcurementFixture.Scalar("SELECT i.ItemRef FROM PM_SalesOrder o JOIN PM_SalesOrderItems i ON i.SalesOrderID = o.SalesOrderID " &
+                                                        "WHERE o.DepotID = @p0 AND o.OrderStatus = 1", d.DepotID)
+            Dim confirmedRef = ProcurementFixture.Scalar("SELECT ItemRef FROM PM_SalesOrderItems WHERE SalesItemID = @p0", confirmed)
+            Assert.Equal({"PO" & d.Tag, "PO" & d.Tag}, {Convert.ToString(forecastRef), Convert.ToString(confirmedRef)})
+        End Sub
+
+        <Fact>
         Public Sub SalesForecast_EditingADaysForecastKeepsTheCommentOfItsOrder()
             Dim d As New SalesData()
             Dim day As Date = Date.Today.AddDays(1)
