@@ -193,6 +193,27 @@ Namespace SalesOrders
         End Sub
 
         <Fact>
+        Public Sub SalesForecast_CopyFromARefCellCopiesItsDaysForecast()
+            Dim d As New SalesData()
+            Dim day As Date = Date.Today.AddDays(1)
+            Ui.Run(Sub(ui)
+                       Dim flex = SalesJobTests.OpenForecast(d)
+                       Dim f = flex.FindForm()
+                       Dim r = SalesData.FindRow(flex, 1, d.HeadID, 3, d.Product)
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Prov", day), "60")
+                       ' A reference that is a number copies its day's set, as from the day's other cells, up to the day after next.
+                       SalesData.TypeAt(flex, r, SalesData.DayCol(flex, "Ref", day), "123")
+                       flex.Select(r, SalesData.DayCol(flex, "Ref", day))
+                       SalesData.Ctl(Of Infragistics.Win.Misc.UltraExpandableGroupBox)(f, "grpeInfo").Expanded = True
+                       SalesData.Ctl(Of ComboBox)(f, "cboFunctions").SelectedIndex = 0
+                       SalesData.Ctl(Of DateTimePicker)(f, "dtpFunction").Value = day.AddDays(2)
+                       SalesData.Click(f, "btnFunction")
+                       Assert.Equal(60D, CDec(flex(r, SalesData.DayCol(flex, "Prov", day.AddDays(1)))))
+                   End Sub)
+            Assert.Equal({60D, 60D}, ForecastLines(d).Rows.Cast(Of DataRow).Select(Function(x) CDec(x("QuantityOrdered"))).ToArray())
+        End Sub
+
+        <Fact>
         Public Sub SalesForecast_DoubleClickOnAFinalProductsMixIconOpensItsMixForTheCustomer()
             Dim d As New SalesData()
             Dim mix As Lanvalor.TT.StockControl.frmStockCodeMixAdmin = Nothing
