@@ -872,7 +872,7 @@ Public Class frmRejectCheck
                     sngGrossWeight = SystemFunctions.GetWeightFromText(strReceived)
                 End If
 
-                txtGrossWeight.Text = sngGrossWeight.ToString
+                SystemFunctions.SetTextFromPort(txtGrossWeight, sngGrossWeight.ToString)
                 ' The port is closed and monitoring stops only on a positive reading. A zero or
                 ' unparsable reading keeps listening.
                 If sngGrossWeight > 0 Then
@@ -880,7 +880,7 @@ Public Class frmRejectCheck
                     blnMonitorCOMPort = False
                 End If
             Else
-                txtGrossWeight.Text = ""
+                SystemFunctions.SetTextFromPort(txtGrossWeight, "")
             End If
 
 
