@@ -271,21 +271,21 @@ Public Class frmSupplyGrowthCurve
                 .ChartGroups(0).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Candle
                 serie1 = .ChartGroups(0).ChartData.SeriesList.AddNewSeries
                 With serie1
-                    ' Every series array is sized to the 53 weeks of the X axis, so one point is
-                    ' kept per planting week.
-                    .X.Length = axisX.Max
-                    .Y.Length = axisX.Max
-                    .Y1.Length = axisX.Max
-                    .Y2.Length = axisX.Max
-                    .Y3.Length = axisX.Max
+                    ' Every series array is sized one past the 53 weeks of the X axis, so each
+                    ' planting week 1 to 53 keeps its point at its own week number.
+                    .X.Length = axisX.Max + 1
+                    .Y.Length = axisX.Max + 1
+                    .Y1.Length = axisX.Max + 1
+                    .Y2.Length = axisX.Max + 1
+                    .Y3.Length = axisX.Max + 1
                     .LineStyle.Color = Color.Blue
                 End With
 
                 .ChartGroups(1).ChartType = C1.Win.C1Chart.Chart2DTypeEnum.Bar
                 serie2 = .ChartGroups(1).ChartData.SeriesList.AddNewSeries
                 With serie2
-                    .X.Length = axisX.Max
-                    .Y.Length = axisX.Max
+                    .X.Length = axisX.Max + 1
+                    .Y.Length = axisX.Max + 1
                     .LineStyle.Color = Color.Yellow
                 End With
 
@@ -314,8 +314,8 @@ Public Class frmSupplyGrowthCurve
                 If reader.HasRows Then
                     btnPrint.Enabled = True
                     Do While reader.Read
-                        ' DrillWeek is the array index itself, so it must lie between 0 and 52 for
-                        ' the 53-point arrays sized above. Weeks with no row keep zero values.
+                        ' DrillWeek is the array index itself, so it must lie between 0 and 53 for
+                        ' the 54-point arrays sized above. Weeks with no row keep zero values.
                         i = reader.Item("DrillWeek")
                         'serie1.X[i] - will be the same as serie2.X[i]
                         serie1.X(i) = i
