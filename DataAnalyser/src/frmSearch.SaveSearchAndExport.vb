@@ -177,8 +177,10 @@ Partial Public Class frmSearch
 
         Catch ex As SqlClient.SqlException
             WriteToErrLog(ex, "frmSearch SaveSearch SqlException")
+            MsgBox(ex.Message, MsgBoxStyle.Critical, SystemGlobals.MyApp)
         Catch ex As Exception
             WriteToErrLog(ex, "frmSearch SaveSearch")
+            MsgBox(ex.Message, MsgBoxStyle.Critical, SystemGlobals.MyApp)
         Finally
             Hourglass(False)
         End Try

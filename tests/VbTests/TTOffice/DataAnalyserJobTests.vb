@@ -138,6 +138,62 @@ Namespace TTOffice
         End Sub
 
         <Fact>
+        Public Sub SaveTheDatabaseRefuses_TellsTheUser()
+            TTCore.TTDatabase.Open()
+            ' The stock code field lists the codes to pick from, and more of them are picked than a saved item's
+            ' 2000-character filter holds.
+            Dim intItem As Integer = CInt(ProcurementFixture.Scalar("SELECT DictionaryItemID FROM APP_DictionaryItems WHERE SourceID = 1 AND FieldName = @p0", "StockCode"))
+            ProcurementFixture.Exec("UPDATE APP_DictionaryItems SET DropDownType = 1, DropDownSQL = @p0 WHERE DictionaryItemID = @p1",
+                                    "SELECT StockCode FROM PM_StockCode WHERE Description = 'Analyser save test' ORDER BY StockCode", intItem)
+            Try
+                For n As Integer = 100 To 259
+                    ProcurementFixture.Exec("INSERT INTO PM_StockCode (StockTypeID, StockCode, Description, StockCodeGroup) VALUES (1, @p0, @p1, @p2)",
+                                            strGroup & "-" & n, "Analyser save test", strGroup)
+                Next
+                Ui.Run(Sub(ui)
+                           Dim f As Form = MenuClick("DataAnalyser", "frmSearch")
+                           ProcurementScreens.SelectByID(Ctl(Of RentaRio.FlatComboBox)(f, "cboSource"), 1)
+                           Dim sel = Ctl(Of C1.Win.C1FlexGrid.C1FlexGrid)(f, "flexSelect")
+                           Dim r As Integer = FieldRow(sel, "StockCode")
+                           Edit(sel, r, 1, Nothing)
+                           Ctl(Of TabControl)(f, "tabSearch").SelectedTab = Ctl(Of TabPage)(f, "tpgSave")
+                           Ctl(Of TextBox)(f, "txtSaveName").Text = strGroup
+                           Ctl(Of Button)(f, "btnSaveSearch").PerformClick()
+                           Ui.Pump()
+                           Assert.Single(ui.Messages)
+
+                           ' Every code ticked in the list the filter's button opens, then the search is saved over.
+                           Edit(sel, r, 3, "= {..OR..}")
+                           ui.Answer = Function(d)
+                                           If d.Name <> "frmMultiSelect" Then Return False
+                                           Dim lst = Ctl(Of CheckedListBox)(d, "clstData")
+                                           For i As Integer = 0 To lst.Items.Count - 1
+                                               lst.SetItemChecked(i, True)
+                                           Next
+                                           Ctl(Of Button)(d, "btnOK").PerformClick()
+                                           Return True
+                                       End Function
+                           sel.Select(r, 4)
+                           f.GetType().GetMethod("flexSelect_CellButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {sel, New C1.Win.C1FlexGrid.RowColEventArgs(r, 4)})
+                           ui.Answer = Nothing
+                           Assert.True(CStr(sel(r, 4)).Length > 2000)
+                           Ctl(Of RadioButton)(f, "radSaveUpdate").Checked = True
+                           Ctl(Of Button)(f, "btnSaveSearch").PerformClick()
+                           Ui.Pump()
+                           ' The database refuses the item: the user is told, and not that the search was saved.
+                           Assert.Equal(2, ui.Messages.Count)
+                           Assert.NotEqual(ui.Messages(0), ui.Messages(1))
+                           CloseAll()
+                       End Sub)
+            Finally
+                ProcurementFixture.Exec("UPDATE APP_DictionaryItems SET DropDownType = NULL, DropDownSQL = NULL WHERE DictionaryItemID = @p0", intItem)
+                ProcurementFixture.Exec("DELETE FROM PM_SavedSearchItems WHERE SearchID IN (SELECT SearchID FROM PM_SavedSearch WHERE SearchName = @p0)", strGroup)
+                ProcurementFixture.Exec("DELETE FROM PM_SavedSearch WHERE SearchName = @p0", strGroup)
+                ProcurementFixture.Exec("DELETE FROM PM_StockCode WHERE StockCodeGroup = @p0", strGroup)
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub EditTheDictionary()
             TTCore.TTDatabase.Open()
             Dim intItem As Integer = CInt(TTCore.TTDatabase.Scalar("SELECT DictionaryItemID FROM APP_DictionaryItems WHERE SourceID = 1 AND FieldName = 'StockCodeArea'"))
