@@ -259,8 +259,12 @@ Partial Public Class frmDispatch
 
                                 Else
                                     ' With no row ID the remaining rows, pallet handling and label
-                                    ' printing are all skipped.
+                                    ' printing are all skipped. Rows logged before it stay on the
+                                    ' lorry, so the pallet and the order's stock are reloaded as
+                                    ' after a good log.
                                     MessageBox.Show(myCaptions.ReadCaption("MSG_0001"), AppGlobals.MyApp, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                                    ClearPallet()
+                                    cboSalesOrder_SelectedIndexChanged(sender, e)
                                     Exit Try
                                 End If
 
@@ -330,7 +334,7 @@ Partial Public Class frmDispatch
             End If
 
         Catch SQLex As SqlClient.SqlException
-            ' Errors are only logged; no message is shown and the cursor is restored below.
+            ' At the critical level WriteToErrLog also shows the error; the cursor is restored below.
             SystemGlobals.ErrLog.WriteToErrLog(SQLex, "frmDispatch btnLogDispatch_Click SqlException", eErrorLevel.Critical, "", False)
         Catch ex As Exception
             SystemGlobals.ErrLog.WriteToErrLog(ex, "frmDispatch btnLogDispatch_Click", eErrorLevel.Critical, "", False)

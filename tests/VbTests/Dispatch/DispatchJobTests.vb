@@ -146,6 +146,34 @@ Namespace Dispatch
         End Sub
 
         <Fact>
+        Public Sub LoadPallet_ADatabaseErrorOnTheBoxesShowsWhatIsLeftAfterTheProduceWentOn()
+            Dim s As New DispatchScenario()
+            Dim dispatchID = s.AddDispatch()
+            ' The database refuses the boxes' line, after the produce's line has been written.
+            ProcurementFixture.Exec("CREATE TRIGGER TR_TestRefuseBoxes BEFORE INSERT ON PM_DispatchItems FOR EACH ROW BEGIN " &
+                                    "IF (SELECT c.StockTypeID FROM PM_StockBatchItems i JOIN PM_StockCode c ON c.StockCodeID = i.StockCodeID WHERE i.StockItemID = NEW.StockItemID) = 10 THEN " &
+                                    "SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'Lost connection'; END IF; END")
+            Try
+                Ui.Run(Sub(ui)
+                           Dim f = OpenDispatch(s, dispatchID)
+                           Ctl(Of CheckBox)(f, "chkBarcoded").Checked = False
+                           Ctl(Of CheckBox)(f, "chkFreeStock").Checked = True
+                           Ctl(Of TabControl)(f, "tbcDispatch").SelectedIndex = 1
+                           Dim units = ProcurementScreens.Grid(f, "flexUnits")
+                           TypeCell(units, FindRow(units, 0, s.ProductItemID), 3, "40")
+                           ProcurementScreens.Click(f, "btnLogDispatch")
+                           Assert.Contains(SystemGlobals.myCaptions.ReadCaption("MSG_0001"), ui.Messages)
+                           ' The 40 kg are on the lorry, so the order and the batch show what is left of them.
+                           Assert.StartsWith("60.0", Ctl(Of Label)(f, "lblOrderQuantity").Text)
+                           Assert.Equal(20.0F, CSng(units(FindRow(units, 0, s.ProductItemID), 3)))
+                       End Sub)
+            Finally
+                ProcurementFixture.Exec("DROP TRIGGER TR_TestRefuseBoxes")
+            End Try
+            Assert.Equal(40D, CDec(ProcurementFixture.Scalar("SELECT SUM(Quantity) FROM PM_DispatchItems WHERE DispatchID = @p0 AND RecordStatus < 201", dispatchID)))
+        End Sub
+
+        <Fact>
         Public Sub LoadedItems_MoveToAnotherPositionThenComeOffTheLorry()
             Dim s As New DispatchScenario()
             Dim dispatchID = s.AddDispatch()
