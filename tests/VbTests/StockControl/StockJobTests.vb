@@ -240,6 +240,32 @@ Namespace StockControl
         End Sub
 
         <Fact>
+        Public Sub TransferStock_EditingTheBoxesWithAGrossWeightRecountsWhatStaysOfTheProduce()
+            Dim d As New StockData()
+            Dim bc = d.Batch("INT", d.LocationA, 100, 250)
+            Dim strOldType As String = SystemGlobals.mySettings("ScalesType")
+            SystemGlobals.mySettings("ScalesType") = "1"
+            Try
+                Ui.Run(Sub(ui)
+                           Dim f = StockData.Open("frmAdjustStock")
+                           StockData.Ctl(Of TextBox)(f, "txtBarcode").Text = bc
+                           StockData.Click(f, "btnGo")
+                           StockData.Ctl(Of CheckBox)(f, "chkTransferWholePallet").Checked = False
+                           StockData.SelectID(StockData.Ctl(Of ComboBox)(f, "cboTfrSplitpalletType"), d.Pallet)
+                           StockData.Ctl(Of TextBox)(f, "txtGrossWeight").Text = "120"
+                           Dim flex = StockData.Grid(f, "flexTransfer")
+                           GridInput.Type(flex, GridInput.FindRow(flex, "AdjustStockCodeID", d.Box), "AdjustQuantity", "4")
+                           ' 120 kg gross less 4 boxes of 0.5 kg and the 20 kg pallet moves 98 of the 100 kg, so 2 stay.
+                           Dim r = GridInput.FindRow(flex, "AdjustStockCodeID", d.Produce)
+                           Assert.Equal(98D, CDec(flex(r, "AdjustQuantity")))
+                           Assert.Equal(2D, CDec(flex(r, "TotalQuantity")))
+                       End Sub)
+            Finally
+                SystemGlobals.mySettings("ScalesType") = strOldType
+            End Try
+        End Sub
+
+        <Fact>
         Public Sub SplitPallet_MovesTheSplitShareToANewBatchOnItsOwnPalletAndOffersItsLabel()
             Dim d As New StockData()
             Dim bc = d.Batch("INT", d.LocationA, 40, 200, 8)
