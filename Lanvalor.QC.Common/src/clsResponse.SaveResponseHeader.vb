@@ -274,11 +274,8 @@ Partial Public Class clsResponse
 
             Next
 
-            ' The result of SaveHeaderMultiple does not change the return value. It logs its own
-            ' errors.
-            returnVal = True
-
-            SaveHeaderMultiple(multiples)
+            ' A failed save of the multi-select rows makes the result False. It logs its own errors.
+            returnVal = SaveHeaderMultiple(multiples)
 
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsResponse SaveResponseHeader", eErrorLevel.High, "", False, 0)

@@ -376,10 +376,9 @@ Partial Public Class clsResponse
                 End If
             Next
 
-            result = True
-
-            ' Multiples are saved after all footers, so they already carry ResponseFooterID.
-            SaveFooterMultiple(responseFooterMultiples)
+            ' Multiples are saved after all footers, so they already carry ResponseFooterID. A failed
+            ' save of them makes the result False.
+            result = SaveFooterMultiple(responseFooterMultiples)
         Catch ex As Exception
             ErrLog.WriteToErrLog(ex, "clsResponse SaveResponseFooter", eErrorLevel.High, "", False, 0)
         End Try

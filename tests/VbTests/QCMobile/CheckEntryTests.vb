@@ -603,6 +603,59 @@ Namespace QCMobile
             End Try
         End Sub
 
+        ''' <summary>A header answer (two suppliers picked) and a footer answer (one picked) of a new check, whose multi-select
+        ''' rows the database does not save (SAVE_ResponseHeaderMulti and SAVE_ResponseFooterMulti, made here, give them no ID):
+        ''' the answers are saved, but each save reports the failure, so the check is not said to be saved.</summary>
+        <Fact>
+        Public Sub MultiSelectRowsNotSaved_TheHeaderAndFooterSavesFail()
+            Query("IF OBJECT_ID('SAVE_ResponseHeaderMulti') IS NOT NULL DROP PROCEDURE SAVE_ResponseHeaderMulti")
+            Query("CREATE PROCEDURE SAVE_ResponseHeaderMulti(ResponseHeaderMultiID INT, ResponseHeaderID INT, Multi_SourceID INT, Multi_Text VARCHAR(500)) SELECT 0")
+            Query("IF OBJECT_ID('SAVE_ResponseFooterMulti') IS NOT NULL DROP PROCEDURE SAVE_ResponseFooterMulti")
+            Query("CREATE PROCEDURE SAVE_ResponseFooterMulti(ResponseFooterMultiID INT, ResponseFooterID INT, Multi_SourceID INT, Multi_Text VARCHAR(500)) SELECT 0")
+            Query("INSERT IGNORE INTO tblAssessmentFooter (AssessmentFooterID, AssessmentTypeID, FooterText, DataTypeID, DataLookupID, FooterOrder) VALUES (9946, 1, 'Suppliers on the trailer', 9, 1, 99)")
+            Dim responseId = New Random().Next(900000000, 999999999)
+            Try
+                Dim saved = QcSession.Run(Function()
+                                              Dim response As New clsResponse(SystemGlobals.myUser.UserID) With {.AssessmentTypeID = 1, .ResponseID = responseId}
+                                              Dim headers = response.GetAssessmentHeader(0, False)
+                                              Dim supplier = headers.Select("AssessmentHeaderID = 1")(0)
+                                              supplier("AllowMultiSelect") = True
+                                              supplier("Response") = "Flamingo Farms Kenya + Greenfield Growers"     ' as the popup sets several picks
+                                              supplier("ResponseText") = supplier("Response")
+                                              Dim footers = response.GetAssessmentFooter()
+                                              Dim trailer = footers.Select("AssessmentFooterID = 9946")(0)
+                                              trailer("Response") = 1                                                 ' and a single one
+                                              trailer("ResponseText") = "Flamingo Farms Kenya"
+                                              Return {response.SaveResponseHeader(headers, Picked("ResponseHeaderMultiID", "ResponseHeaderID", "AssessmentHeaderID", 1, 1, 2)),
+                                                      response.SaveResponseFooter(footers, Picked("ResponseFooterMultiID", "ResponseFooterID", "AssessmentFooterID", 9946, 1))}
+                                          End Function)
+                Assert.Equal({False, False}, saved)
+                Assert.Equal({"Flamingo Farms Kenya + Greenfield Growers", "Flamingo Farms Kenya"},
+                             {Query("SELECT Response FROM tblResponseHeader WHERE ResponseID = @p0 AND AssessmentHeaderID = 1", responseId).Rows(0)(0).ToString(),
+                              Query("SELECT Response FROM tblResponseFooter WHERE ResponseID = @p0 AND AssessmentFooterID = 9946", responseId).Rows(0)(0).ToString()})
+            Finally
+                Query("IF OBJECT_ID('SAVE_ResponseHeaderMulti') IS NOT NULL DROP PROCEDURE SAVE_ResponseHeaderMulti")
+                Query("IF OBJECT_ID('SAVE_ResponseFooterMulti') IS NOT NULL DROP PROCEDURE SAVE_ResponseFooterMulti")
+                Query("DELETE FROM tblResponseHeader WHERE ResponseID = @p0", responseId)
+                Query("DELETE FROM tblResponseFooter WHERE ResponseID = @p0", responseId)
+                Query("DELETE FROM tblAssessmentFooter WHERE AssessmentFooterID = 9946")
+            End Try
+        End Sub
+
+        ''' <summary>The multi-select rows of the suppliers picked for one header or footer answer, as the lookup popup adds them.</summary>
+        Private Shared Function Picked(idColumn As String, parentColumn As String, answerColumn As String, answerId As Integer, ParamArray supplierIds As Integer()) As DataTable
+            Dim rows As New DataTable
+            rows.Columns.Add(idColumn, GetType(Integer))
+            rows.Columns.Add(parentColumn, GetType(Integer))
+            rows.Columns.Add(answerColumn, GetType(Integer))
+            rows.Columns.Add("Multi_SourceID", GetType(Integer))
+            rows.Columns.Add("Multi_Text", GetType(String))
+            For Each id In supplierIds
+                rows.Rows.Add(DBNull.Value, DBNull.Value, answerId, id, If(id = 1, "Flamingo Farms Kenya", "Greenfield Growers"))
+            Next
+            Return rows
+        End Function
+
         ''' <summary>A fruit count of one digit (9; 18 to 24) is out of its range too: leaving it asks.</summary>
         <Fact>
         Public Sub CountOfOneDigitOutOfRange_IsAsked()
