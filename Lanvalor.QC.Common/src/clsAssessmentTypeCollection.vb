@@ -19,8 +19,9 @@ Public Class clsAssessmentTypeCollection
         Me.AssessmentTypes = New List(Of clsAssessmentType)
         Dim tb As DataTable = admin.GetAssessmentTypeMulti(assessmentID)
         For Each row As DataRow In tb.Rows
-            ' ByID returns Nothing for an ID not in AllAssessmentTypes for this user.
-            Me.AssessmentTypes.Add(ByID(row("AssessmentTypeID")))
+            ' ByID returns Nothing for an ID not in AllAssessmentTypes for this user; such a type is left out.
+            Dim at As clsAssessmentType = ByID(row("AssessmentTypeID"))
+            If at IsNot Nothing Then Me.AssessmentTypes.Add(at)
         Next
     End Sub
     Public Function Save() As Boolean
@@ -30,7 +31,9 @@ Public Class clsAssessmentTypeCollection
         Dim tb As DataTable = admin.GetAssessmentTypeMulti(Me.AssessmentID)
 
         For Each row As DataRow In tb.Rows
-            existing.Add(ByID(row("AssessmentTypeID")))
+            ' As in New, a type not in the user's list is left out, so its row is neither removed nor added.
+            Dim at As clsAssessmentType = ByID(row("AssessmentTypeID"))
+            If at IsNot Nothing Then existing.Add(at)
         Next
         ' Except compares by reference, as clsAssessmentType does not override Equals, so matching
         ' depends on both lists holding the instances ByID returns.

@@ -73,6 +73,28 @@ Namespace QCMobile
             End Try
         End Sub
 
+        ''' <summary>The types an assessment is linked to (clsAssessmentTypeCollection, from QRY_AssessmentTypeMulti_AdminList, made
+        ''' here): a linked type missing from the user's own list of types is left out, and the others can be added and removed.</summary>
+        <Fact>
+        Public Sub AssessmentTypes_OneNotTheUsersIsLeftOut_OthersAreAddedAndRemoved()
+            Query("IF OBJECT_ID('QRY_AssessmentTypeMulti_AdminList') IS NOT NULL DROP PROCEDURE QRY_AssessmentTypeMulti_AdminList")
+            Query("CREATE PROCEDURE QRY_AssessmentTypeMulti_AdminList(AssessmentID INT) SELECT 1 AS AssessmentTypeMultiID, AssessmentID, 2 AS AssessmentTypeID UNION ALL SELECT 2, AssessmentID, 9998")
+            Try
+                QcSession.Run(Sub() Call New clsCache(Of Object)("assessmentTypeList").Clear())
+                Dim userId = QcSession.Run(Function() SystemGlobals.myUser.UserID)
+                Dim types = QcSession.Run(Function()
+                                              Dim linked As New clsAssessmentTypeCollection(userId, 1)
+                                              linked.Add(3)
+                                              Assert.True(linked.Remove(2))
+                                              Return linked.AssessmentTypes.Select(Function(t) t.ID).ToArray()
+                                          End Function)
+                Assert.Equal({3}, types)
+            Finally
+                Query("IF OBJECT_ID('QRY_AssessmentTypeMulti_AdminList') IS NOT NULL DROP PROCEDURE QRY_AssessmentTypeMulti_AdminList")
+                QcSession.Run(Sub() Call New clsCache(Of Object)("assessmentTypeList").Clear())
+            End Try
+        End Sub
+
         ''' <summary>Specs kept in the database; the assessment known by the GUID, last changed a day ago.</summary>
         Private Shared Sub Arrange(specGuid As Guid)
             SetOption(1)
