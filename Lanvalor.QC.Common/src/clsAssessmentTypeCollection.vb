@@ -113,9 +113,10 @@ Public Class clsAssessmentTypeCollection
     End Function
 
     Public Shared Function ReportAssessmentTypes(userID As Integer) As List(Of clsAssessmentType)
-        ' The cache key holds no user ID, so one cached list serves every user.
+        ' Cached under a key per user, as AllAssessmentTypes is, e.g. user 42 uses "reportAssessmentTypes42".
         Dim cache As New clsCache(Of List(Of clsAssessmentType))("assessmentTypeList")
-        Dim assmntTypeList = cache("reportAssessmentTypes")
+        Dim cacheKey As String = "reportAssessmentTypes" + userID.ToString
+        Dim assmntTypeList = cache(cacheKey)
         If assmntTypeList Is Nothing Then
             Try
                 assmntTypeList = New List(Of clsAssessmentType)
@@ -131,7 +132,7 @@ Public Class clsAssessmentTypeCollection
                     End If
                     assmntTypeList.Add(at)
                 Next
-                cache("reportAssessmentTypes") = assmntTypeList
+                cache(cacheKey) = assmntTypeList
             Catch ex As Exception
                 ' On any failure Nothing is returned and nothing is cached, so the next call
                 ' queries again.

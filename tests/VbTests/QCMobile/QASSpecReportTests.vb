@@ -95,6 +95,22 @@ Namespace QCMobile
             End Try
         End Sub
 
+        ''' <summary>The types to report on (from QRY_AssessmentType_ReportCombo, made here: every type for the administrator,
+        ''' user 1, the intake check alone for others) are each user's own: a second user asking next is not handed the first's.</summary>
+        <Fact>
+        Public Sub ReportTypes_ASecondUserGetsTheirOwn()
+            Query("IF OBJECT_ID('QRY_AssessmentType_ReportCombo') IS NOT NULL DROP PROCEDURE QRY_AssessmentType_ReportCombo")
+            Query("CREATE PROCEDURE QRY_AssessmentType_ReportCombo(UserID INT) SELECT t.AssessmentTypeID, t.AssessmentTypeName AS AssessmentType FROM tblAssessmentType t WHERE t.Deleted = 0 AND (UserID = 1 OR t.AssessmentTypeID = 1) ORDER BY t.AssessmentTypeID")
+            Try
+                QcSession.Run(Sub() Call New clsCache(Of Object)("assessmentTypeList").Clear())
+                Assert.Contains(3, QcSession.Run(Function() clsAssessmentTypeCollection.ReportAssessmentTypes(1).Select(Function(t) t.ID).ToArray()))
+                Assert.Equal({"2:1"}, QcSession.Run(Function() clsAssessmentTypeCollection.ReportAssessmentTypes(2).Select(Function(t) t.UserID & ":" & t.ID).ToArray()))
+            Finally
+                Query("IF OBJECT_ID('QRY_AssessmentType_ReportCombo') IS NOT NULL DROP PROCEDURE QRY_AssessmentType_ReportCombo")
+                QcSession.Run(Sub() Call New clsCache(Of Object)("assessmentTypeList").Clear())
+            End Try
+        End Sub
+
         ''' <summary>Specs kept in the database; the assessment known by the GUID, last changed a day ago.</summary>
         Private Shared Sub Arrange(specGuid As Guid)
             SetOption(1)
