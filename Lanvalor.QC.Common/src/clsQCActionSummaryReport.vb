@@ -266,8 +266,9 @@ Public Class clsQCActionSummaryReport
                         tooltip.Column = i
                         If isResultByPercentageRequired Then
                             ' Apostrophes are doubled so the group text works inside the Select
-                            ' filter. The count shown comes from the first matching source row.
-                            Dim total As Integer = CInt(dtb1.Select($"GroupByText='{dtb3.Rows(j)("GroupByText").ToString().Replace("'", "''")}'")(0)($"Question{i + 1}Count"))
+                            ' filter. The count shown comes from the first matching source row; the
+                            ' total row, added last and in no source row, shows the summed count.
+                            Dim total As Integer = If(isResultTotalRequired AndAlso j = dtb3.Rows.Count - 1, dtb2QuestionTotalCounts(i + 1), CInt(dtb1.Select($"GroupByText='{dtb3.Rows(j)("GroupByText").ToString().Replace("'", "''")}'")(0)($"Question{i + 1}Count")))
                             tooltip.ItemFormatString = String.Format("{0} ({1}%)", total, dtb3.Rows(j)(i + 1).ToString)
                         Else
                             tooltip.ItemFormatString = dtb3.Rows(j)(i + 1).ToString

@@ -53,9 +53,10 @@ Namespace QCCommon
             QcSession.Execute("INSERT INTO tblResponseQuestion (ResponseID, AssessmentQuestionID, Response_Numeric, QAFlagID) VALUES (@p0, @p1, @p2, 1)", responseID, questionID, value)
         End Sub
 
-        Private Shared Function ActionSummary(p As (SupplierID As Integer, StockCodeID As Integer, StockCode As String, Checks As List(Of Integer)), red As Boolean) As String()
+        Private Shared Function ActionSummary(p As (SupplierID As Integer, StockCodeID As Integer, StockCode As String, Checks As List(Of Integer)), red As Boolean, Optional percentWithTotal As Boolean = False) As String()
             Dim report As New clsQCActionSummaryReport With {.DateFrom = Today, .DateTo = Today, .AssessmentTypeIdList = "1",
-                .ShowRed = True, .ShowAmber = Not red, .ShowGreen = Not red, .GroupBy = eReportFilterID.Supplier}
+                .ShowRed = True, .ShowAmber = Not red, .ShowGreen = Not red, .GroupBy = eReportFilterID.Supplier,
+                .SortByPercentage = percentWithTotal, .ShowTotal = percentWithTotal}
             Dim chart As Object = Nothing
             Dim shown = View(report, chart)
             Assert.Equal("QCActionSummary", shown.Report.ReportName)
@@ -83,6 +84,13 @@ Namespace QCCommon
         Public Sub QCActionSummary_KeepsOnlyTheColoursAskedFor()
             Dim p = ActionedChecks()
             Assert.Equal({"Accept as is|0|1|100"}, ActionSummary(p, red:=True))
+        End Sub
+
+        ''' <summary>In percentages with the total row (which has no group of its own in the report's rows), the chart is drawn.</summary>
+        <Fact>
+        Public Sub QCActionSummary_InPercentagesWithTheTotal_IsCharted()
+            Dim p = ActionedChecks()
+            Assert.Equal({"Accept as is|2|1|33"}, ActionSummary(p, red:=False, percentWithTotal:=True))
         End Sub
 
         <Fact>
