@@ -202,6 +202,7 @@ Partial Public Class frmAssessment
                 Me.txtMultiCheckGuidance.Text = ConvString(gridMultiCheck.ActiveRow.Cells("ShortGuidance").Text)
             End If
 
+            Me.btnMultiCheckGuidance.Tag = Nothing
             Dim GuidanceID As Integer = NullToZero(gridMultiCheck.ActiveRow.Cells("GuidanceID").Value)
             Dim guidanceAttachments As Boolean = False
 
@@ -218,7 +219,7 @@ Partial Public Class frmAssessment
                             End If
 
                         End If
-                        Me.btnQuestionGuidance.Tag = .Item("GuidanceURL").ToString
+                        Me.btnMultiCheckGuidance.Tag = .Item("GuidanceURL").ToString
                         ' The button counts as having attachments if either own or linked
                         ' attachments exist.
                         guidanceAttachments = .Item("NumAttachments") > 0

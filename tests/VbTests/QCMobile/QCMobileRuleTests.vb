@@ -232,6 +232,42 @@ Namespace QCMobile
         End Sub
 
         <Fact>
+        Public Sub MultiCheckGuidance_AQuestionsGuidancePageLightsTheMultiCheckButton_AQuestionWithoutGuidanceLeavesItOff()
+            Dim seen As New List(Of String)
+            QcSession.Dialogs.Answer(CloseUnsaved(seen))
+            Dim shown = InHost(Function(host)
+                                   Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-00000001")
+                                   ' The firmness question with guidance that is a page only (no text, no attachments), then a
+                                   ' colour question with no guidance.
+                                   Dim grid = MultiCheckQuestion(f, SystemGlobals.eDataTypes.Alphanumeric, DBNull.Value, ("Firm", 0), ("Firm", 0))
+                                   Dim t = DirectCast(grid.DataSource, DataTable)
+                                   For Each c In {"GuidanceID", "DataLookupID", "CustomLookupID"}
+                                       t.Columns.Add(c, GetType(Integer))
+                                   Next
+                                   t.Columns.Add("ShortGuidance", GetType(String))
+                                   t.Rows(0)("GuidanceID") = 99
+                                   Dim colour = t.NewRow()
+                                   colour("AssessmentSourceID") = 991 : colour("DataTypeID") = SystemGlobals.eDataTypes.Alphanumeric
+                                   colour("AttributeText") = "Colour" : colour("DataSource") = "QMS_AssessmentQuestion"
+                                   t.Rows.Add(colour)
+                                   grid.DataSource = Nothing
+                                   grid.DataSource = t
+                                   SetField(f, "_questionConstraints", Member(Of DataTable)(f, "_questionConstraints").Clone())
+                                   Dim page = Member(Of DataTable)(f, "_guidance").NewRow()
+                                   page("GuidanceID") = 99 : page("GuidanceURL") = "http://127.0.0.1/qc/guidance/firmness.html"
+                                   page("NumAttachments") = 0 : page("NumLinkedAttachments") = 0
+                                   Member(Of DataTable)(f, "_guidance").Rows.Add(page)
+                                   Dim button = Member(Of Button)(f, "btnMultiCheckGuidance")
+                                   grid.ActiveCell = grid.Rows(0).Cells("Response_1")
+                                   Dim firmness = {SystemGlobals.ConvString(button.Tag), button.Enabled.ToString}
+                                   grid.ActiveCell = grid.Rows(1).Cells("Response_1")
+                                   Return {firmness(0), firmness(1), SystemGlobals.ConvString(button.Tag), button.Enabled.ToString}
+                               End Function)
+            Assert.True(seen.Count = 0, String.Join("; ", seen))
+            Assert.Equal({"http://127.0.0.1/qc/guidance/firmness.html", "True", "", "False"}, shown)
+        End Sub
+
+        <Fact>
         Public Sub ShelfLifeCheck_RedShelfLifeFlagCompletesWithoutItsRows_OtherwiseTheRowsAreChecked()
             Dim seen As New List(Of String)
             QcSession.Dialogs.Answer(CloseUnsaved(seen))
