@@ -244,9 +244,9 @@ Partial Public Class frmAssessment
                             dr.Cells("Response").Style = ColumnStyle.DropDownList
                         Case 3 'Date
                             dr.Cells("Response").Style = ColumnStyle.Date
-                        Case 4 'Time
+                        Case 5 'Time
                             dr.Cells("Response").Style = ColumnStyle.TimeWithSpin
-                        Case 5 'Date Time
+                        Case 4 'Date Time
                             dr.Cells("Response").Style = ColumnStyle.DateTime
                         Case 6 'text
                             Dim objEditor As New EditorWithText

@@ -558,6 +558,46 @@ Namespace QCMobile
             End Try
         End Sub
 
+        ''' <summary>
+        ''' On a label check, a question for a date and time is answered with a date and time picker, one for a time of day with
+        ''' a time picker. Its questions are read through a label-check list made here (the database has none).
+        ''' </summary>
+        <Fact>
+        Public Sub LabelCheckDateTimeAndTimeQuestions_AreAnsweredWithTheirOwnPickers()
+            Query("IF OBJECT_ID('QRY_AssessmentQuestion_LabelCheck') IS NOT NULL DROP PROCEDURE QRY_AssessmentQuestion_LabelCheck")
+            Query("CREATE PROCEDURE QRY_AssessmentQuestion_LabelCheck(AssessmentID INT) " &
+                  "SELECT 9947 AS AssessmentQuestionID, 'Label printed at' AS Question, NULL AS Sys_Question, 4 AS DataTypeID, NULL AS DataLookupID, NULL AS CustomLookupID, " &
+                  "NULL AS QuestionLevelID, NULL AS GuidanceID, NULL AS ShortGuidance, 0 AS ResponseRequired, NULL AS ResponseFormula, NULL AS ScoreFormula, NULL AS DataLookupDataTypeID " &
+                  "UNION ALL SELECT 9948, 'Use-by time', NULL, 5, NULL, NULL, NULL, NULL, NULL, 0, NULL, NULL, NULL")
+            Try
+                QcSession.Dialogs.Answer(Function(d) False)
+                Dim shown = InHost(Function(host)
+                                       Dim f = OpenIntakeCheck(host)
+                                       Dim instance = Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic
+                                       GetType(frmAssessment).GetField("_assessmentFormat", instance).SetValue(f, SystemGlobals.eAssessmentFormat.LabelCheck)
+                                       Dim tabs = DialogDriver.Ctl(Of TabControl)(f, "tbcAssessment")
+                                       tabs.TabPages.Add(DialogDriver.Ctl(Of TabPage)(f, "tabLabelCheck"))
+                                       tabs.SelectedIndex = tabs.TabPages.Count - 1
+                                       GetType(frmAssessment).GetMethod("FillLabelCheckGrid", instance).Invoke(f, Nothing)
+                                       Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridLabelCheck")
+                                       Dim dates = Globalization.CultureInfo.CurrentCulture.DateTimeFormat
+                                       Dim expected = {dates.ShortDatePattern & " " & dates.ShortTimePattern, dates.ShortTimePattern}
+                                       Dim formats = {9947, 9948}.Select(Function(id)
+                                                                           grid.ActiveCell = RowOf(grid, "AssessmentQuestionID", id).Cells("Response")
+                                                                           grid.PerformAction(UltraGridAction.EnterEditMode)
+                                                                           Dim format = DirectCast(DirectCast(grid, DataGridView).EditingControl, DateTimePicker).CustomFormat
+                                                                           grid.PerformAction(UltraGridAction.ExitEditMode)
+                                                                           Return format
+                                                                       End Function).ToArray()
+                                       Return {expected, formats}
+                                   End Function, False)
+                Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
+                Assert.Equal(shown(0), shown(1))
+            Finally
+                Query("IF OBJECT_ID('QRY_AssessmentQuestion_LabelCheck') IS NOT NULL DROP PROCEDURE QRY_AssessmentQuestion_LabelCheck")
+            End Try
+        End Sub
+
         ''' <summary>The supplier's lookup popup (its cell button) shows a picture on each of its five buttons.</summary>
         <Fact>
         Public Sub SupplierLookupPopup_ItsButtonsShowTheirPictures()
