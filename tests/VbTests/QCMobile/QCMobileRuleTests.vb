@@ -214,6 +214,53 @@ Namespace QCMobile
         End Sub
 
         <Fact>
+        Public Sub MultiCheckSummary_ChecksIncludedWithNoFlag_LeaveTheSummaryAndItsFlagEmpty()
+            Dim seen As New List(Of String)
+            QcSession.Dialogs.Answer(CloseUnsaved(seen))
+            Dim summary = InHost(Function(host)
+                                     Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-00000001")
+                                     ' "Firm" on both checks, neither flagged (flag 0); the second check is included, then the first is ticked.
+                                     Dim grid = MultiCheckQuestion(f, SystemGlobals.eDataTypes.Alphanumeric, DBNull.Value, ("Firm", 0), ("Firm", 0))
+                                     Dim t = DirectCast(grid.DataSource, DataTable)
+                                     t.Columns.Add("Response_Boolean_1", GetType(Boolean)) : t.Columns.Add("Response_Boolean_2", GetType(Boolean))
+                                     Dim include = t.NewRow()
+                                     include("Sys_Question") = "IncludeInSummary" : include("DataSource") = "AQCMulti" : include("DataTypeID") = SystemGlobals.eDataTypes.TrueFalse
+                                     include("Response_1") = "1" : include("Response_2") = "1" : include("Response_Boolean_2") = True
+                                     t.Rows.Add(include)
+                                     grid.DataSource = Nothing
+                                     grid.DataSource = t
+                                     grid.Rows(0).Cells("Summary").Value = "Soft"
+                                     GetType(frmAssessment).GetMethod("MultiCheckResponseBooleanAfterUpdate", Instance).Invoke(f, {New CellEventArgs(grid.Rows(1).Cells("Response_1")), grid, t.Select("Sys_Question = 'IncludeInSummary'"), 2})
+                                     Return {grid.Rows(0).Cells("Summary").Value, grid.Rows(0).Cells("Summary_QAFlagID").Value}
+                                 End Function)
+            Assert.True(seen.Count = 0, String.Join("; ", seen))
+            Assert.Equal({DBNull.Value, DBNull.Value}, summary)
+        End Sub
+
+        <Fact>
+        Public Sub MultiCheckSummary_HeaderWeightsWithDecimals_AreTotalledWithTheirFractions()
+            Dim seen As New List(Of String)
+            QcSession.Dialogs.Answer(CloseUnsaved(seen))
+            Dim total = InHost(Function(host)
+                                   Dim f = QCMobileJobTests.StartIntakeCheck(host, "176-00000001")
+                                   ' A header field for a decimal weight: 2.5 and 1.25 kg on the two checks, both included.
+                                   Dim grid = MultiCheckQuestion(f, SystemGlobals.eDataTypes.Decimal, DBNull.Value, ("2.5", DBNull.Value), ("1.25", DBNull.Value))
+                                   Dim t = DirectCast(grid.DataSource, DataTable)
+                                   t.Columns.Add("Lookup_DataTypeID", GetType(Integer)) : t.Columns.Add("DataLookupID", GetType(Integer))
+                                   t.Rows(0)("DataSource") = "QMS_AssessmentHeader" : t.Rows(0)("Lookup_DataTypeID") = SystemGlobals.eDataTypes.Decimal : t.Rows(0)("DataLookupID") = 9990
+                                   grid.DataSource = Nothing
+                                   grid.DataSource = t
+                                   Dim include As New DataTable
+                                   include.Columns.Add("Response_Boolean_1", GetType(Boolean)) : include.Columns.Add("Response_Boolean_2", GetType(Boolean))
+                                   include.Rows.Add(True, True)
+                                   GetType(frmAssessment).GetMethod("CalculateSummaryValues", Instance).Invoke(f, {include.Select(), 2, grid})
+                                   Return grid.Rows(0).Cells("Summary").Value
+                               End Function)
+            Assert.True(seen.Count = 0, String.Join("; ", seen))
+            Assert.Equal(3.75, CDbl(total))
+        End Sub
+
+        <Fact>
         Public Sub MultiCheckSummary_AverageMovedOutOfItsLimits_DropsTheFlagItHad()
             Dim seen As New List(Of String)
             QcSession.Dialogs.Answer(CloseUnsaved(seen))
