@@ -140,16 +140,7 @@ Namespace TTOffice
         <Fact>
         Public Sub SaveTheDatabaseRefuses_TellsTheUser()
             TTCore.TTDatabase.Open()
-            ' The stock code field lists the codes to pick from, and more of them are picked than a saved item's
-            ' 2000-character filter holds.
-            Dim intItem As Integer = CInt(ProcurementFixture.Scalar("SELECT DictionaryItemID FROM APP_DictionaryItems WHERE SourceID = 1 AND FieldName = @p0", "StockCode"))
-            ProcurementFixture.Exec("UPDATE APP_DictionaryItems SET DropDownType = 1, DropDownSQL = @p0 WHERE DictionaryItemID = @p1",
-                                    "SELECT StockCode FROM PM_StockCode WHERE Description = 'Analyser save test' ORDER BY StockCode", intItem)
             Try
-                For n As Integer = 100 To 259
-                    ProcurementFixture.Exec("INSERT INTO PM_StockCode (StockTypeID, StockCode, Description, StockCodeGroup) VALUES (1, @p0, @p1, @p2)",
-                                            strGroup & "-" & n, "Analyser save test", strGroup)
-                Next
                 Ui.Run(Sub(ui)
                            Dim f As Form = MenuClick("DataAnalyser", "frmSearch")
                            ProcurementScreens.SelectByID(Ctl(Of RentaRio.FlatComboBox)(f, "cboSource"), 1)
@@ -162,20 +153,9 @@ Namespace TTOffice
                            Ui.Pump()
                            Assert.Single(ui.Messages)
 
-                           ' Every code ticked in the list the filter's button opens, then the search is saved over.
-                           Edit(sel, r, 3, "= {..OR..}")
-                           ui.Answer = Function(d)
-                                           If d.Name <> "frmMultiSelect" Then Return False
-                                           Dim lst = Ctl(Of CheckedListBox)(d, "clstData")
-                                           For i As Integer = 0 To lst.Items.Count - 1
-                                               lst.SetItemChecked(i, True)
-                                           Next
-                                           Ctl(Of Button)(d, "btnOK").PerformClick()
-                                           Return True
-                                       End Function
-                           sel.Select(r, 4)
-                           f.GetType().GetMethod("flexSelect_CellButtonClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {sel, New C1.Win.C1FlexGrid.RowColEventArgs(r, 4)})
-                           ui.Answer = Nothing
+                           ' A filter longer than a saved item's 2000 characters, then the search is saved over.
+                           Edit(sel, r, 3, "=")
+                           Edit(sel, r, 4, New String("x"c, 2001))
                            Assert.True(CStr(sel(r, 4)).Length > 2000)
                            Ctl(Of RadioButton)(f, "radSaveUpdate").Checked = True
                            Ctl(Of Button)(f, "btnSaveSearch").PerformClick()
@@ -186,10 +166,8 @@ Namespace TTOffice
                            CloseAll()
                        End Sub)
             Finally
-                ProcurementFixture.Exec("UPDATE APP_DictionaryItems SET DropDownType = NULL, DropDownSQL = NULL WHERE DictionaryItemID = @p0", intItem)
                 ProcurementFixture.Exec("DELETE FROM PM_SavedSearchItems WHERE SearchID IN (SELECT SearchID FROM PM_SavedSearch WHERE SearchName = @p0)", strGroup)
                 ProcurementFixture.Exec("DELETE FROM PM_SavedSearch WHERE SearchName = @p0", strGroup)
-                ProcurementFixture.Exec("DELETE FROM PM_StockCode WHERE StockCodeGroup = @p0", strGroup)
             End Try
         End Sub
 
