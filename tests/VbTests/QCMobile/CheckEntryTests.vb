@@ -542,14 +542,7 @@ Namespace QCMobile
                                        Dim grid = DialogDriver.Ctl(Of UltraGrid)(OpenIntakeCheck(host), "gridHeader")
                                        Dim dates = Globalization.CultureInfo.CurrentCulture.DateTimeFormat
                                        Dim expected = {dates.ShortDatePattern & " " & dates.ShortTimePattern, dates.ShortTimePattern}
-                                       Dim formats = {9947, 9948}.Select(Function(id)
-                                                                           grid.ActiveCell = RowOf(grid, "AssessmentHeaderID", id).Cells("Response")
-                                                                           grid.PerformAction(UltraGridAction.EnterEditMode)
-                                                                           Dim format = DirectCast(DirectCast(grid, DataGridView).EditingControl, DateTimePicker).CustomFormat
-                                                                           grid.PerformAction(UltraGridAction.ExitEditMode)
-                                                                           Return format
-                                                                       End Function).ToArray()
-                                       Return {expected, formats}
+                                       Return {expected, PickerFormats(grid, "AssessmentHeaderID", 9947, 9948)}
                                    End Function, False)
                 Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
                 Assert.Equal(shown(0), shown(1))
@@ -582,14 +575,7 @@ Namespace QCMobile
                                        Dim grid = DialogDriver.Ctl(Of UltraGrid)(f, "gridLabelCheck")
                                        Dim dates = Globalization.CultureInfo.CurrentCulture.DateTimeFormat
                                        Dim expected = {dates.ShortDatePattern & " " & dates.ShortTimePattern, dates.ShortTimePattern}
-                                       Dim formats = {9947, 9948}.Select(Function(id)
-                                                                           grid.ActiveCell = RowOf(grid, "AssessmentQuestionID", id).Cells("Response")
-                                                                           grid.PerformAction(UltraGridAction.EnterEditMode)
-                                                                           Dim format = DirectCast(DirectCast(grid, DataGridView).EditingControl, DateTimePicker).CustomFormat
-                                                                           grid.PerformAction(UltraGridAction.ExitEditMode)
-                                                                           Return format
-                                                                       End Function).ToArray()
-                                       Return {expected, formats}
+                                       Return {expected, PickerFormats(grid, "AssessmentQuestionID", 9947, 9948)}
                                    End Function, False)
                 Assert.True(QcSession.Dialogs.Unexpected.Count = 0, String.Join("; ", QcSession.Dialogs.Unexpected))
                 Assert.Equal(shown(0), shown(1))
@@ -597,6 +583,17 @@ Namespace QCMobile
                 Query("IF OBJECT_ID('QRY_AssessmentQuestion_LabelCheck') IS NOT NULL DROP PROCEDURE QRY_AssessmentQuestion_LabelCheck")
             End Try
         End Sub
+
+        ''' <summary>The format of the picker that each given row's answer is edited with.</summary>
+        Private Shared Function PickerFormats(grid As UltraGrid, idColumn As String, ParamArray ids As Integer()) As String()
+            Return ids.Select(Function(id)
+                                  grid.ActiveCell = RowOf(grid, idColumn, id).Cells("Response")
+                                  grid.PerformAction(UltraGridAction.EnterEditMode)
+                                  Dim format = DirectCast(DirectCast(grid, DataGridView).EditingControl, DateTimePicker).CustomFormat
+                                  grid.PerformAction(UltraGridAction.ExitEditMode)
+                                  Return format
+                              End Function).ToArray()
+        End Function
 
         ''' <summary>The supplier's lookup popup (its cell button) shows a picture on each of its five buttons.</summary>
         <Fact>
